@@ -13,7 +13,7 @@ Public Enum DebugIndent
   Outdent
 End Enum
 
-Public Module DebugCode
+Partial Public Module DebugCode
 
   Public Sub EnterMethod(Optional message As String = "")
     Append($"Enter {message}", DebugMode.Full, DebugIndent.Indent)

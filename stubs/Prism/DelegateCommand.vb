@@ -3,7 +3,7 @@ Imports System.Windows.Input
 
 Namespace Commands
 
-  Public Class DelegateCommand
+  Partial Public Class DelegateCommand
     Implements ICommand
 
     Private ReadOnly _execute As Action
@@ -38,7 +38,7 @@ Namespace Commands
 
   End Class
 
-  Public Class DelegateCommand(Of T)
+  Partial Public Class DelegateCommand(Of T)
     Implements ICommand
 
     Private ReadOnly _execute As Action(Of T)

@@ -1,7 +1,7 @@
 ' Stand-in for GaldeLio.Common6's metrics (telemetry service): events go to the debug log only.
 Namespace Metrics
 
-  Public Class ObjectWatcher
+  Partial Public Class ObjectWatcher
 
     Public Sub New(owner As Object, trackLoaded As Boolean, trackUnloaded As Boolean)
     End Sub
@@ -12,7 +12,7 @@ Namespace Metrics
 
   End Class
 
-  Public Module MetricsFunctions
+  Partial Public Module MetricsFunctions
 
     ''' <summary>Turns {"key1","value1","key2","value2",...} into a dictionary.</summary>
     Public Function GetPropertiesFromPairsArray(pairs As String()) As Dictionary(Of String, String)
