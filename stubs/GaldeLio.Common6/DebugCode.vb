@@ -5,6 +5,7 @@ Public Enum DebugMode
   Normal
   Full
   Verbose
+  Detailed
 End Enum
 
 Public Enum DebugIndent
@@ -27,8 +28,10 @@ Partial Public Module DebugCode
     Trace.WriteLine($"{Date.Now:HH:mm:ss.fff} [{mode}] {message}")
   End Sub
 
-  Public Sub ReportError(action As String, ex As Exception, silentMode As Boolean, logOnly As Boolean)
-    Append($"Error {action}: {ex?.Message}", DebugMode.Error, DebugIndent.None)
-  End Sub
+  Public Function ReportError(action As String, ex As Exception, silentMode As Boolean, logOnly As Boolean) As String
+    Dim message = $"Error {action}: {ex?.Message}"
+    Append(message, DebugMode.Error, DebugIndent.None)
+    Return message
+  End Function
 
 End Module

@@ -1,0 +1,105 @@
+Imports System.IO
+Imports GaldeLio.Common6
+Imports GaldeLio.MyriadAutoImporter6
+Imports GaldeLio.MyriadAutoImporter6.AutoImporter
+Imports GaldeLio.MyriadDatabaseCore6
+Imports GaldeLio.MyriadDatabaseCore6.ImporterGroups
+Imports Xunit
+
+Public Class AutoImporterEngineTests
+  Implements IDisposable
+
+  Private ReadOnly _Root As String = Path.Combine(Path.GetTempPath(), "AutoImporterTests_" & Guid.NewGuid().ToString("N"))
+  Private ReadOnly _Source As String = Path.Combine(_Root, "in")
+  Private _Db As MyriadDatabase
+
+  Public Sub New()
+    Directory.CreateDirectory(Path.Combine(_Root, "Db"))
+    _Db = New MyriadDatabase(Nothing, New SharedSettings.FileLocationsClass, Nothing)
+    Assert.True(_Db.OpenDatabaseAsync("Db", _Root, New OpenDatabaseParams(True, True)).Result)
+    ImporterEvents.Default.ItemList.Clear()
+  End Sub
+
+  Public Sub Dispose() Implements IDisposable.Dispose
+    Directory.Delete(_Root, True)
+  End Sub
+
+  Private Function StartEngine(enabled As Boolean, ParamArray files As String()) As AutoImportEngine
+    Directory.CreateDirectory(_Source)
+    For Each f In files
+      File.WriteAllText(Path.Combine(_Source, f), f)
+    Next
+    Dim group = _Db.ImporterGroupStorage.GetNewImporterGroup()
+    group.GroupName = "News"
+    group.IsEnabled = enabled
+    group.Settings.SourceFolder = _Source
+    group.Settings.FileMask = "*.wav"
+    Assert.True(GeneralCode.IsSuccess(_Db.ImporterGroupStorage.WriteImporterGroupAsync(group, Nothing).Result))
+    Dim engine = AutoImportEngine.Current
+    engine.Init(_Db, "", True)
+    engine.LoadSettingsAsync(True).Wait()
+    Return engine
+  End Function
+
+  Private Function MediaFiles() As String()
+    Return If(Directory.Exists(_Db.Media.MediaFolder), Directory.GetFiles(_Db.Media.MediaFolder).Select(AddressOf Path.GetFileName).OrderBy(Function(f) f).ToArray(), {})
+  End Function
+
+  <Fact>
+  Public Sub FolderGroup_ImportsMatchingFilesAsMediaItems_AndRecordsEvents()
+    Dim engine = StartEngine(True, "a.wav", "b.wav", "notes.txt")
+    engine.CheckGroupsAsync().Wait()
+    Assert.Equal({"000001.wav", "000002.wav"}, MediaFiles())
+    Assert.Equal(2, engine.Groups(0).LastSuccessfulImportMediaId)
+    Assert.Contains(ImporterEvents.Default.ItemList, Function(e) e.FormattedMessage = "News: Imported 'a.wav' as media item 1")
+    Assert.Contains(ImporterEvents.Default.ItemList, Function(e) e.FormattedMessage = "News: Imported 'b.wav' as media item 2")
+  End Sub
+
+  <Fact>
+  Public Sub ImportedFile_IsNotImportedAgain_AfterTheGroupsAreReadBack()
+    Dim engine = StartEngine(True, "a.wav")
+    engine.CheckGroupsAsync().Wait()
+    engine.LoadSettingsAsync(True).Wait()
+    engine.CheckGroupsAsync().Wait()
+    Assert.Equal({"000001.wav"}, MediaFiles())
+    Assert.NotEqual(Date.MinValue, engine.Groups(0).LastCheckedDateUtc)
+  End Sub
+
+  <Fact>
+  Public Sub MissingSourceFolder_LogsAnError_AndImportsNothing()
+    Dim engine = StartEngine(True)
+    Directory.Delete(_Source)
+    engine.CheckGroupsAsync().Wait()
+    Assert.Empty(MediaFiles())
+    Assert.Contains(ImporterEvents.Default.ItemList, Function(e) e.FormattedMessage.StartsWith("News: Error checking the source") AndAlso e.FormattedMessage.Contains(_Source))
+    Assert.Contains(engine.Groups(0).Logging.Items, Function(i) i.Message.Contains("can't be found"))
+  End Sub
+
+  <Fact>
+  Public Sub DisabledGroup_ImportsNothing_UntilEnabled()
+    Dim engine = StartEngine(False, "a.wav")
+    engine.CheckGroupsAsync().Wait()
+    Assert.Empty(MediaFiles())
+    engine.Groups(0).IsEnabled = True
+    engine.CheckGroupsAsync().Wait()
+    Assert.Equal({"000001.wav"}, MediaFiles())
+    Assert.True(_Db.ImporterGroupStorage.ReadImporterGroupAsync(engine.Groups(0).Reference, False, True).Result.IsEnabled)
+  End Sub
+
+  <Fact>
+  Public Sub Settings_RoundTripThroughSaveAndLoadProfile()
+    Dim profile = "AutoImporterTest_" & Guid.NewGuid().ToString("N")
+    Try
+      Assert.False(New Settings().LoadProfile(profile, True))
+      Dim saved As New Settings With {.ProfileName = profile, .InitialDatabase = "Station A", .StartMinimized = True, .MinimizeToSystemTray = True}
+      Assert.True(saved.SaveProfile())
+      Dim loaded As New Settings
+      Assert.True(loaded.LoadProfile(profile, True))
+      Assert.Equal(("Station A", True, True), (loaded.InitialDatabase, loaded.StartMinimized, loaded.MinimizeToSystemTray))
+    Finally
+      Dim folder = MyriadMediaEngineCore6.MediaEngCoreShared.GetMyriadLocalFilesDirectory(profile, MyriadMediaEngineCore6.MediaEngCoreShared.MyriadVersionEnum.Myriad6)
+      If Directory.Exists(folder) Then Directory.Delete(folder, True)
+    End Try
+  End Sub
+
+End Class
