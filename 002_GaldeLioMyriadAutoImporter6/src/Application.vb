@@ -10,7 +10,6 @@ Imports GaldeLio.MyriadAutoImporter6.My.Resources
 Imports GaldeLio.MyriadAutoImporter6.AutoImporter
 Imports GaldeLio.MyriadDatabaseCore6
 Imports GaldeLio.MyriadDatabaseCore6.AzureMethods
-Imports GaldeLio.MyriadAutoImporter6.My.Resources
 Imports GaldeLio.MyriadDatabaseCore6.Stations
 Imports GaldeLio.MyriadDatabaseCore6.UI
 Imports GaldeLio.MyriadMediaEngineCore6

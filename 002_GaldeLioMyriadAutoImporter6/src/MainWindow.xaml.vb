@@ -841,7 +841,7 @@ Friend Class MainWindow
     ''' </summary>
     Private Async Sub CheckForUpdatesAsync()
         Me._WindowWatcher.TrackEvent("CheckForUpdates")
-        Await My.Application.SparkleHandler.CheckForUpdatesAtUserRequest(False)
+        If My.Application.SparkleHandler IsNot Nothing Then Await My.Application.SparkleHandler.CheckForUpdatesAtUserRequest(False)
     End Sub
 
 #Region "Upload/Download"

@@ -4,6 +4,8 @@ Imports System.IO
 Imports GaldeLio.Common6
 Imports GaldeLio.Directory6
 Imports GaldeLio.MyriadDatabaseCore6.ImporterGroups.Storage
+Imports GaldeLio.MyriadDatabaseCore6.Stations
+Imports Newtonsoft.Json
 
 Partial Public Class MyriadDatabase
 
@@ -30,6 +32,47 @@ Partial Public Class MyriadDatabase
     _Media = New MyriadMedia(folder)
     _ImporterGroupStorage = New ImporterGroupStorage(folder)
     Return Task.FromResult(True)
+  End Function
+
+  ''' <summary>Raised for each action to be recorded in the directory's audit.</summary>
+  Public Event LogActionEvent(sender As MyriadDatabase, logItem As EventItem)
+
+  Public Property LocationId As Integer
+
+  ''' <summary>The stand-in keeps no housekeeping (no SQL tables to tidy).</summary>
+  Public Sub StartHousekeepingTimer(runNow As Boolean)
+  End Sub
+
+  ''' <summary>The stand-in keeps no station attributes, so there is nothing to cache.</summary>
+  Public Function CacheAllStationAttributesAsync() As Task
+    Return Task.CompletedTask
+  End Function
+
+  ''' <summary>
+  ''' The stations whose enabler code has the feature. No enabler code can be had here, so the list
+  ''' is always empty (unlicensed).
+  ''' </summary>
+  Public Function ReadAnyFeaturesEnabledStationsAsync(stationType As StationInfo.StationTypeEnum, features As EnablerCodeFeaturesFlags) As Task(Of Result(Of List(Of StationInfo)))
+    Return Task.FromResult(New Result(Of List(Of StationInfo))(New List(Of StationInfo)))
+  End Function
+
+  ''' <summary>Registers this machine and program in Locations.json; returns its location id.</summary>
+  Public Function RegisterLocationAsync(params As RegisterLocationParams) As Task(Of IntegerResult)
+    Try
+      Dim file = Path.Combine(DataFolder, "Locations.json")
+      Dim locations = If(IO.File.Exists(file), JsonConvert.DeserializeObject(Of List(Of RegisterLocationParams))(IO.File.ReadAllText(file)), New List(Of RegisterLocationParams))
+      Dim index = locations.FindIndex(Function(l) l.MachineName = params.MachineName AndAlso l.SoftwareType = params.SoftwareType AndAlso l.ProfileName = params.ProfileName)
+      If index < 0 Then
+        locations.Add(params)
+        index = locations.Count - 1
+      End If
+      locations(index).Version = params.Version
+      IO.File.WriteAllText(file, JsonConvert.SerializeObject(locations, Formatting.Indented))
+      RaiseEvent LogActionEvent(Me, New EventItem With {.Description = $"Location {index + 1} registered: {params.MachineName} {params.SoftwareType} {params.Version}"})
+      Return Task.FromResult(New IntegerResult(index + 1))
+    Catch ex As Exception
+      Return Task.FromResult(New IntegerResult("Registering the location failed.", ex))
+    End Try
   End Function
 
   Public Sub CloseDatabase()

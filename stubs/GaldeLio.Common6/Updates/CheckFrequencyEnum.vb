@@ -1,0 +1,11 @@
+' Stand-in for GaldeLio.Common6's update check frequencies.
+Namespace Updates
+
+  Public Enum CheckFrequencyEnum
+    Never
+    OnStartup
+    Daily
+    Weekly
+  End Enum
+
+End Namespace

@@ -1,0 +1,81 @@
+' Stand-in for Hardcodet's WPF tray icon (not served here): a Windows Forms NotifyIcon showing the
+' IconSource, the tooltip and balloon tips, opening the element's ContextMenu on the chosen click.
+Imports System.Windows
+Imports System.Windows.Controls.Primitives
+Imports System.Windows.Media
+
+<Assembly: System.Windows.Markup.XmlnsDefinition("http://www.hardcodet.net/taskbar", "Hardcodet.Wpf.TaskbarNotification")>
+
+Namespace Global.Hardcodet.Wpf.TaskbarNotification
+
+  Public Enum PopupActivationMode
+    LeftClick
+    RightClick
+    LeftOrRightClick
+  End Enum
+
+  Public Enum BalloonIcon
+    None
+    Info
+    Warning
+    [Error]
+  End Enum
+
+  Partial Public Class TaskbarIcon
+    Inherits FrameworkElement
+    Implements IDisposable
+
+    Private ReadOnly _NotifyIcon As New System.Windows.Forms.NotifyIcon
+
+    Public Property MenuActivation As PopupActivationMode
+
+    Public Sub New()
+      AddHandler _NotifyIcon.MouseUp, AddressOf NotifyIcon_MouseUp
+      AddHandler Loaded, Sub() _NotifyIcon.Visible = Visibility = Visibility.Visible
+    End Sub
+
+    Private _IconSource As ImageSource
+    Public Property IconSource As ImageSource
+      Get
+        Return _IconSource
+      End Get
+      Set(value As ImageSource)
+        _IconSource = value
+        Try
+          Dim resource = Application.GetResourceStream(New Uri(value.ToString(), UriKind.RelativeOrAbsolute))
+          If resource IsNot Nothing Then _NotifyIcon.Icon = New System.Drawing.Icon(resource.Stream)
+        Catch ex As Exception
+          Trace.WriteLine($"Tray icon '{value}' could not be loaded: {ex.Message}")
+        End Try
+      End Set
+    End Property
+
+    Public Property ToolTipText As String
+      Get
+        Return _NotifyIcon.Text
+      End Get
+      Set(value As String)
+        _NotifyIcon.Text = If(value?.Length > 63, value.Substring(0, 63), value)
+      End Set
+    End Property
+
+    Private Sub NotifyIcon_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+      Dim wanted = If(e.Button = System.Windows.Forms.MouseButtons.Right, PopupActivationMode.RightClick, PopupActivationMode.LeftClick)
+      If ContextMenu Is Nothing OrElse (MenuActivation <> wanted AndAlso MenuActivation <> PopupActivationMode.LeftOrRightClick) Then Return
+      ContextMenu.DataContext = DataContext
+      ContextMenu.Placement = PlacementMode.MousePoint
+      ContextMenu.IsOpen = True
+    End Sub
+
+    Public Sub ShowBalloonTip(title As String, message As String, icon As BalloonIcon)
+      _NotifyIcon.ShowBalloonTip(5000, title, message, CType(icon, System.Windows.Forms.ToolTipIcon))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+      _NotifyIcon.Visible = False
+      _NotifyIcon.Dispose()
+    End Sub
+
+  End Class
+
+End Namespace

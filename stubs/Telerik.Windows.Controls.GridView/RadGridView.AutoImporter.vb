@@ -1,0 +1,56 @@
+' Stand-in for Telerik UI for WPF's RadGridView and GridViewDataColumn (Telerik is not served here):
+' WPF's DataGrid and text column with the Telerik properties the XAML sets.
+Imports System.Collections.ObjectModel
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Data
+
+<Assembly: System.Windows.Markup.XmlnsDefinition("http://schemas.telerik.com/2008/xaml/presentation", "Telerik.Windows.Controls")>
+
+Namespace Global.Telerik.Windows.Controls
+
+  Public Enum GroupRenderMode
+    Nested
+    Flat
+  End Enum
+
+  Partial Public Class RadGridView
+    Inherits DataGrid
+
+    Public Property CanUserFreezeColumns As Boolean
+    Public Property CanUserGroupColumns As Boolean
+    Public Property ShowGroupPanel As Boolean
+    Public Property IsFilteringAllowed As Boolean
+    Public Property GroupRenderMode As GroupRenderMode
+    Public Property IsReadOnlyBindingEnabled As Boolean
+    Public ReadOnly Property GroupDescriptors As New ObservableCollection(Of Object)
+
+    Public Property RowIndicatorVisibility As Visibility
+      Get
+        Return If(HeadersVisibility.HasFlag(DataGridHeadersVisibility.Row), Visibility.Visible, Visibility.Collapsed)
+      End Get
+      Set(value As Visibility)
+        HeadersVisibility = If(value = Visibility.Visible, DataGridHeadersVisibility.All, DataGridHeadersVisibility.Column)
+      End Set
+    End Property
+
+  End Class
+
+  Partial Public Class GridViewDataColumn
+    Inherits DataGridTextColumn
+
+    Public Property HeaderTextAlignment As TextAlignment
+    Public Property TextAlignment As TextAlignment
+
+    Public Property DataMemberBinding As BindingBase
+      Get
+        Return Binding
+      End Get
+      Set(value As BindingBase)
+        Binding = value
+      End Set
+    End Property
+
+  End Class
+
+End Namespace
