@@ -22,10 +22,10 @@ Partial Public Module GeneralCode
     Return If(info > "", info, entry.GetName().Version.ToString(If(includeBuild, 4, 3)))
   End Function
 
-  ''' <summary>True when another process of this program's name is running for this user's session.</summary>
+  ''' <summary>True when another process of this program's name is running.</summary>
   Public Function IsApplicationAlreadyRunning(showMessage As Boolean) As Boolean
     Dim current = Process.GetCurrentProcess()
-    Return Process.GetProcessesByName(current.ProcessName).Any(Function(p) p.Id <> current.Id AndAlso p.SessionId = current.SessionId)
+    Return Process.GetProcessesByName(current.ProcessName).Any(Function(p) p.Id <> current.Id)
   End Function
 
   ''' <summary>Replaces the characters a file name can't hold.</summary>

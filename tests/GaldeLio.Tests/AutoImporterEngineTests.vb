@@ -38,6 +38,7 @@ Public Class AutoImporterEngineTests
     Dim engine = AutoImportEngine.Current
     engine.Init(_Db, "", True)
     engine.LoadSettingsAsync(True).Wait()
+    engine.StartWatchingForSettingsChangesAsync().Wait()
     Return engine
   End Function
 
@@ -84,6 +85,23 @@ Public Class AutoImporterEngineTests
     engine.CheckGroupsAsync().Wait()
     Assert.Equal({"000001.wav"}, MediaFiles())
     Assert.True(_Db.ImporterGroupStorage.ReadImporterGroupAsync(engine.Groups(0).Reference, False, True).Result.IsEnabled)
+  End Sub
+
+  <Fact>
+  Public Sub EditedGroup_IsNotOverwrittenByTheEngine_AndKeepsItsImportedFiles()
+    Dim engine = StartEngine(True, "a.wav")
+    Dim live = engine.Groups(0)
+    Dim edited = _Db.ImporterGroupStorage.ReadImporterGroupAsync(live.Reference, True, True).Result
+    engine.CheckGroupsAsync().Wait()
+    engine.StopWatchingForSettingsChanges()
+    edited.Settings.FileMask = "*.wav;*.mp3"
+    Assert.True(GeneralCode.IsSuccess(_Db.ImporterGroupStorage.WriteImporterGroupAsync(edited, Nothing).Result))
+    engine.CheckGroupsAsync().Wait()
+    engine.ReplaceGroup(live, edited)
+    engine.StartWatchingForSettingsChangesAsync().Wait()
+    engine.CheckGroupsAsync().Wait()
+    Assert.Equal({"000001.wav"}, MediaFiles())
+    Assert.Equal("*.wav;*.mp3", _Db.ImporterGroupStorage.ReadImporterGroupAsync(live.Reference, True, True).Result.Settings.FileMask)
   End Sub
 
   <Fact>

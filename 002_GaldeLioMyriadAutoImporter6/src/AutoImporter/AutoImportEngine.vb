@@ -110,6 +110,8 @@ Namespace AutoImporter
         Return
       End If
       RemoveHandler oldGroup.PropertyChanged, AddressOf Group_PropertyChanged
+      ' The live group knows best which files it has imported (a re-read copy may be older).
+      newGroup.ImportedFiles = oldGroup.ImportedFiles
       If newGroup.Logging Is Nothing Then newGroup.SetupLoggingViewModel()
       AddHandler newGroup.PropertyChanged, AddressOf Group_PropertyChanged
       Groups(index) = newGroup
@@ -252,6 +254,9 @@ Namespace AutoImporter
       End Try
 
       group.LastCheckedDateUtc = Date.UtcNow
+      ' While watching is off a window is writing groups, and a replaced group's copy is stale:
+      ' neither may overwrite what was written. The state is stored at a later check.
+      If Not _Watching OrElse Not Groups.Contains(group) Then Return
       Dim writeResult = Await _Database.ImporterGroupStorage.WriteImporterGroupAsync(group, New WriteImporterGroupParams With {.PreserveLastModifiedDate = True})
       If Not IsSuccess(writeResult) Then LogEvent(group, writeResult.FailOrExceptionMessage())
     End Function
