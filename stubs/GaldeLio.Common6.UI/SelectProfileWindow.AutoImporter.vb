@@ -4,18 +4,6 @@ Imports System.Windows
 Imports GaldeLio.Common6
 Imports System.IO
 
-Partial Public Class ProfileDescription
-  <Flags>
-  Public Enum LocationTypeFlags
-    Local = 1
-    Azure = 2
-  End Enum
-End Class
-
-Partial Public Class SelectProfileParams
-  Public Property SelectedProfileName As String
-End Class
-
 Partial Public Class SelectProfileWindow
   Inherits Window
 

@@ -39,34 +39,3 @@ Partial Public Class DirectoryDatabase
   End Function
 
 End Class
-
-Partial Public Class DirectoryUser
-  Public Property Reference As Integer
-  Public Property Name As String
-End Class
-
-Partial Public Class ProductInfo
-
-  Public Property LicenseName As String
-  Public Property LicenseCode As String
-  Public Property ApplicationName As String
-  Public Property ProductId As Integer
-
-  Public Sub New(licenseName As String, licenseCode As String, applicationName As String, productId As Integer)
-    Me.LicenseName = licenseName
-    Me.LicenseCode = licenseCode
-    Me.ApplicationName = applicationName
-    Me.ProductId = productId
-  End Sub
-
-End Class
-
-Partial Public Class DirectoryShared
-
-  Public Shared Property DebugConfig As Object
-
-  Public Shared Sub SetDebugMode(config As Object)
-    DebugConfig = config
-  End Sub
-
-End Class

@@ -6,29 +6,6 @@ Imports System.Windows.Controls
 Imports GaldeLio.Common6.UI
 Imports GaldeLio.MyriadDatabaseCore6.Stations.Settings.Connections
 
-Public Enum MediaBrowserStartingMode
-  Launch
-End Enum
-
-Public Enum MenuTotalsToTurnOff
-  None
-End Enum
-
-Public Enum MediaContentTypesEnum
-  mctAll
-End Enum
-
-Partial Public Class SelectRemoteDatabaseWindow
-  Inherits Window
-
-  Partial Public Class SelectRemoteDatabaseParams
-    Public Enum RemoteDatabaseDisplayModeEnum
-      MediaConnection
-    End Enum
-  End Class
-
-End Class
-
 Partial Public Class DbCoreUIShared
 
   Public Shared Property DebugConfig As Object

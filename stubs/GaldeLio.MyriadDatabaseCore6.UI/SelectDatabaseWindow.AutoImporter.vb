@@ -4,11 +4,6 @@ Imports System.IO
 Imports System.Windows
 Imports GaldeLio.Common6.UI
 
-Partial Public Class SelectDatabaseParams
-  Public Property SelectedDatabase As String
-  Public Property AllowEditing As Boolean
-End Class
-
 Partial Public Class SelectDatabaseWindow
   Inherits Window
 

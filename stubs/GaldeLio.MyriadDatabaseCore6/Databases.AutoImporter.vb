@@ -2,14 +2,6 @@
 ' connection string names.
 Imports System.IO
 
-Partial Public Class DatabaseDescription
-
-  Public Enum DatabaseTypeEnum
-    MyriadPlayout
-  End Enum
-
-End Class
-
 Partial Public Class Databases
 
   Public Shared Function CheckDatabaseExistsAsync(connectionString As String, databaseName As String, silent As Boolean) As Task(Of Boolean)

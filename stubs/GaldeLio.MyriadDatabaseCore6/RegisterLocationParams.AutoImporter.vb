@@ -1,12 +1,4 @@
 ' Stand-in for the database library's location registration: the members the AutoImporter calls.
-Partial Public Class LocationInfo
-
-  Public Enum SoftwareTypeEnum
-    AutoImporter
-  End Enum
-
-End Class
-
 Partial Public Class RegisterLocationParams
 
   Public Property MachineName As String

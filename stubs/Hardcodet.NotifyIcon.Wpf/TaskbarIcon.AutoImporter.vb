@@ -8,19 +8,6 @@ Imports System.Windows.Media
 
 Namespace Global.Hardcodet.Wpf.TaskbarNotification
 
-  Public Enum PopupActivationMode
-    LeftClick
-    RightClick
-    LeftOrRightClick
-  End Enum
-
-  Public Enum BalloonIcon
-    None
-    Info
-    Warning
-    [Error]
-  End Enum
-
   Partial Public Class TaskbarIcon
     Inherits FrameworkElement
     Implements IDisposable

@@ -9,11 +9,6 @@ Imports System.Windows.Data
 
 Namespace Global.Telerik.Windows.Controls
 
-  Public Enum GroupRenderMode
-    Nested
-    Flat
-  End Enum
-
   Partial Public Class RadGridView
     Inherits DataGrid
 

@@ -5,8 +5,6 @@ Imports System.Windows
 
 Namespace Global.Telerik.Windows
 
-  Public Delegate Sub RadRoutedEventHandler(sender As Object, e As RadRoutedEventArgs)
-
   Partial Public Class RadRoutedEventArgs
     Inherits RoutedEventArgs
 

@@ -10,17 +10,4 @@ Namespace AzureMethods
 
   End Class
 
-  Partial Public Class AzureSettings
-    Public Property SharedSettings As SharedSettings
-    Public Property DatabasesLocationSettings As New DatabasesLocationSettingsClass
-    Public Property AutoImporterSettings As String
-
-    Public Class DatabasesLocationSettingsClass
-      Public Property databaseName As String = ""
-    End Class
-  End Class
-
-  Partial Public Class AzAutoImporterSettings
-  End Class
-
 End Namespace

@@ -56,11 +56,4 @@ Namespace ImporterGroups
 
   End Class
 
-  Public Class ImporterGroupInfo
-    Public Property Reference As Integer
-    Public Property Guid As Guid
-    Public Property Name As String
-    Public Property LastModifiedUtc As Date
-  End Class
-
 End Namespace

@@ -7,10 +7,6 @@ Imports Newtonsoft.Json
 
 Namespace ImporterGroups.Storage
 
-  Public Class WriteImporterGroupParams
-    Public Property PreserveLastModifiedDate As Boolean
-  End Class
-
   Public Class ImporterGroupStorage
 
     Private Shared ReadOnly _Lock As New Object

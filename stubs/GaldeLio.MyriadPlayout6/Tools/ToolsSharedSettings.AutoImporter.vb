@@ -67,20 +67,4 @@ Namespace Tools
 
   End Class
 
-  Partial Public Class NetSparkleHelper
-
-    Public Enum CheckTrackResultEnum
-      NotFound
-      Alpha
-      Beta
-      Release
-    End Enum
-
-    ''' <summary>Which track of the appcast lists the version; the stand-in appcast can't be fetched.</summary>
-    Public Shared Function CheckForCurrentVersionTrackInAppCast(version As Version, updater As NetSparkleUpdater.SparkleUpdater) As Task(Of CheckTrackResultEnum)
-      Return Task.FromResult(CheckTrackResultEnum.NotFound)
-    End Function
-
-  End Class
-
 End Namespace

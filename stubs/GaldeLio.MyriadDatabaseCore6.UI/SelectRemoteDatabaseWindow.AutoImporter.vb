@@ -1,0 +1,17 @@
+' Stand-in for the database library's SelectRemoteDatabaseWindow: the members the AutoImporter calls.
+Imports System.IO
+Imports System.Windows
+Imports System.Windows.Controls
+Imports GaldeLio.Common6.UI
+Imports GaldeLio.MyriadDatabaseCore6.Stations.Settings.Connections
+
+Partial Public Class SelectRemoteDatabaseWindow
+  Inherits Window
+
+  Partial Public Class SelectRemoteDatabaseParams
+    Public Enum RemoteDatabaseDisplayModeEnum
+      MediaConnection
+    End Enum
+  End Class
+
+End Class
