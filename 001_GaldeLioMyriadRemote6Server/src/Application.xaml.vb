@@ -607,12 +607,10 @@ Partial Public Class Application
 
   Private Async Function SparkleHandler_CloseApplicationAsync() As Task Handles SparkleHandler.CloseApplicationAsync
 
-    ExitInProgress = True
-
     Try
-      Common6.DispatchService.Invoke(Sub() MainWindow.Close())
-
-      Await ShutdownApplicationAsync(ExitCodesEnum.Ok, False)
+      ' The shutdown sets ExitInProgress itself and closes MainWindow on the UI thread; setting the
+      ' flag first made it return at once and skip the engine shutdown and clean-up.
+      Await Dispatcher.Invoke(Function() ShutdownApplicationAsync(ExitCodesEnum.Ok, False))
     Catch ex As Exception
     End Try
 

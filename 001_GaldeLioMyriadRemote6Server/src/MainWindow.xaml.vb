@@ -746,7 +746,7 @@ Friend Class MainWindow
                     ' Polls every 100 ms on the UI thread. The window does not repaint until the
                     ' tool exits.
                     While Not pstartTunnelServiceApp.HasExited
-                        Threading.Thread.Sleep(100)
+                        System.Threading.Thread.Sleep(100)
                     End While
                 End Using
             Catch ex As Exception
@@ -767,7 +767,7 @@ Friend Class MainWindow
                 ' Run the tunnelService tool to start the service
                 Using pstartTunnelServiceApp As Process = Process.Start(New ProcessStartInfo(My.Application.AnywhereTunnelServiceExePath, "start") With {.Verb = "runas"})
                     While Not pstartTunnelServiceApp.HasExited
-                        Threading.Thread.Sleep(100)
+                        System.Threading.Thread.Sleep(100)
                     End While
                 End Using
             Catch ex As Exception
@@ -894,7 +894,7 @@ Friend Class MainWindow
 
                 Using pstartTunnelServiceApp As Process = Process.Start(startInfo)
                     While Not pstartTunnelServiceApp.HasExited
-                        Threading.Thread.Sleep(100)
+                        System.Threading.Thread.Sleep(100)
                     End While
                 End Using
             Catch ex As Exception
@@ -944,7 +944,7 @@ Friend Class MainWindow
 
                 Using pstartTunnelServiceApp As Process = Process.Start(startInfo)
                     While Not pstartTunnelServiceApp.HasExited
-                        Threading.Thread.Sleep(100)
+                        System.Threading.Thread.Sleep(100)
                     End While
                 End Using
             Catch ex As Exception
@@ -968,7 +968,7 @@ Friend Class MainWindow
 
                 Using pstartTunnelServiceApp As Process = Process.Start(startInfo)
                     While Not pstartTunnelServiceApp.HasExited
-                        Threading.Thread.Sleep(100)
+                        System.Threading.Thread.Sleep(100)
                     End While
                 End Using
             Catch ex As Exception

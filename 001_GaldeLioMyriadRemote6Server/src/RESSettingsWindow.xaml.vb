@@ -2,11 +2,9 @@ Imports GaldeLio.Common6
 Imports GaldeLio.Common6.UI
 Imports GaldeLio.MyriadRemote6.Server.My.Resources
 Imports GaldeLio.MyriadDatabaseCore6
-Imports GaldeLio.MyriadRemote6.Server.My.Resources
 Imports GaldeLio.MyriadDatabaseCore6.UI
 Imports GaldeLio.MyriadPlayout6.Tools
 Imports GaldeLio.MyriadPlayoutCore6
-Imports GaldeLio.MyriadRemote6.Server.My.Resources
 Imports Microsoft.Win32
 Imports Prism.Commands
 Imports System.ComponentModel
@@ -153,7 +151,7 @@ Partial Public Class RESSettingsWindow
     Private Sub OkButton_Click(sender As Object, e As RoutedEventArgs) Handles OkButton.Click
         ' Shared settings are checked first, so a failure there stops OK before any port probe or
         ' folder move.
-        If _SharedSettings IsNot Nothing AndAlso _SharedSettings.ValidateSettings(SharedSettings.LoadProfileReportingLevelFlags.ReportAll, False) <> WinSharedSettings.ValidateSettingsResults.Valid Then Exit Sub
+        If _SharedSettings IsNot Nothing AndAlso _SharedSettings.ValidateSettings(SharedSettings.LoadProfileReportingLevelFlags.All, False) <> SharedSettings.ValidateSettingsResults.Valid Then Exit Sub
 
         If Settings IsNot Nothing Then
             With Settings

@@ -7,7 +7,6 @@ Imports GaldeLio.MyriadRemote6.Server.My.Resources
 Imports GaldeLio.MyriadCore6.Connections.Responses
 Imports GaldeLio.MyriadCore6.CoreClasses
 Imports GaldeLio.MyriadDatabaseCore6
-Imports GaldeLio.MyriadRemote6.Server.My.Resources
 Imports GaldeLio.MyriadDatabaseCore6.UI
 Imports GaldeLio.MyriadPlayoutCore6.Connections.SignalR
 

@@ -1,5 +1,5 @@
 ' Stand-in for GaldeLio.Common6's metrics (telemetry service): events go to the debug log only.
-Namespace Metrics
+Partial Public Class Metrics
 
   Partial Public Class ObjectWatcher
 
@@ -12,17 +12,13 @@ Namespace Metrics
 
   End Class
 
-  Partial Public Module MetricsFunctions
+  ''' <summary>Turns {"key1","value1","key2","value2",...} into a dictionary.</summary>
+  Public Shared Function GetPropertiesFromPairsArray(pairs As String()) As Dictionary(Of String, String)
+    Dim result As New Dictionary(Of String, String)
+    For i = 0 To pairs.Length - 2 Step 2
+      result(pairs(i)) = pairs(i + 1)
+    Next
+    Return result
+  End Function
 
-    ''' <summary>Turns {"key1","value1","key2","value2",...} into a dictionary.</summary>
-    Public Function GetPropertiesFromPairsArray(pairs As String()) As Dictionary(Of String, String)
-      Dim result As New Dictionary(Of String, String)
-      For i = 0 To pairs.Length - 2 Step 2
-        result(pairs(i)) = pairs(i + 1)
-      Next
-      Return result
-    End Function
-
-  End Module
-
-End Namespace
+End Class

@@ -1,0 +1,28 @@
+' Stand-in for GaldeLio.Common6.UI's window helpers.
+Imports System.Reflection
+
+Partial Public Module GeneralUICode
+
+  ''' <summary>Places the window centred over the element's window.</summary>
+  Public Sub CenterOverElement(win As Window, element As FrameworkElement)
+    Dim target = Window.GetWindow(element)
+    If target Is Nothing Then Return
+    win.WindowStartupLocation = WindowStartupLocation.Manual
+    Dim width = If(Double.IsNaN(win.Width), win.MinWidth, win.Width)
+    Dim height = If(Double.IsNaN(win.Height), win.MinHeight, win.Height)
+    win.Left = target.Left + (target.ActualWidth - width) / 2
+    win.Top = target.Top + (target.ActualHeight - height) / 2
+  End Sub
+
+  ''' <summary>Raises CanExecuteChanged on every DelegateCommand property of the object.</summary>
+  Public Sub RaiseAllDelegateCommandCanExecutes(source As Object)
+    For Each p In source.GetType().GetProperties(BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static)
+      If p.GetIndexParameters().Length > 0 Then Continue For
+      Dim raise = p.PropertyType.GetMethod("RaiseCanExecuteChanged", Type.EmptyTypes)
+      If raise Is Nothing OrElse Not p.PropertyType.FullName.StartsWith("Prism.Commands.DelegateCommand") Then Continue For
+      Dim command = p.GetValue(source)
+      If command IsNot Nothing Then raise.Invoke(command, Nothing)
+    Next
+  End Sub
+
+End Module

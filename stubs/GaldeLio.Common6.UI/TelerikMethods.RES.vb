@@ -1,0 +1,24 @@
+' Stand-in for GaldeLio.Common6.UI's theme helper: the Telerik themes are not available here, so a
+' requested theme is recorded but not applied, and the windows keep the standard WPF look.
+Partial Public Class TelerikMethods
+
+  Public Enum ThemeEnum
+    Light
+    Dark
+  End Enum
+
+  Public Shared ReadOnly Property Current As New TelerikMethods
+
+  Public Property RequestedTheme As ThemeEnum = ThemeEnum.Light
+
+  Public Shared Sub SetTheme(theme As ThemeEnum, dictionaries As ICollection(Of ResourceDictionary))
+    Current.RequestedTheme = theme
+    Append($"Theme {theme} requested; no theme dictionaries are available", DebugMode.Verbose, DebugIndent.None)
+  End Sub
+
+  ''' <summary>True only when a dark theme is in force, which the stand-in never applies.</summary>
+  Public Function IsDarkTheme() As Boolean
+    Return False
+  End Function
+
+End Class

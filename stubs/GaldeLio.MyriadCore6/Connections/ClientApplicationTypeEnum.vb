@@ -1,0 +1,6 @@
+' Stand-in for GaldeLio.MyriadCore6's client application types (the GaldeLio library can't be had).
+Namespace Connections
+  Public Enum ClientApplicationTypeEnum
+    MyriadRES6
+  End Enum
+End Namespace

@@ -1,0 +1,101 @@
+' Stand-in for GaldeLio.MyriadDatabaseCore6's SharedSettings (the GaldeLio library can't be had): a
+' profile's shared settings, kept as JSON in the profile's folder. The database replacement's data
+' folder is the Data Source of FileLocations.SqlConnectionSettings.
+Imports GaldeLio.Common6
+Imports Newtonsoft.Json
+
+Partial Public Class SharedSettings
+
+  <Flags>
+  Public Enum LoadProfileReportingLevelFlags
+    None = 0
+    All = &HFFFF
+  End Enum
+
+  Public Enum LoadSettingsResultEnum
+    Failed
+    Success
+    SuccessCreatedNew
+  End Enum
+
+  Public Enum ValidateSettingsResults
+    Valid
+    InvalidFileLocations
+  End Enum
+
+  Partial Public Class FileLocationsClass
+
+    Public Enum LogPathTypeEnum
+      SharedAppData
+    End Enum
+
+    Public Property SqlConnectionSettings As New SqlConnectionSettings("")
+    Public Property News As String
+    Public Property Users As String
+    Public Property Logs As String
+    Public Property UseCustomDirectoryName As Boolean
+    Public Property CustomDirectoryName As String
+
+    Public Function GetLogPath(pathType As LogPathTypeEnum) As String
+      Return Logs
+    End Function
+
+    Friend Sub SetDefaults(profileFolder As String)
+      Dim data = IO.Path.Combine(profileFolder, "Data")
+      If String.IsNullOrWhiteSpace(SqlConnectionSettings?.ConnectionString) Then SqlConnectionSettings = New SqlConnectionSettings($"Data Source={data}")
+      If String.IsNullOrWhiteSpace(News) Then News = IO.Path.Combine(data, "News")
+      If String.IsNullOrWhiteSpace(Users) Then Users = IO.Path.Combine(data, "Users")
+      If String.IsNullOrWhiteSpace(Logs) Then Logs = IO.Path.Combine(profileFolder, "Logs")
+    End Sub
+
+  End Class
+
+  <JsonIgnore>
+  Public Property ProfileName As String
+  Public Property FileLocations As New FileLocationsClass
+
+  Private ReadOnly Property FilePath As String
+    Get
+      Return IO.Path.Combine(Profiles.GetProfileDirectory(ProfileName), "SharedSettings.json")
+    End Get
+  End Property
+
+  ''' <summary>Reads the profile's settings; a profile without them gets defaults, saved at once.</summary>
+  Public Function LoadProfile(profileName As String, readOnlyMode As Boolean, reporting As LoadProfileReportingLevelFlags) As LoadSettingsResultEnum
+    Me.ProfileName = profileName
+    Try
+      Dim created = Not IO.File.Exists(FilePath)
+      If Not created Then JsonConvert.PopulateObject(IO.File.ReadAllText(FilePath), Me, New JsonSerializerSettings With {.ObjectCreationHandling = ObjectCreationHandling.Replace})
+      FileLocations.SetDefaults(Profiles.GetProfileDirectory(profileName))
+      If created AndAlso Not SaveProfile() Then Return LoadSettingsResultEnum.Failed
+      Return If(created, LoadSettingsResultEnum.SuccessCreatedNew, LoadSettingsResultEnum.Success)
+    Catch ex As Exception
+      ReportError($"Loading shared settings of profile {profileName}", ex, reporting = LoadProfileReportingLevelFlags.None)
+      Return LoadSettingsResultEnum.Failed
+    End Try
+  End Function
+
+  Public Function SaveProfile() As Boolean
+    Try
+      IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(FilePath))
+      IO.File.WriteAllText(FilePath, JsonConvert.SerializeObject(Me, Formatting.Indented))
+      Return True
+    Catch ex As Exception
+      ReportError($"Saving shared settings of profile {ProfileName}", ex, False)
+      Return False
+    End Try
+  End Function
+
+  ''' <summary>The file locations must be full paths.</summary>
+  Public Function ValidateSettings(reporting As LoadProfileReportingLevelFlags, silentMode As Boolean) As ValidateSettingsResults
+    Dim data = SqlConnectionSettings.GetDataFolder(FileLocations.SqlConnectionSettings?.ConnectionString)
+    For Each folder In {data, FileLocations.News, FileLocations.Users}
+      If CheckDirectoryIsValid(folder, True) = CheckDirectoryResultsEnum.InvalidPath Then
+        Append($"Invalid file location '{folder}'", DebugMode.Error, DebugIndent.None)
+        Return ValidateSettingsResults.InvalidFileLocations
+      End If
+    Next
+    Return ValidateSettingsResults.Valid
+  End Function
+
+End Class

@@ -1,0 +1,29 @@
+' Stand-in for Telerik's RadMenu items (Telerik is not served here): WPF menu items whose Click carries
+' RadRoutedEventArgs.
+Imports System.Windows
+Imports System.Windows.Markup
+
+<Assembly: XmlnsDefinition("http://schemas.telerik.com/2008/xaml/presentation", "Telerik.Windows.Controls")>
+
+Namespace Global.Telerik.Windows.Controls
+
+  Partial Public Class RadMenu
+    Inherits System.Windows.Controls.Menu
+  End Class
+
+  Partial Public Class RadMenuItem
+    Inherits System.Windows.Controls.MenuItem
+
+    Public Shadows Event Click(sender As Object, e As Telerik.Windows.RadRoutedEventArgs)
+
+    Protected Overrides Sub OnClick()
+      MyBase.OnClick()
+      RaiseEvent Click(Me, New Telerik.Windows.RadRoutedEventArgs(System.Windows.Controls.MenuItem.ClickEvent, Me))
+    End Sub
+  End Class
+
+  Partial Public Class RadMenuSeparatorItem
+    Inherits System.Windows.Controls.Separator
+  End Class
+
+End Namespace
