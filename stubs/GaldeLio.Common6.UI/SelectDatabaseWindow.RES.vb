@@ -1,9 +1,5 @@
 ' Stand-in for GaldeLio.Common6.UI's database picker: lists the databases (folders) of the database
 ' replacement under the connection's data folder; when editing is allowed a new name creates one.
-Partial Public Class SelectDatabaseParams
-  Public Property AllowEditing As Boolean
-  Public Property SelectedDatabase As String
-End Class
 
 Partial Public Class SelectDatabaseWindow
   ''' <summary>The chosen database's name, "" when cancelled or when it doesn't exist and can't be created.</summary>

@@ -3,11 +3,6 @@
 ' and events (application loaded, sign-in, sign-out) are kept in its history.
 Imports GaldeLio.Common6
 
-Partial Public Class DirectorySettingsClass
-  Public Property IsMFAEnabled As Boolean
-  Public Property IsMFAEnabledLocalAuth As Boolean
-End Class
-
 Partial Public Class DirectoryDatabase
 
   Public Sub New(product As ProductInfo)

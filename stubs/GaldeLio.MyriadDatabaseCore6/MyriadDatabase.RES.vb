@@ -4,21 +4,6 @@ Imports GaldeLio.Common6
 Imports GaldeLio.MyriadCore6.CoreClasses
 Imports Newtonsoft.Json
 
-Partial Public Class OpenDatabaseParams
-  Public Sub New(checkVersion As Boolean, silentMode As Boolean)
-    Me.SilentMode = silentMode
-  End Sub
-  Public Property SilentMode As Boolean
-End Class
-
-Partial Public Class DatabaseSettingsClass
-  Partial Public Class MediaSettingsClass
-    Public Property EnablePerStationAttributes As Boolean
-    Public Property MaxMediaId As Integer = 99999
-  End Class
-  Public Property Media As New MediaSettingsClass
-End Class
-
 Partial Public Class MyriadDatabase
 
   Partial Public Class ReadLocationParams

@@ -1,15 +1,5 @@
 ' Stand-in for GaldeLio.MyriadDatabaseCore6's MyriadUser: a directory contact with its preferences and
 ' permissions. The stand-in directory has no security groups, so a user's permissions grant nothing.
-Partial Public Class MyriadPermissionsClass
-  Partial Public Class MediaItemsPermissions
-    Public Property PersonalMediaRangeStartId As Integer
-  End Class
-  Partial Public Class GeneralPermissions
-    Public Property CanEditApplicationSettings As Boolean
-  End Class
-  Public Property MediaItems As New MediaItemsPermissions
-  Public Property General As New GeneralPermissions
-End Class
 
 Partial Public Class MyriadUser
   Inherits Directory6.Contact

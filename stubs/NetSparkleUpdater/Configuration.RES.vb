@@ -1,4 +1,5 @@
 ' Stand-in for NetSparkleUpdater's configurations (not served here): where the updater keeps its state.
+
 Namespace Configurations
   Partial Public MustInherit Class Configuration
     Protected Sub New(accessor As Interfaces.IAssemblyAccessor)
@@ -6,15 +7,5 @@ Namespace Configurations
     End Sub
     Public ReadOnly Property AssemblyAccessor As Interfaces.IAssemblyAccessor
     Public Property ApplicationName As String
-  End Class
-
-  Partial Public Class RegistryConfiguration
-    Inherits Configuration
-    Public Sub New(accessor As Interfaces.IAssemblyAccessor)
-      MyBase.New(accessor)
-    End Sub
-    Public Overridable Function BuildRegistryPath() As String
-      Return $"Software\{ApplicationName}\AutoUpdate"
-    End Function
   End Class
 End Namespace

@@ -5,10 +5,6 @@ Imports NetSparkleUpdater.Configurations
 Imports NetSparkleUpdater.Enums
 Imports NetSparkleUpdater.SignatureVerifiers
 
-Partial Public Class UpdateInfo
-  Public Property Status As UpdateStatus
-End Class
-
 Partial Public Class SparkleUpdater
   Implements IDisposable
 

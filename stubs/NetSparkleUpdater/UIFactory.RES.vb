@@ -10,10 +10,4 @@ Namespace UI.WPF
     Public ReadOnly Property ApplicationIcon As ImageSource
     Public Property ProcessWindowAfterInit As Action(Of Window, UIFactory)
   End Class
-
-  Partial Public Class IconUtilities
-    Public Shared Function ToImageSource(icon As System.Drawing.Icon) As ImageSource
-      Return System.Windows.Interop.Imaging.CreateBitmapSourceFromHIcon(icon.Handle, Int32Rect.Empty, Imaging.BitmapSizeOptions.FromEmptyOptions())
-    End Function
-  End Class
 End Namespace

@@ -6,7 +6,6 @@ Imports System.Windows.Markup
 <Assembly: XmlnsDefinition("http://schemas.telerik.com/2008/xaml/presentation", "Telerik.Windows.Controls")>
 
 Namespace Global.Telerik.Windows.Controls
-
   Partial Public Class RadNumericUpDown
     Inherits System.Windows.Controls.TextBox
 
@@ -42,35 +41,4 @@ Namespace Global.Telerik.Windows.Controls
     End Sub
 
   End Class
-
-  Partial Public Class RadMaskedTextInput
-    Inherits System.Windows.Controls.TextBox
-
-    Public Shared ReadOnly ValueProperty As DependencyProperty = DependencyProperty.Register(NameOf(Value), GetType(String), GetType(RadMaskedTextInput),
-      New FrameworkPropertyMetadata(Nothing, FrameworkPropertyMetadataOptions.BindsTwoWayByDefault, Sub(d, e) DirectCast(d, RadMaskedTextInput).ShowValue()))
-
-    Public Property Value As String
-      Get
-        Return CStr(GetValue(ValueProperty))
-      End Get
-      Set(v As String)
-        SetValue(ValueProperty, v)
-      End Set
-    End Property
-
-    Private Sub ShowValue()
-      If Text <> If(Value, "") Then Text = If(Value, "")
-    End Sub
-
-    Protected Overrides Sub OnTextChanged(e As System.Windows.Controls.TextChangedEventArgs)
-      MyBase.OnTextChanged(e)
-      If If(Value, "") <> Text Then Value = Text
-    End Sub
-
-  End Class
-
-  Partial Public Class RadWatermarkTextBox
-    Inherits System.Windows.Controls.TextBox
-  End Class
-
 End Namespace

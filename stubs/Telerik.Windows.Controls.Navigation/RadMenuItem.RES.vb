@@ -6,11 +6,6 @@ Imports System.Windows.Markup
 <Assembly: XmlnsDefinition("http://schemas.telerik.com/2008/xaml/presentation", "Telerik.Windows.Controls")>
 
 Namespace Global.Telerik.Windows.Controls
-
-  Partial Public Class RadMenu
-    Inherits System.Windows.Controls.Menu
-  End Class
-
   Partial Public Class RadMenuItem
     Inherits System.Windows.Controls.MenuItem
 
@@ -21,9 +16,4 @@ Namespace Global.Telerik.Windows.Controls
       RaiseEvent Click(Me, New Telerik.Windows.RadRoutedEventArgs(System.Windows.Controls.MenuItem.ClickEvent, Me))
     End Sub
   End Class
-
-  Partial Public Class RadMenuSeparatorItem
-    Inherits System.Windows.Controls.Separator
-  End Class
-
 End Namespace

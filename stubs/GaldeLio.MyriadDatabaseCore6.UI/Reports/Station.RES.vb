@@ -3,7 +3,6 @@
 Imports GaldeLio.MyriadCore6.CoreClasses
 
 Namespace Reports
-
   Partial Public Class Station
     ''' <summary>The database's stations (locations) with their type and address.</summary>
     Public Shared Sub RunStationInformationReport(owner As Window, db As MyriadDatabase, silentMode As Boolean)
@@ -14,22 +13,4 @@ Namespace Reports
       ReportFile.Open("StationInformation", lines)
     End Sub
   End Class
-
-  Partial Public Class Users
-    ''' <summary>The directory's contacts.</summary>
-    Public Shared Sub RunUsersSummaryReport(owner As Window, directoryDb As Directory6.DirectoryDatabase, silentMode As Boolean)
-      Dim lines As New List(Of String) From {"Users summary", ""}
-      lines.AddRange(directoryDb.Contacts.Select(Function(c) $"{c.LoginName}{vbTab}{c.DisplayName}{vbTab}{If(c.IsLoginEnabled, "login enabled", "")}"))
-      ReportFile.Open("UsersSummary", lines)
-    End Sub
-  End Class
-
-  Friend Module ReportFile
-    Friend Sub Open(name As String, lines As IEnumerable(Of String))
-      Dim file = IO.Path.Combine(IO.Path.GetTempPath(), $"{name}-{Date.Now:yyyyMMdd-HHmmss}.txt")
-      IO.File.WriteAllLines(file, lines)
-      Process.Start(file)
-    End Sub
-  End Module
-
 End Namespace

@@ -1,0 +1,10 @@
+' Stand-in for GaldeLio.Common6's general helpers (the GaldeLio library can't be had): members the Remote Edit Server calls.
+Imports System.Globalization
+Imports System.Reflection
+
+Partial Public Class ProfileDescription
+  <Flags>
+  Public Enum LocationTypeFlags
+    UserRoaming = 1
+  End Enum
+End Class
