@@ -24,9 +24,23 @@ Namespace Global.Telerik.Windows.Controls
     Public Property Minimum As Double = Double.MinValue
     Public Property Maximum As Double = Double.MaxValue
 
+    Private _Typing As Boolean
+
     Private Sub ShowValue()
+      If _Typing Then Return
       Dim t = If(Value.HasValue, Value.Value.ToString(Globalization.CultureInfo.CurrentCulture), "")
       If Text <> t Then Text = t
+    End Sub
+
+    ''' <summary>A number typed in is the value at once (Enter on a dialog's default button sees it).</summary>
+    Protected Overrides Sub OnTextChanged(e As System.Windows.Controls.TextChangedEventArgs)
+      MyBase.OnTextChanged(e)
+      Dim d As Double
+      If Double.TryParse(Text, Globalization.NumberStyles.Number, Globalization.CultureInfo.CurrentCulture, d) AndAlso (Not Value.HasValue OrElse Value.Value <> d) Then
+        _Typing = True
+        Value = d
+        _Typing = False
+      End If
     End Sub
 
     Protected Overrides Sub OnLostFocus(e As RoutedEventArgs)
