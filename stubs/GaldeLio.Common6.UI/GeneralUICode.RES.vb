@@ -3,15 +3,15 @@ Imports System.Reflection
 
 Partial Public Module GeneralUICode
 
-  ''' <summary>Places the window centred over the element's window.</summary>
+  ''' <summary>Places the window centred over the element's window (once its size is known).</summary>
   Public Sub CenterOverElement(win As Window, element As FrameworkElement)
     Dim target = Window.GetWindow(element)
     If target Is Nothing Then Return
     win.WindowStartupLocation = WindowStartupLocation.Manual
-    Dim width = If(Double.IsNaN(win.Width), win.MinWidth, win.Width)
-    Dim height = If(Double.IsNaN(win.Height), win.MinHeight, win.Height)
-    win.Left = target.Left + (target.ActualWidth - width) / 2
-    win.Top = target.Top + (target.ActualHeight - height) / 2
+    AddHandler win.Loaded, Sub()
+                             win.Left = target.Left + (target.ActualWidth - win.ActualWidth) / 2
+                             win.Top = target.Top + (target.ActualHeight - win.ActualHeight) / 2
+                           End Sub
   End Sub
 
   ''' <summary>Raises CanExecuteChanged on every DelegateCommand property of the object.</summary>
