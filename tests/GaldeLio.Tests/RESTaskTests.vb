@@ -5,10 +5,14 @@ Imports Xunit
 Public Class RESTaskTests
 
   ' As MainWindow.AddTask does it: auto-remove off, start on Prepared, added before preparing.
-  Private Shared Async Function AddDemoTaskAsync(manager As TaskManager, delay As TimeSpan) As Task(Of ExampleMyriadTask)
+  Private ReadOnly _Statuses As New System.Collections.Concurrent.ConcurrentQueue(Of MyriadTaskBase.TaskStatusEnum)
+
+  Private Async Function AddDemoTaskAsync(manager As TaskManager, delay As TimeSpan) As Task(Of ExampleMyriadTask)
     Dim t As New ExampleMyriadTask With {.AutoRemoveOnCancelled = False, .AutoRemoveOnCompletion = False, .AutoRemoveOnFailed = False}
     AddHandler t.PropertyChanged, Sub(sender, e)
-                                    If e.PropertyName = "Status" AndAlso t.Status = MyriadTaskBase.TaskStatusEnum.Prepared Then t.StartTask()
+                                    If e.PropertyName <> "Status" Then Return
+                                    _Statuses.Enqueue(t.Status)
+                                    If t.Status = MyriadTaskBase.TaskStatusEnum.Prepared Then t.StartTask()
                                   End Sub
     Assert.True((Await manager.AddNewTaskAsync(t)).Result)
     Await t.PrepareTaskAsync(New ExampleMyriadTask.ExampleTasksParams With {.DelayUntilUtc = Date.UtcNow + delay}, manager)
@@ -28,7 +32,7 @@ Public Class RESTaskTests
     Dim t = Await AddDemoTaskAsync(manager, TimeSpan.FromMilliseconds(300))
     Assert.NotEqual(MyriadTaskBase.TaskStatusEnum.Completed, t.Status)
     Await WaitForEndAsync(t)
-    Assert.Equal(MyriadTaskBase.TaskStatusEnum.Completed, t.Status)
+    Assert.Equal({MyriadTaskBase.TaskStatusEnum.Prepared, MyriadTaskBase.TaskStatusEnum.Starting, MyriadTaskBase.TaskStatusEnum.Running, MyriadTaskBase.TaskStatusEnum.Completed}, _Statuses.ToArray())
     Assert.Contains(t, manager.Tasks)
     Assert.True(Await manager.RemoveTaskAsync(t.TaskGuid))
     Assert.Empty(manager.Tasks)
