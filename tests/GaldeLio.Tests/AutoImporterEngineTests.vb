@@ -50,7 +50,7 @@ Public Class AutoImporterEngineTests
   Public Sub FolderGroup_ImportsMatchingFilesAsMediaItems_AndRecordsEvents()
     Dim engine = StartEngine(True, "a.wav", "b.wav", "notes.txt")
     engine.CheckGroupsAsync().Wait()
-    Assert.Equal({"000001.wav", "000002.wav"}, MediaFiles())
+    Assert.Equal({"1.wav", "2.wav"}, MediaFiles())
     Assert.Equal(2, engine.Groups(0).LastSuccessfulImportMediaId)
     Assert.Contains(ImporterEvents.Default.ItemList, Function(e) e.FormattedMessage = "News: Imported 'a.wav' as media item 1")
     Assert.Contains(ImporterEvents.Default.ItemList, Function(e) e.FormattedMessage = "News: Imported 'b.wav' as media item 2")
@@ -62,7 +62,7 @@ Public Class AutoImporterEngineTests
     engine.CheckGroupsAsync().Wait()
     engine.LoadSettingsAsync(True).Wait()
     engine.CheckGroupsAsync().Wait()
-    Assert.Equal({"000001.wav"}, MediaFiles())
+    Assert.Equal({"1.wav"}, MediaFiles())
     Assert.NotEqual(Date.MinValue, engine.Groups(0).LastCheckedDateUtc)
   End Sub
 
@@ -83,7 +83,7 @@ Public Class AutoImporterEngineTests
     Assert.Empty(MediaFiles())
     engine.Groups(0).IsEnabled = True
     engine.CheckGroupsAsync().Wait()
-    Assert.Equal({"000001.wav"}, MediaFiles())
+    Assert.Equal({"1.wav"}, MediaFiles())
     Assert.True(_Db.ImporterGroupStorage.ReadImporterGroupAsync(engine.Groups(0).Reference, False, True).Result.IsEnabled)
   End Sub
 
@@ -100,7 +100,7 @@ Public Class AutoImporterEngineTests
     engine.ReplaceGroup(live, edited)
     engine.StartWatchingForSettingsChangesAsync().Wait()
     engine.CheckGroupsAsync().Wait()
-    Assert.Equal({"000001.wav"}, MediaFiles())
+    Assert.Equal({"1.wav"}, MediaFiles())
     Assert.Equal("*.wav;*.mp3", _Db.ImporterGroupStorage.ReadImporterGroupAsync(live.Reference, True, True).Result.Settings.FileMask)
   End Sub
 

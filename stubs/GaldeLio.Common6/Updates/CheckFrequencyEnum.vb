@@ -4,6 +4,7 @@ Namespace Updates
   Public Enum CheckFrequencyEnum
     Never
     OnStartup
+    OnStartResultsImmediately
     Daily
     Weekly
   End Enum

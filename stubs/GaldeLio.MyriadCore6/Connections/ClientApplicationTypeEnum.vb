@@ -1,6 +1,7 @@
-' Stand-in for the Myriad core's client application types.
+' Stand-in for GaldeLio.MyriadCore6's client application types (the GaldeLio library can't be had).
 Namespace Connections
   Public Enum ClientApplicationTypeEnum
     MyriadAutoImporter
+    MyriadRES6
   End Enum
 End Namespace
