@@ -5,6 +5,10 @@ Public Enum DebugMode
   Normal
   Full
   Verbose
+  Trace
+  Sync
+  Notice
+  Important
 End Enum
 
 Public Enum DebugIndent

@@ -14,7 +14,16 @@ Public Class BackupAppContext
   Public Property LoggingBasePath As String
   Public Property Dispatcher As System.Windows.Threading.Dispatcher
   Public Property ApplicationInfo As Microsoft.VisualBasic.ApplicationServices.AssemblyInfo
+  ' Held as Object so that this class loads where WPF is missing (the tests run under Mono).
+  Private _MainWindow As Object
   Public Property MainWindow As System.Windows.Window
+    Get
+      Return _MainWindow
+    End Get
+    Set(value As System.Windows.Window)
+      _MainWindow = value
+    End Set
+  End Property
   Public Property BackupEngine As BackupEngine
   Public Property AppName As String
   Public Property DidHaveSettingsFile As Boolean

@@ -26,10 +26,10 @@ Partial Public Class PlayoutBackupSyncProvider
                 _IsEnabled = value
                 ' Only starts from Unavailable and only stops from Running; in any other status,
                 ' such as Pending, just the flag changes.
-                If _IsEnabled AndAlso Status = SyncProviderStatusEnum.Unavailable Then
+                If _IsEnabled AndAlso Status = SyncProviderStatusEnum.Stopped Then
                     'start if non running
                     StartAsync().Await
-                ElseIf Not _IsEnabled AndAlso Status = SyncProviderStatusEnum.Running Then
+                ElseIf Not _IsEnabled AndAlso Status = SyncProviderStatusEnum.Started Then
                     'Stop if currently running
                     ShutdownAsync().Await
                 End If
@@ -161,9 +161,9 @@ Partial Public Class PlayoutBackupSyncProvider
         ' thread.
         Await Task.CompletedTask
 
-        If Me.Status = SyncProviderStatusEnum.Unavailable Then
+        If Me.Status = SyncProviderStatusEnum.Stopped Then
             ' Pending during setup means a second call made before Running is set does nothing.
-            Me.Status = SyncProviderStatusEnum.Pending
+            Me.Status = SyncProviderStatusEnum.Starting
 
             Me.Logging = BackupAppContext.Current.BackupEngine.SharedLogging
 
@@ -187,7 +187,7 @@ Partial Public Class PlayoutBackupSyncProvider
             _NotifyCache.AddPredicate(GetType(Microsoft.Graph.ServiceException), Function(ex As Microsoft.Graph.ServiceException) ex.ResponseStatusCode = 429)
 
 
-            Me.Status = SyncProviderStatusEnum.Running
+            Me.Status = SyncProviderStatusEnum.Started
 
             ' Sets the field rather than the property so the IsEnabled setter does not call
             ' StartAsync again; no IsEnabled change notification is raised here.
@@ -202,7 +202,7 @@ Partial Public Class PlayoutBackupSyncProvider
 
             ' Started last so that the caches and logging above exist when it runs; LongRunning
             ' gives it its own thread.
-            _syncTask = Task.Factory.StartNew(AddressOf SyncTask, TaskCreationOptions.LongRunning)
+            _syncTask = Task.Factory.StartNew(AddressOf SyncTask, TaskCreationOptions.LongRunning).Unwrap()
 
         End If
 

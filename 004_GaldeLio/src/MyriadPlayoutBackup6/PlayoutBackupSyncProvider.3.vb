@@ -10,7 +10,7 @@ Partial Class PlayoutBackupSyncProvider
 
 #Region "Sync Background Thread"
 
-    Private Async Sub SyncTask()
+    Private Async Function SyncTask() As Task
 
         ' Reset first
         For Each fileSystem In Me.Settings.FileSystems
@@ -48,7 +48,10 @@ Partial Class PlayoutBackupSyncProvider
 
         Me._deletedMedia = New MediaSyncDeletedMedia(BackupAppContext.Current.BackupEngine.MyriadDatabase)
 
-        Do While Me.Status = SyncProviderStatusEnum.Listening
+        IO.Directory.CreateDirectory(Me.Settings.TempFolder)
+        Me.CleanupTempFiles(TimeSpan.Zero)
+
+        Do While Me.Status = SyncProviderStatusEnum.Started
 
             Me.CheckingInProgress = False
 
@@ -97,13 +100,13 @@ Partial Class PlayoutBackupSyncProvider
                         End If
 
                     End If
-                    mediaFile.State = CType(999, SyncDbRowStateEnum)
+                    mediaFile.State = SyncDbRowStateEnum.None
                 Next
 
             End If
 
             ' Status may have changed during the awaited read above.
-            If Me.Status <> SyncProviderStatusEnum.Listening Then
+            If Me.Status <> SyncProviderStatusEnum.Started Then
                 Exit Do
             End If
 
@@ -196,13 +199,7 @@ Partial Class PlayoutBackupSyncProvider
                     ' keeps the destination skipped.
                     If Not fs.Settings.IsAuthenticated AndAlso Environment.UserInteractive AndAlso Not fs.IsSigningIn Then
 
-                        BackupAppContext.Current.Dispatcher.InvokeAsync(
-                            Async Function()
-                                If Not Await fs.AskForAuthentication(Me) Then
-                                    Me.AddToLog($"{fs.Name} Error: Do not have current authentication to access this store and the user did not want to authenticate at this point.", True)
-                                    Me._waitUntil.Add(fs, Date.UtcNow.AddMinutes(15))
-                                End If
-                            End Function)
+                        Me.AskForAuthenticationOnUi(fs)
 
                         Continue For
 
@@ -299,6 +296,7 @@ Partial Class PlayoutBackupSyncProvider
                 ' The full-check interval is measured from the end of the full compare.
                 Me._lastFullSyncUtc = Date.UtcNow
                 Me._isFullSync = False
+                Me.CleanupTempFiles(TimeSpan.FromDays(1))
             End If
 
             For Each fs In Me.Settings.EnabledFileSystems
@@ -332,6 +330,17 @@ Partial Class PlayoutBackupSyncProvider
 
         Loop
 
+    End Function
+
+    ' Kept apart from SyncTask so that the loop runs where WPF's dispatcher is missing (the tests run under Mono).
+    Private Sub AskForAuthenticationOnUi(fs As FileSystem)
+                        BackupAppContext.Current.Dispatcher.InvokeAsync(
+                            Async Function()
+                                If Not Await fs.AskForAuthentication(Me) Then
+                                    Me.AddToLog($"{fs.Name} Error: Do not have current authentication to access this store and the user did not want to authenticate at this point.", True)
+                                    Me._waitUntil(fs) = Date.UtcNow.AddMinutes(15)
+                                End If
+                            End Function)
     End Sub
 
 #End Region

@@ -10,7 +10,6 @@ Imports GaldeLio.MyriadSyncCore6
 Imports GaldeLio.MyriadSyncCore6.Google
 Imports GaldeLio.Common6
 Imports GaldeLio.My.Resources
-Imports GaldeLio.My.Resources
 Imports System.Windows
 Imports System.Xml.Serialization
 
@@ -89,7 +88,7 @@ Partial Public Class PlayoutBackupSyncProvider
 
             AddToLog(BackupResources.FinishedFullBackupCheckText, True)
             ' Reached only when SyncFilesAsync completes without throwing.
-            _lastTransferDBBackupsUtc = DateTime.UtcNow
+            _lastFullSyncUtc = DateTime.UtcNow
 
         End Using
     End Function
@@ -98,7 +97,7 @@ Partial Public Class PlayoutBackupSyncProvider
 
         Await Task.CompletedTask
 
-        Me.Status = SyncProviderStatusEnum.Stopping
+        Me.Status = SyncProviderStatusEnum.Terminating
 
         Me._mainCancelTokenSource?.Cancel()
 

@@ -265,7 +265,7 @@ Partial Public Class PlayoutBackupSyncProvider
                                             Dim checkFileOperation As New FileSystemOperation With {
                                                 .Source = New FileSystemItem(changedFile.Filename) With {.Path = "Myriad6\Media"},
                                                 .CancelTokenSource = New CancellationTokenSource(),
-                                                .OperationType = FileSystemOperation.OperationTypeEnum.GetItemInfo
+                                                .OperationType = FileSystemOperation.OperationTypeEnum.GetItems
                                             }
 
                                             Await fileSystem.RunOperationAsync(checkFileOperation)
@@ -390,7 +390,7 @@ Partial Public Class PlayoutBackupSyncProvider
                                                     .Name = changedFile.Filename,
                                                     .Path = "Myriad6\Media"
                                                 },
-                                                .OperationType = FileSystemOperation.OperationTypeEnum.Copy,
+                                                .OperationType = FileSystemOperation.OperationTypeEnum.Upload,
                                                 .Progress = New Common6.ProgressClass(),
                                                 .SetAsCurrentOperation = True,
                                                 .Callback = Me,
@@ -593,7 +593,7 @@ Partial Public Class PlayoutBackupSyncProvider
                                         ' Pending is not PostProcessed, so the create pass of this
                                         ' run does not pick the item up. It is backed up in a
                                         ' later run.
-                                        changedFile.State = SyncDbRowStateEnum.Pending
+                                        changedFile.State = SyncDbRowStateEnum.None
 
                                         If Me.Settings.WriteDelaySeconds > 0 Then
                                             ' With WriteDelaySeconds = 30 and a change at

@@ -30,7 +30,7 @@ Partial Public Class PlayoutBackupSyncProvider
     End Sub
 
     Friend Async Function AddModifiedGroupAsync(item As MediaSyncGroupBase) As Task
-        If Me.Status = SyncProviderStatusEnum.Enabled Then
+        If Me.Status = SyncProviderStatusEnum.Started Then
             If item IsNot Nothing Then
                 DebugMode = EnterMethod("Sync Group: {0} has detected changes", item.Description)
                 Try
@@ -60,7 +60,7 @@ Partial Public Class PlayoutBackupSyncProvider
                             ' content, so it is cancelled. File names are compared without regard
                             ' to case.
                             If fs.CurrentOperation IsNot Nothing AndAlso
-                            fs.CurrentOperation.OperationType = FileSystemOperation.OperationTypeEnum.UploadFile AndAlso
+                            fs.CurrentOperation.OperationType = FileSystemOperation.OperationTypeEnum.Upload AndAlso
                             fs.CurrentOperation.Source.Name.ToLower = mtf.Filename.ToLower Then
                                 fs.CurrentOperation.CancelTokenSource?.Cancel()
                             End If
@@ -77,7 +77,7 @@ Partial Public Class PlayoutBackupSyncProvider
                             End If
                             mtf.DelayUntilUtc = dueTime
                         End If
-                        mtf.State = SyncDbRowStateEnum.Pending
+                        mtf.State = SyncDbRowStateEnum.None
                         Append("Media {0} modified: {1}, delayUntil: {2}", mm.MediaId, mm.LastModifiedUtc.ToLocalTime, mtf.DelayUntilUtc.Value.ToLocalTime)
                     Next
                 Catch ex As Exception

@@ -47,14 +47,15 @@ Namespace MyriadPlayoutBackup6
                 If _mainCancelTokenSource.IsCancellationRequested Then Exit For
                 If Not fs.MustPrecreateDirectories Then Continue For
 
-                Await fs.VerifyAccessAsync
-
                 Try
+                    ' Inside the Try, so an unreachable destination is logged and the others go on.
+                    Await fs.VerifyAccessAsync
+
                     For Each requiredFolder In requiredFolders
                         Dim newFolderOp = New FileSystemOperation With {
                             .Source = New FileSystemItem With {.Name = System.IO.Path.GetFileName(requiredFolder), .Path = System.IO.Path.GetDirectoryName(requiredFolder)},
                             .CancelTokenSource = _mainCancelTokenSource,
-                            .OperationType = FileSystemOperation.OperationTypeEnum.GetItemAsync
+                            .OperationType = FileSystemOperation.OperationTypeEnum.GetItems
                         }
                         Dim checkResult = Await fs.RunOperationAsync(newFolderOp)
                         ' Exactly one result item means the folder already exists. It counts as
@@ -114,10 +115,10 @@ Namespace MyriadPlayoutBackup6
             If files.Any Then
                 Dim useSpecificFiles = BackupAppContext.Current.BackupEngine.IgnoreSqlBackupFilenames
                 Dim backupFiles As List(Of String) = Nothing
-                ' When the ignore list has entries, only files whose backup name is on that list
-                ' are uploaded. When it is empty, every top-level .bak file is uploaded.
+                ' When the ignore list has entries, files whose backup name is on that list are
+                ' left out. When it is empty, every top-level .bak file is uploaded.
                 If useSpecificFiles.Any Then
-                    backupFiles = files.Where(Function(f) useSpecificFiles.Contains(DBBackupFile.BackupNameFromPath(f))).ToList()
+                    backupFiles = files.Where(Function(f) Not useSpecificFiles.Contains(DBBackupFile.BackupNameFromPath(f))).ToList()
                 Else
                     backupFiles = files.ToList
                 End If
@@ -144,12 +145,12 @@ Namespace MyriadPlayoutBackup6
                                 Async Sub(fs)
                                     Dim reauthenticate = False
                                     Try
-                                        Dim destination = ROOT_FOLDER & "\Restore\Sql"
+                                        Dim destination = $"{ROOT_FOLDER}\SqlBackups\{My.Computer.Name.ToUpper}"
                                         Dim uploadOp = New FileSystemOperation With {
                                             .Destination = New FileSystemItem With {.Name = System.IO.Path.GetFileName(fileWithPath), .Path = destination},
-                                            .Source = New FileSystemItem With {.Path = System.IO.Path.GetDirectoryName(fileWithPath)},
+                                            .Source = New FileSystemItem With {.Name = System.IO.Path.GetFileName(fileWithPath), .Path = System.IO.Path.GetDirectoryName(fileWithPath)},
                                             .CancelTokenSource = cts,
-                                            .OperationType = FileSystemOperation.OperationTypeEnum.UploadAsync,
+                                            .OperationType = FileSystemOperation.OperationTypeEnum.Upload,
                                             .AdditionalSettings = New KeyValuePair(Of String, Object)(FileSystemOperation.OptionNameCopyJumpList, True)
                                         }
                                         Dim result = Await fs.RunOperationAsync(uploadOp)
@@ -215,7 +216,7 @@ Namespace MyriadPlayoutBackup6
             Dim result = Await BackupAppContext.Current.BackupEngine.MyriadDatabase.NotificationManager.SendNotificationAsync(notifyType, Nothing, params)
             ' VB string comparison treats Nothing as "", so this logs only a non-empty message.
             If result.FailOrExceptionMessage > "" Then
-                Log($"Could not send notification ({params.Title}):{result.FailOrExceptionMessage}")
+                AddToLog($"Could not send notification ({params.Title}):{result.FailOrExceptionMessage}")
             End If
         End Function
 

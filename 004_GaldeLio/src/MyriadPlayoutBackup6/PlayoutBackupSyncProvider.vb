@@ -11,7 +11,6 @@ Imports System.ComponentModel
 Imports System.Threading
 Imports Prism.Commands
 Imports GaldeLio.Localisation
-Imports GaldeLio.My.Resources
 
 Namespace MyriadPlayoutBackup6
 Partial Public Class PlayoutBackupSyncProvider
@@ -162,7 +161,7 @@ Partial Public Class PlayoutBackupSyncProvider
     End Sub
     ''' <summary>
     ''' Only rows with a non-zero MediaId and state None are considered. Every other row is left
-    ''' exactly as it was.
+    ''' exactly as it was. Rows that get an action are set to PostProcessed for SyncFilesAsync.
     ''' </summary>
     Protected Function ResolveFiles(rows As ConcurrentDictionary(Of Integer, MediaTransportFile)) As List(Of MediaTransportFile)
         Dim transferFiles As New List(Of MediaTransportFile)
@@ -174,14 +173,14 @@ Partial Public Class PlayoutBackupSyncProvider
                     Dim resolvedAction As PlayoutBackupActionEnum = PlayoutBackupActionEnum.Unknown
                     If Not (.LocalExists) Then
                         ' Both sides are nullable dates, so if either is missing the comparison
-                        ' yields Nothing, which If treats as False and the row resolves to Synced.
+                        ' yields Nothing, which If treats as False and the row resolves to Delete.
                         If (.LocalModifiedUtc > .LocalDeletedUtc) Then
-                            resolvedAction = PlayoutBackupActionEnum.Download
+                            resolvedAction = PlayoutBackupActionEnum.Create
                         Else
-                            resolvedAction = PlayoutBackupActionEnum.Synced
+                            resolvedAction = PlayoutBackupActionEnum.Delete
                         End If
                     Else
-                        resolvedAction = PlayoutBackupActionEnum.Download
+                        resolvedAction = PlayoutBackupActionEnum.Create
                     End If
                     ' A row whose delay has not passed is neither returned nor removed. It stays
                     ' in the dictionary in state None, so a later pass picks it up once
@@ -207,9 +206,10 @@ Partial Public Class PlayoutBackupSyncProvider
                         .State = SyncDbRowStateEnum.Processed
                     End If
 
-                    ' Rows resolved to Synced are returned along with Download rows, so callers
+                    ' Rows resolved to Delete are returned along with Create rows, so callers
                     ' get every row whose action is not Unknown.
                     If .Action <> PlayoutBackupActionEnum.Unknown Then
+                        .State = SyncDbRowStateEnum.PostProcessed
                         transferFiles.Add(row.Value)
                     ElseIf Not delayed Then
                         ' This dictionary is keyed by MediaId, and that key is what TryRemove uses
@@ -250,7 +250,7 @@ Partial Public Class PlayoutBackupSyncProvider
         End If
     End Sub
 
-    Public Sub FileSystemOperationStarted(operation As FileSystemOperation, fileSystem As FileSystem)
+    Public Sub FileSystemOperationStarted(operation As FileSystemOperation, fileSystem As FileSystem) Implements IFileSystemOperationCallback.FileSystemOperationStarted
         ' Only operations tagged with a MediaTransportFile are logged here. Others start silently.
         Dim item As MediaTransportFile = TryCast(operation.Tag, MediaTransportFile)
         If item IsNot Nothing Then
@@ -261,7 +261,7 @@ Partial Public Class PlayoutBackupSyncProvider
                                    ModGeneral.ToInvariantString(item.MediaId)), False)
         End If
     End Sub
-    Public Sub FileSystemOperationCompleted(operation As FileSystemOperation, theFileSystem As GaldeLio.MyriadSyncCore6.FileSystem)
+    Public Sub FileSystemOperationCompleted(operation As FileSystemOperation, theFileSystem As GaldeLio.MyriadSyncCore6.FileSystem) Implements IFileSystemOperationCallback.FileSystemOperationCompleted
         Dim item As MediaTransportFile = TryCast(operation.Tag, MediaTransportFile)
         LogOperation(operation, theFileSystem)
         If item IsNot Nothing Then
@@ -302,11 +302,11 @@ Partial Public Class PlayoutBackupSyncProvider
                         ' upload.
                         item.UploadAttemptCount += 1
                         If item.UploadAttemptCount >= 20 Then
-                            If item.State = SyncDbRowStateEnum.QueuedForDownloadRetry Then
+                            If item.State = SyncDbRowStateEnum.PostProcessing Then
                                 _Changes.TryRemove(item.MediaId, item)
                             End If
                         Else
-                            If item.State = SyncDbRowStateEnum.QueuedForDownloadRetry Then
+                            If item.State = SyncDbRowStateEnum.PostProcessing Then
                                 item.State = SyncDbRowStateEnum.None
                                 item.DelayUntilUtc = Date.UtcNow + TimeSpan.FromSeconds(30)
                             End If
@@ -314,7 +314,7 @@ Partial Public Class PlayoutBackupSyncProvider
                     Case FileSystemOperation.OperationTypeEnum.Upload
                         item.UploadAttemptCount += 1
                         If item.UploadAttemptCount >= 20 Then
-                            If item.State = SyncDbRowStateEnum.QueuedForUploadRetry Then
+                            If item.State = SyncDbRowStateEnum.Processing Then
                                 ' TryRemove writes its out value back into item, so item must not
                                 ' be read after this line.
                                 _Changes.TryRemove(item.MediaId, item)
@@ -323,7 +323,7 @@ Partial Public Class PlayoutBackupSyncProvider
                             ' Only rows queued for retry are put back to state None with a 30
                             ' second delay, which lets ResolveFiles pick them up again. For
                             ' example, a failure at time t leaves the row skipped until t + 30 s.
-                            If item.State = SyncDbRowStateEnum.QueuedForUploadRetry Then
+                            If item.State = SyncDbRowStateEnum.Processing Then
                                 item.State = SyncDbRowStateEnum.None
                                 item.DelayUntilUtc = Date.UtcNow + TimeSpan.FromSeconds(30)
                             End If
@@ -342,7 +342,7 @@ Partial Public Class PlayoutBackupSyncProvider
                                                         theFileSystem.Settings.InfoText,
                                                         operation.ErrorInfo.Exception.Message)
                 AddToLog(errText, True)
-            ElseIf operation.OperationType = FileSystemOperation.OperationTypeEnum.DirectoryListing Then
+            ElseIf operation.OperationType = FileSystemOperation.OperationTypeEnum.GetItems Then
                 Dim errText As String = String.Format(BackupResources.ErrorListingFolderValueText,
                                                                                                 operation.Source?.Path,
                                                                                                 theFileSystem.Settings.InfoText,
@@ -400,7 +400,7 @@ Partial Public Class PlayoutBackupSyncProvider
     ''' <summary>
     ''' Invoked while a file system operation is going. 
     ''' </summary>
-    Public Sub StatusMessage(message As String, operation As FileSystemOperation, fileSystem As FileSystem)
+    Public Sub StatusMessage(message As String, operation As FileSystemOperation, fileSystem As FileSystem) Implements IFileSystemOperationCallback.StatusMessage
         AddToLog(message, True)
     End Sub
 

@@ -1,0 +1,13 @@
+' Stand-in for GaldeLio.Common6.UI's WPF helpers: the members the Playout Backup calls.
+Partial Public Module HelperWpf
+
+  ''' <summary>Calls RaiseCanExecuteChanged on every command property of the object.</summary>
+  Public Sub RaiseAllDelegateCommandCanExecutes(owner As Object)
+    For Each prop In owner.GetType().GetProperties()
+      If prop.GetIndexParameters().Length > 0 OrElse Not GetType(Windows.Input.ICommand).IsAssignableFrom(prop.PropertyType) Then Continue For
+      Dim command = prop.GetValue(owner)
+      command?.GetType().GetMethod("RaiseCanExecuteChanged", Type.EmptyTypes)?.Invoke(command, Nothing)
+    Next
+  End Sub
+
+End Module

@@ -1,0 +1,49 @@
+Imports System.ComponentModel
+Imports System.IO
+Imports GaldeLio.MyriadDatabaseCore6
+Imports Newtonsoft.Json
+' Stand-in for GaldeLio.MyriadSyncCore6's Playout Backup settings: one JSON file per profile in
+' the "Settings" folder of the database's data folder.
+Public Class PlayoutBackupSettings
+  Implements INotifyPropertyChanged
+  Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+
+  Friend Shared ReadOnly JsonSettings As New JsonSerializerSettings With {.TypeNameHandling = TypeNameHandling.Auto, .ObjectCreationHandling = ObjectCreationHandling.Replace, .Formatting = Formatting.Indented}
+
+  Private _profileFile As String
+
+  Public Property FileSystems As New List(Of FileSystem)
+  <JsonIgnore> Public ReadOnly Property EnabledFileSystems As List(Of FileSystem)
+    Get
+      Return FileSystems.Where(Function(f) f.Settings IsNot Nothing AndAlso f.Settings.IsEnabled).ToList
+    End Get
+  End Property
+  Public Property MediaSyncItems As New List(Of MediaSyncGroupBase)
+  Public Property TransferDBBackups As Boolean
+  Public Property TransferDBBackupsSourcePath As String
+  Public Property TransferDBBackupsMins As Integer = 60
+  Public Property NotificationSubscriptions As New List(Of Notifications.Subscription)
+  Public Property MyriadDatabaseName As String
+  Public Property DeleteDelaySeconds As Integer = 300
+  Public Property WriteDelaySeconds As Integer = 30
+  Public Property FullCheckHours As Integer = 24
+  Public Property TempFolder As String = Path.Combine(Path.GetTempPath(), "MyriadPlayoutBackup")
+  Public Property AutoStart As Boolean = True
+  Public Property MinimiseToSystemTray As Boolean = True
+
+  ''' <summary>Reads the profile's file; a missing file leaves the defaults and gives False.</summary>
+  Public Function LoadProfileAsync(profileName As String, database As MyriadDatabase, createIfMissing As Boolean, reportErrors As Boolean) As Task(Of Boolean)
+    _profileFile = Path.Combine(database.DataFolder, "Settings", $"PlayoutBackup_{profileName}.json")
+    If Not File.Exists(_profileFile) Then Return Task.FromResult(False)
+    JsonConvert.PopulateObject(File.ReadAllText(_profileFile), Me, JsonSettings)
+    RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(""))
+    Return Task.FromResult(True)
+  End Function
+
+  Public Function SaveProfileAsync(silent As Boolean, reportErrors As Boolean) As Task(Of Boolean)
+    If _profileFile Is Nothing Then Return Task.FromResult(False)
+    Directory.CreateDirectory(Path.GetDirectoryName(_profileFile))
+    File.WriteAllText(_profileFile, JsonConvert.SerializeObject(Me, JsonSettings))
+    Return Task.FromResult(True)
+  End Function
+End Class

@@ -1,0 +1,4 @@
+' Stand-in for GaldeLio.MyriadSyncCore6: the kinds of sync provider.
+Public Enum SyncProvidersEnum
+  TransportMedia
+End Enum
