@@ -1,0 +1,60 @@
+Imports System.IO
+Imports FubarDev.FtpServer
+Imports FubarDev.FtpServer.FileSystem.DotNet
+Imports GaldeLio.MyriadCore6
+Imports GaldeLio.MyriadDatabaseCore6
+Imports GaldeLio.MyriadPlayoutBackup6
+Imports GaldeLio.MyriadSyncCore6
+Imports Microsoft.Extensions.DependencyInjection
+Imports Xunit
+
+''' <summary>The Playout Backup backing up to an FTP destination (a loopback FTP server).</summary>
+Public Class BackupFtpTests
+
+  <Fact>
+  Public Sub Start_BacksUpAnItemToAnFtpDestination()
+    Dim root = Path.Combine(Path.GetTempPath(), "bkftp" & Guid.NewGuid().ToString("N"))
+    Dim ftpRoot = Path.Combine(root, "ftp")
+    Directory.CreateDirectory(ftpRoot)
+    Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+    listener.Start()
+    Dim port = DirectCast(listener.LocalEndpoint, Net.IPEndPoint).Port
+    listener.Stop()
+    Dim services As New ServiceCollection()
+    services.Configure(Of DotNetFileSystemOptions)(Sub(o) o.RootPath = ftpRoot)
+    services.Configure(Of FtpServerOptions)(Sub(o)
+                                              o.ServerAddress = "127.0.0.1"
+                                              o.Port = port
+                                            End Sub)
+    services.AddFtpServer(Sub(b) b.UseDotNetFileSystem().EnableAnonymousAuthentication())
+    Using provider = services.BuildServiceProvider()
+      Dim host = provider.GetRequiredService(Of IFtpServerHost)()
+      host.StartAsync(Threading.CancellationToken.None).Wait()
+      Dim locations As New FileLocationsClass With {.SqlConnectionSettings = New Common6.SqlConnectionSettings(Path.Combine(root, "db")), .LoggingBasePath = Path.Combine(root, "logs")}
+      Dim db As New MyriadDatabase(Nothing, locations, Nothing)
+      db.OpenDatabaseAsync("Myriad", locations.SqlConnectionSettings.ConnectionString, New OpenDatabaseParams(False, True)).Wait()
+      Directory.CreateDirectory(db.Media.MediaFolder)
+      File.WriteAllText(Path.Combine(db.Media.MediaFolder, "4.wav"), "audio")
+      db.Media.WriteItem(New MediaItem With {.MediaId = 4, .ContentFile = "4.wav", .LastModifiedDateTime = Date.UtcNow.AddMinutes(-1)})
+      Dim settings As New PlayoutBackupSettings With {.TempFolder = Path.Combine(root, "temp"), .WriteDelaySeconds = 0}
+      settings.FileSystems.Add(New FTPFileSystem(New FTPFileSystemSettings With {.Host = "127.0.0.1/backup", .Port = port, .UserName = "anonymous", .Password = "backup@example.com"}))
+      settings.MediaSyncItems.Add(New MediaSyncGroupMediaRange With {.MediaStartID = 1, .MediaEndID = 10})
+      Dim engine As New BackupEngine(False) With {.MyriadDatabase = db, .Settings = settings, .BackupProvider = New PlayoutBackupSyncProvider With {.Settings = settings}}
+      BackupAppContext.Current = New BackupAppContext With {.BackupEngine = engine}
+      Try
+        engine.StartupAsync(True).Wait()
+        Dim backup = Path.Combine(ftpRoot, "backup", "Myriad6", "Media", "4.zip")
+        Dim until = Date.UtcNow.AddSeconds(25)
+        Do Until File.Exists(backup) AndAlso New FileInfo(backup).Length > 0 OrElse Date.UtcNow > until
+          Threading.Thread.Sleep(200)
+        Loop
+        Assert.True(File.Exists(backup), String.Join(vbLf, engine.SharedLogging.Items))
+      Finally
+        engine.ShutdownAsync().Wait()
+        host.StopAsync(Threading.CancellationToken.None).Wait()
+        Directory.Delete(root, True)
+      End Try
+    End Using
+  End Sub
+
+End Class
