@@ -1,11 +1,18 @@
 Namespace My
   ''' <summary>
-  ''' My.Computer and My.User for this WPF part (MyType Custom).
+  ''' My.Application, My.Computer and My.User for this WPF part (MyType Custom).
   ''' </summary>
   <Global.Microsoft.VisualBasic.HideModuleName()>
   Friend Module MyWpfExtension
     Private ReadOnly s_Computer As New Global.Microsoft.VisualBasic.MyServices.Internal.ContextValue(Of Global.Microsoft.VisualBasic.Devices.Computer)
     Private ReadOnly s_User As New Global.Microsoft.VisualBasic.MyServices.Internal.ContextValue(Of Global.Microsoft.VisualBasic.ApplicationServices.User)
+
+    ''' <summary>The running WPF application.</summary>
+    Friend ReadOnly Property Application() As Global.GaldeLio.MyriadPlayoutBackup6.Application
+      Get
+        Return CType(Global.System.Windows.Application.Current, Global.GaldeLio.MyriadPlayoutBackup6.Application)
+      End Get
+    End Property
 
     Friend ReadOnly Property Computer() As Global.Microsoft.VisualBasic.Devices.Computer
       Get

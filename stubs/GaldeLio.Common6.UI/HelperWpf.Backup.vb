@@ -10,4 +10,14 @@ Partial Public Module HelperWpf
     Next
   End Sub
 
+  ''' <summary>Sets the element's language to the current culture.</summary>
+  Public Sub SetFrameworkElementCulture(element As Windows.FrameworkElement)
+    element.Language = Windows.Markup.XmlLanguage.GetLanguage(Threading.Thread.CurrentThread.CurrentCulture.Name)
+  End Sub
+
+  ''' <summary>Leaves only the close box: no minimise or maximise.</summary>
+  Public Sub RemoveWindowControlBoxes(window As Windows.Window)
+    window.ResizeMode = Windows.ResizeMode.NoResize
+  End Sub
+
 End Module

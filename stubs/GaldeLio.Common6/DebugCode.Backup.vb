@@ -13,6 +13,11 @@ Partial Public Module DebugCode
     Append(message, CType(level, DebugMode), DebugIndent.None)
   End Sub
 
+  Public Function ReportError(action As String, ex As Exception, silentMode As Boolean) As String
+    ReportError(action, ex, silentMode, False)
+    Return $"Error {action}: {ex?.Message}"
+  End Function
+
   Public Sub Append2(mode As DebugMode, message As String)
     Append(message, mode, DebugIndent.None)
   End Sub

@@ -4,6 +4,8 @@ Partial Public Class MyriadDatabase
   Public ReadOnly Property FileLocations As FileLocationsClass
   Public Property DatabaseName As String
   Public Property DataFolder As String
+  ''' <summary>The highest media ID the store takes.</summary>
+  Public ReadOnly Property MaxMediaId As Integer = 99999999
   Public ReadOnly Property Media As New MyriadMedia(Me)
   Public ReadOnly Property NotificationManager As New Notifications.NotificationManager(Me)
 

@@ -106,6 +106,16 @@ Partial Public Class MyriadMedia
       .LastModifiedUtc = item.LastModifiedDateTime.GetValueOrDefault})
   End Function
 
+  ''' <summary>Forgets the deleted items (their records and content), so no deletion is passed on again.</summary>
+  Public Sub RemoveChangedAndDeletedMediaItemInformation()
+    For Each item In ReadAll().Where(Function(m) m.IsDeleted)
+      SyncLock _lock
+        If item.ContentFile IsNot Nothing Then File.Delete(Path.Combine(MediaFolder, item.ContentFile))
+        File.Delete(RecordPath(item.MediaId))
+      End SyncLock
+    Next
+  End Sub
+
   ''' <summary>Marks the item deleted; False when there is no such item.</summary>
   Public Function DeleteItemAsync(mediaId As Integer, deletedBy As Object, includeDeleted As Boolean) As Task(Of Boolean)
     Dim item = ReadItem(mediaId, includeDeleted)

@@ -13,6 +13,10 @@ Public Class DiskFileSystem
 
   Public Overrides ReadOnly Property FileSystemType As FileSystemTypeEnum = FileSystemTypeEnum.DiskDrive
 
+  Public Function GetSettings() As DiskFileSystemSettings
+    Return DirectCast(Settings, DiskFileSystemSettings)
+  End Function
+
   Private ReadOnly Property Root As String
     Get
       Return DirectCast(Settings, DiskFileSystemSettings).Path

@@ -3,7 +3,7 @@ Imports System.IO
 Imports GaldeLio.MyriadDatabaseCore6
 Imports Newtonsoft.Json
 ' Stand-in for GaldeLio.MyriadSyncCore6's Playout Backup settings: one JSON file per profile in
-' the "Settings" folder of the database's data folder.
+' the "Settings" folder beside the databases (the database's connection string folder).
 Public Class PlayoutBackupSettings
   Implements INotifyPropertyChanged
   Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
@@ -12,7 +12,7 @@ Public Class PlayoutBackupSettings
 
   Private _profileFile As String
 
-  Public Property FileSystems As New List(Of FileSystem)
+  Public Property FileSystems As New ObjectModel.ObservableCollection(Of FileSystem)
   <JsonIgnore> Public ReadOnly Property EnabledFileSystems As List(Of FileSystem)
     Get
       Return FileSystems.Where(Function(f) f.Settings IsNot Nothing AndAlso f.Settings.IsEnabled).ToList
@@ -33,7 +33,7 @@ Public Class PlayoutBackupSettings
 
   ''' <summary>Reads the profile's file; a missing file leaves the defaults and gives False.</summary>
   Public Function LoadProfileAsync(profileName As String, database As MyriadDatabase, createIfMissing As Boolean, reportErrors As Boolean) As Task(Of Boolean)
-    _profileFile = Path.Combine(database.DataFolder, "Settings", $"PlayoutBackup_{profileName}.json")
+    _profileFile = Path.Combine(database.FileLocations.SqlConnectionSettings.ConnectionString, "Settings", $"PlayoutBackup_{profileName}.json")
     If Not File.Exists(_profileFile) Then Return Task.FromResult(False)
     JsonConvert.PopulateObject(File.ReadAllText(_profileFile), Me, JsonSettings)
     RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(""))

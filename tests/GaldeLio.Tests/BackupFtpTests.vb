@@ -9,6 +9,7 @@ Imports Microsoft.Extensions.DependencyInjection
 Imports Xunit
 
 ''' <summary>The Playout Backup backing up to an FTP destination (a loopback FTP server).</summary>
+<Collection("BackupAppContext")>
 Public Class BackupFtpTests
 
   <Fact>

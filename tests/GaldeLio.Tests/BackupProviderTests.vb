@@ -8,6 +8,7 @@ Imports GaldeLio.MyriadSyncCore6
 Imports Xunit
 
 ''' <summary>The Playout Backup engine and provider backing a media store up to disk destinations.</summary>
+<Collection("BackupAppContext")>
 Public Class BackupProviderTests
   Implements IDisposable
 
@@ -136,6 +137,26 @@ Public Class BackupProviderTests
     Assert.False(Directory.Exists(missing))
     Assert.True(WaitFor(Function() _db.NotificationManager.Triggered.Any(Function(n) n.Value.FallbackInformation.Contains(missing))))
     Assert.Contains(_engine.SharedLogging.Items.ToList, Function(i) i.Message.StartsWith("Error") AndAlso i.Message.Contains(missing))
+  End Sub
+
+  <Fact>
+  Public Sub RestoreMedia_PutsABackedUpItemBackWithItsData()
+    Directory.CreateDirectory(_db.Media.MediaFolder)
+    AddMedia(8, MediaItemTypes.Song, "data of 8")
+    _engine.StartupAsync(True).Wait()
+    Assert.True(WaitFor(Function() File.Exists(Backup(8))))
+    _engine.ShutdownAsync().Wait()
+    File.Delete(Path.Combine(_db.Media.MediaFolder, "8.json"))
+    File.Delete(Path.Combine(_db.Media.MediaFolder, "8.wav"))
+
+    Dim provider = _engine.BackupProvider
+    Dim disk = _settings.FileSystems(0)
+    Dim found = provider.ReadBackedUpMediaAsync(disk).Result
+    Assert.Equal({"8.zip"}, found.Select(Function(i) i.Name).ToArray)
+    Assert.Equal(1, provider.RestoreMediaAsync(disk, found).Result)
+    Dim item = _db.Media.ReadItem(8, False)
+    Assert.Equal("Item 8", item.Title)
+    Assert.Equal("data of 8", File.ReadAllText(Path.Combine(_db.Media.MediaFolder, item.ContentFile)))
   End Sub
 
 End Class

@@ -150,7 +150,7 @@ Public Class BackupItemsWindow
 					' items come from its SyncItems.
 					If owningWindow.SyncItems IsNot Nothing Then
 						' Filtering by type first means the TryCast below does not yield Nothing.
-						syncGroups = owningWindow.SyncItems.Where(Of MediaSyncItemsViewModel)(Function(m) m.Model.SyncItemType = SyncItemTypesEnum.MediaIdRange).Select(Of MediaSyncGroupMediaRange)(Function(m) TryCast(m.Model, MediaSyncGroupMediaRange)).ToList()
+						syncGroups = owningWindow.SyncItems.Where(Function(m) m.Model.SyncItemType = SyncItemTypesEnum.MediaIdRange).Select(Of MediaSyncGroupMediaRange)(Function(m) TryCast(m.Model, MediaSyncGroupMediaRange)).ToList()
 					End If
 
 					If syncGroups IsNot Nothing Then
@@ -158,7 +158,7 @@ Public Class BackupItemsWindow
 						' For example, with 100 to 200 saved, 150 to 300 is rejected because 150
 						' lies inside. The entry itself is skipped by GUID, so re-confirming an
 						' edited range does not clash with its own saved copy.
-						Dim completelyEnclosedGroups As List(Of MediaSyncGroupMediaRange) = syncGroups.Where(Of MediaSyncGroupMediaRange)(Function(l) (l.GUID.Equals(.GUID) = False) _
+						Dim completelyEnclosedGroups As List(Of MediaSyncGroupMediaRange) = syncGroups.Where(Function(l) (l.GUID.Equals(.GUID) = False) _
 																																			  AndAlso ((IsInRange(.MediaStartID, l.MediaStartID, l.MediaEndID) Or IsInRange(.MediaEndID, l.MediaStartID, l.MediaEndID)))).ToList()
 						If completelyEnclosedGroups.Count > 0 Then
 							MessageBox.Show(BackupResources.YouCannotHaveOverlappingMediaIdRangesErrorText, Me.Title, MessageBoxButton.OK, MessageBoxImage.Warning)
@@ -173,13 +173,13 @@ Public Class BackupItemsWindow
 					Dim owningWindow = TryCast(Owner, BackupSettingsWindow)
 					Dim syncGroups As List(Of MediaSyncGroupMediaType) = Nothing
 					If owningWindow.SyncItems IsNot Nothing Then
-						syncGroups = owningWindow.SyncItems.Where(Of MediaSyncItemsViewModel)(Function(m) m.Model.SyncItemType = SyncItemTypesEnum.MediaType).Select(Of MediaSyncGroupMediaType)(Function(m) TryCast(m.Model, MediaSyncGroupMediaType)).ToList()
+						syncGroups = owningWindow.SyncItems.Where(Function(m) m.Model.SyncItemType = SyncItemTypesEnum.MediaType).Select(Of MediaSyncGroupMediaType)(Function(m) TryCast(m.Model, MediaSyncGroupMediaType)).ToList()
 					End If
 
 					If syncGroups IsNot Nothing Then
 						' Only one entry per media type is allowed. The entry being edited is
 						' skipped by GUID, the same way as for ranges.
-						Dim completelyEnclosedGroups As List(Of MediaSyncGroupMediaType) = syncGroups.Where(Of MediaSyncGroupMediaType)(Function(l) (l.GUID.Equals(ViewModel.Model.GUID) = False) _
+						Dim completelyEnclosedGroups As List(Of MediaSyncGroupMediaType) = syncGroups.Where(Function(l) (l.GUID.Equals(ViewModel.Model.GUID) = False) _
 																																   AndAlso (l.MediaItemType = DirectCast(ViewModel.Model, MediaSyncGroupMediaType).MediaItemType)).ToList()
 						If completelyEnclosedGroups.Count > 0 Then
 							MessageBox.Show(BackupResources.CannotHaveMultipleItemsOfSameMediaItemTypeErrorText, Me.Title, MessageBoxButton.OK, MessageBoxImage.Warning)

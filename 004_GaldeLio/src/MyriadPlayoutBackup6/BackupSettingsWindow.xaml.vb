@@ -78,8 +78,8 @@ Public Class BackupSettingsWindow
     Private Sub AddFileSystem()
         'Enter the file system so it can be configured
         Dim allowedFileSystems As New List(Of FileSystem.FileSystemTypeEnum)
-        allowedFileSystems.Add(FileSystem.FileSystemTypeEnum.GoogleDrive)
-        allowedFileSystems.Add(FileSystem.FileSystemTypeEnum.LocalOrNetwork)
+        allowedFileSystems.Add(FileSystem.FileSystemTypeEnum.FTP)
+        allowedFileSystems.Add(FileSystem.FileSystemTypeEnum.DiskDrive)
         allowedFileSystems.Add(FileSystem.FileSystemTypeEnum.OneDrive)
         allowedFileSystems.Add(FileSystem.FileSystemTypeEnum.Dropbox)
         Dim addWindow As New FileSystemWindow(New DiskFileSystem With {.Settings = New DiskFileSystemSettings}, allowedFileSystems, Settings, True) With {.Owner = Me}
@@ -92,7 +92,7 @@ Public Class BackupSettingsWindow
             ' the add dialog.
             If existingFileSystem IsNot Nothing Then
                 Select Case existingFileSystem.FileSystemType
-                    Case FileSystem.FileSystemTypeEnum.LocalOrNetwork, FileSystem.FileSystemTypeEnum.OneDrive
+                    Case FileSystem.FileSystemTypeEnum.DiskDrive, FileSystem.FileSystemTypeEnum.OneDrive
                         MessageBox.Show(String.Format(GeneralResources.YouCannotAddAnotherBackupDestinationText, addWindow.FileSystem.Name), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
                         Exit Sub
                 End Select
@@ -139,8 +139,8 @@ Public Class BackupSettingsWindow
     Private Async Sub EditFileSystem()
         'Allowed file systems
         Dim allowedFileSystems As New List(Of FileSystem.FileSystemTypeEnum)
-        allowedFileSystems.Add(FileSystem.FileSystemTypeEnum.GoogleDrive)
-        allowedFileSystems.Add(FileSystem.FileSystemTypeEnum.LocalOrNetwork)
+        allowedFileSystems.Add(FileSystem.FileSystemTypeEnum.FTP)
+        allowedFileSystems.Add(FileSystem.FileSystemTypeEnum.DiskDrive)
         allowedFileSystems.Add(FileSystem.FileSystemTypeEnum.OneDrive)
         allowedFileSystems.Add(FileSystem.FileSystemTypeEnum.Dropbox)
 
@@ -167,8 +167,8 @@ Public Class BackupSettingsWindow
                 Catch ex As Exception
                 End Try
             ' The other types need no preparation before editing.
-            Case FileSystem.FileSystemTypeEnum.LocalOrNetwork
-            Case FileSystem.FileSystemTypeEnum.GoogleDrive
+            Case FileSystem.FileSystemTypeEnum.DiskDrive
+            Case FileSystem.FileSystemTypeEnum.FTP
             Case FileSystem.FileSystemTypeEnum.Dropbox
         End Select
 
@@ -310,10 +310,10 @@ Public Class BackupSettingsWindow
             Dim reserialized As String = JsonConvert.SerializeObject(selectedItem.Model)
             Dim syncItemType = selectedItem.Model.SyncItemType
             Select Case syncItemType
-                Case SyncItemTypesEnum.MediaItems
+                Case SyncItemTypesEnum.MediaIdRange
                     Dim model = JsonConvert.DeserializeObject(Of MediaSyncGroupMediaRange)(reserialized)
                     editItemsModel.ViewModel = New MediaSyncItemsViewModel With {.Model = model}
-                Case SyncItemTypesEnum.MediaTypeItems
+                Case SyncItemTypesEnum.MediaType
                     Dim model = JsonConvert.DeserializeObject(Of MediaSyncGroupMediaType)(reserialized)
                     editItemsModel.ViewModel = New MediaSyncItemsViewModel With {.Model = model}
             End Select

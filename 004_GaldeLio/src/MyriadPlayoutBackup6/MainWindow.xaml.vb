@@ -5,7 +5,7 @@ Imports GaldeLio.MyriadDatabaseCore6.UI
 Imports GaldeLio.MyriadSyncCore6
 Imports GaldeLio.MyriadCore6
 Imports GaldeLio.Localisation
-Imports ___BRDebug = GaldeLio.Common6.Debug
+Imports ___BRDebug = GaldeLio.Common6.DebugCode
 Imports ___BRGeneral = GaldeLio.Localisation.General
 Imports ___BRMyriadResources = GaldeLio.My.Resources
 Imports ___BRLocalisationResources = GaldeLio.My.Resources
@@ -153,7 +153,6 @@ Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me
         ' Items is cast so that additions to the history grid can be watched.
         AddHandler DirectCast(HistoryListView.Items, System.Collections.Specialized.INotifyCollectionChanged).CollectionChanged, AddressOf HistoryListView_CollectionChanged
 
-        NotifyPropertyChanged("AppLog")
         NotifyPropertyChanged("BackupEngine")
 
     End With
@@ -232,14 +231,14 @@ Private Async Sub ExecuteEditMediaSync()
     Else
         ___BRDebug.EnterMethod()
         Dim engine As BackupEngine = BackupAppContext.Current.BackupEngine
-        Dim wasRunning As Boolean = (engine.BackupProvider.Status = SyncProviderStatusEnum.Running)
+        Dim wasRunning As Boolean = (engine.BackupProvider.Status = SyncProviderStatusEnum.Started)
         Await engine.ShutdownAsync
 
         ' Load up
         Dim settings As New GaldeLio.MyriadSyncCore6.PlayoutBackupSettings
         Await (settings.LoadProfileAsync(BackupAppContext.Current.SharedSettings.ProfileName, BackupAppContext.Current.BackupEngine.MyriadDatabase, True, True))
 
-        Dim syncProviderType As SyncProviderTypeEnum = engine.BackupProvider.ProviderType
+        Dim syncProviderType As SyncProvidersEnum = engine.BackupProvider.ProviderType
         Dim window As New BackupSettingsWindow
         window.Settings = settings
         window.Owner = Me
@@ -295,7 +294,7 @@ Private Sub BackupRestore()
         Exit Sub
     End If
     ' Any status other than Off blocks the restore, not just Running.
-    If BackupAppContext.Current.BackupEngine.BackupProvider.Status <> SyncProviderStatusEnum.Off Then
+    If BackupAppContext.Current.BackupEngine.BackupProvider.Status <> SyncProviderStatusEnum.Stopped Then
         MessageBox.Show(___BRMyriadResources.BackupResources.CannotRestoreMediaWhileRunningTurnOffMediaBackupFirstText, ___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
         Exit Sub
     End If
@@ -381,7 +380,7 @@ Private Sub MainWindow_StateChanged(sender As Object, e As EventArgs) Handles Me
     If WindowState = Windows.WindowState.Minimized AndAlso BackupAppContext.Current.BackupEngine.Settings.MinimiseToSystemTray Then
         Hide()
 
-        If BackupAppContext.Current.BackupEngine.BackupProvider Is Nothing OrElse BackupAppContext.Current.BackupEngine.BackupProvider.Status <> SyncProviderStatusEnum.Running Then
+        If BackupAppContext.Current.BackupEngine.BackupProvider Is Nothing OrElse BackupAppContext.Current.BackupEngine.BackupProvider.Status <> SyncProviderStatusEnum.Started Then
             ShowBalloonTip(String.Format(___BRLocalisationResources.GeneralResources.ValueIsStoppedText, BackupAppContext.Current.ApplicationInfo.ProductName), ___BRMyriadResources.BackupResources.NoMediaWillBeBackedUpText, BalloonIcon.Warning)
         Else
             ShowBalloonTip(My.Application.Info.ProductName, ___BRMyriadResources.BackupResources.MyriadPlayoutBackupIsRunningInTheBackgroundText, BalloonIcon.Info)

@@ -11,15 +11,14 @@ Namespace Notifications
     Public Property FailOrExceptionMessage As String
   End Class
 
-  Partial Public Class Subscription
-  End Class
-
   Partial Public Class NotificationManager
     Private ReadOnly _database As MyriadDatabase
     Public ReadOnly Property Triggered As New List(Of KeyValuePair(Of NotificationTypeEnum, NotificationParams))
+    Public ReadOnly Property Storage As Storage
 
     Public Sub New(database As MyriadDatabase)
       _database = database
+      Storage = New Storage(database)
     End Sub
 
     Public Function TriggerNotificationAsync(notifyType As NotificationTypeEnum, reference As Object, params As NotificationParams) As Task

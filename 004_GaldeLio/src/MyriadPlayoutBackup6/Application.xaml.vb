@@ -1,0 +1,53 @@
+Imports GaldeLio.MyriadDatabaseCore6
+Imports GaldeLio.MyriadSyncCore6
+
+Namespace MyriadPlayoutBackup6
+''' <summary>
+''' Starts the Playout Backup: profile (/Profile=name, /silent), shared settings, directory sign-in,
+''' the backup engine with its database, settings and provider, then the main window.
+''' </summary>
+Partial Class Application
+
+    Public ReadOnly Property Info As New Microsoft.VisualBasic.ApplicationServices.AssemblyInfo(GetType(Application).Assembly)
+
+    Private Async Sub Application_Startup(sender As Object, e As StartupEventArgs) Handles Me.Startup
+        Dim context = BackupAppContext.Current
+        context.CommandLineArgs = e.Args
+        context.CommandLineSilent = e.Args.Any(Function(a) a.Equals("/silent", StringComparison.OrdinalIgnoreCase))
+        Dim profileArg = e.Args.FirstOrDefault(Function(a) a.StartsWith("/Profile=", StringComparison.OrdinalIgnoreCase))
+        If profileArg IsNot Nothing AndAlso profileArg.Length > 9 Then context.ProfileName = profileArg.Substring(9)
+        context.ApplicationInfo = Info
+        context.AppName = Info.ProductName
+        context.Dispatcher = Dispatcher
+
+        context.SharedSettings = New SharedSettings
+        context.SharedSettings.LoadProfile(context.ProfileName, context.CommandLineSilent, If(context.CommandLineSilent, SharedSettings.LoadProfileReportingLevelFlags.None, SharedSettings.LoadProfileReportingLevelFlags.ALL))
+        context.LoggingBasePath = context.SharedSettings.FileLocations.LoggingBasePath
+        SharedMethods.CreateDirectory(context.LoggingBasePath, context.CommandLineSilent)
+
+        context.DirectoryDatabase = New Directory6.DirectoryDatabase
+        Await context.DirectoryDatabase.OpenDatabaseAsync()
+
+        Dim engine As New BackupEngine(True)
+        Dim database As New MyriadDatabase(Nothing, context.SharedSettings.FileLocations, context.DirectoryDatabase)
+        Dim settings As New PlayoutBackupSettings
+        Await settings.LoadProfileAsync(context.ProfileName, database, True, Not context.CommandLineSilent)
+        Await database.OpenDatabaseAsync(If(String.IsNullOrWhiteSpace(settings.MyriadDatabaseName), "Myriad", settings.MyriadDatabaseName), context.SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString, New OpenDatabaseParams(Not context.CommandLineSilent, context.CommandLineSilent))
+        engine.MyriadDatabase = database
+        engine.Settings = settings
+        engine.BackupProvider = New PlayoutBackupSyncProvider With {.Settings = settings, .Context = context}
+        context.BackupEngine = engine
+
+        Dim window As New MainWindow(context)
+        MainWindow = window
+        If context.CommandLineSilent Then window.WindowState = WindowState.Minimized
+        window.Show()
+        Await engine.StartupAsync()
+    End Sub
+
+    Private Async Sub Application_Exit(sender As Object, e As ExitEventArgs) Handles Me.Exit
+        Await BackupAppContext.Current.CloseContextAsync()
+    End Sub
+
+End Class
+End Namespace

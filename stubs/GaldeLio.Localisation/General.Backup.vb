@@ -1,0 +1,9 @@
+' Stand-in for GaldeLio.Localisation's general helpers.
+Partial Public Module General
+  ''' <summary>The running program's title (its assembly title, else its product name).</summary>
+  Public Function GetApplicationTitle() As String
+    Dim entry = If(Reflection.Assembly.GetEntryAssembly(), Reflection.Assembly.GetCallingAssembly())
+    Dim title = CType(Attribute.GetCustomAttribute(entry, GetType(Reflection.AssemblyTitleAttribute)), Reflection.AssemblyTitleAttribute)?.Title
+    Return If(String.IsNullOrEmpty(title), entry.GetName().Name, title)
+  End Function
+End Module
