@@ -154,12 +154,13 @@ Public Class BackupItemsWindow
 					End If
 
 					If syncGroups IsNot Nothing Then
-						' An existing range clashes when either end of this range falls inside it.
-						' For example, with 100 to 200 saved, 150 to 300 is rejected because 150
-						' lies inside. The entry itself is skipped by GUID, so re-confirming an
+						' An existing range clashes when either end of this range falls inside it,
+						' or when this range encloses it. For example, with 100 to 200 saved, 150
+						' to 300 is rejected because 150 lies inside, and 50 to 300 because it
+						' holds 100. The entry itself is skipped by GUID, so re-confirming an
 						' edited range does not clash with its own saved copy.
 						Dim completelyEnclosedGroups As List(Of MediaSyncGroupMediaRange) = syncGroups.Where(Function(l) (l.GUID.Equals(.GUID) = False) _
-																																			  AndAlso ((IsInRange(.MediaStartID, l.MediaStartID, l.MediaEndID) Or IsInRange(.MediaEndID, l.MediaStartID, l.MediaEndID)))).ToList()
+																																			  AndAlso ((IsInRange(.MediaStartID, l.MediaStartID, l.MediaEndID) Or IsInRange(.MediaEndID, l.MediaStartID, l.MediaEndID) Or IsInRange(l.MediaStartID, .MediaStartID, .MediaEndID)))).ToList()
 						If completelyEnclosedGroups.Count > 0 Then
 							MessageBox.Show(BackupResources.YouCannotHaveOverlappingMediaIdRangesErrorText, Me.Title, MessageBoxButton.OK, MessageBoxImage.Warning)
 							Exit Sub

@@ -281,6 +281,7 @@ Public Class BackupSettingsWindow
         'Add a new item
         Dim addItemsWindow As New BackupItemsWindow
         addItemsWindow.Owner = Me
+        addItemsWindow.MyriadDatabase = BackupAppContext.Current.BackupEngine.MyriadDatabase
         ' New items always start as a media range; the item dialog works on this view model.
         addItemsWindow.ViewModel = New MediaSyncItemsViewModel With {.Model = New MediaSyncGroupMediaRange}
         If addItemsWindow.ShowDialog Then
@@ -305,6 +306,7 @@ Public Class BackupSettingsWindow
             'Edit existing item
             Dim editItemsModel As New BackupItemsWindow
             editItemsModel.Owner = Me
+            editItemsModel.MyriadDatabase = BackupAppContext.Current.BackupEngine.MyriadDatabase
 
             'Reserialize from json so that it is a different instance that we are editing
             Dim reserialized As String = JsonConvert.SerializeObject(selectedItem.Model)

@@ -416,11 +416,12 @@ Public Class FileSystemWindow
 
             If Me.FileSystemType = FileSystem.FileSystemTypeEnum.FTP Then
                 Dim ftpSettings As FTPFileSystemSettings = Me.FileSystem.Settings
-                Dim ftpUri As New Uri($"{EnumFunctions.EnumDescription(ftpSettings.FtpProtocol)}{ftpSettings.Host}")
-                If String.IsNullOrWhiteSpace(ftpUri.ToString()) Then
+                ' The host is checked before the Uri is built, as an empty host can't make one.
+                If String.IsNullOrWhiteSpace(ftpSettings.Host) Then
                     MessageBox.Show(My.Resources.BackupResources.MustSpecifyTheFTPServerToBackupToText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
                     Exit Sub
                 End If
+                Dim ftpUri As New Uri($"{EnumFunctions.EnumDescription(ftpSettings.FtpProtocol)}{ftpSettings.Host}")
                 ' The host must not carry a port. Any colon is rejected.
                 If ftpSettings.Host.Contains(":") Then
                     MessageBox.Show(My.Resources.GeneralResources.FTPServerPathCannotContainPortNumberText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
@@ -594,8 +595,13 @@ Public Class FileSystemWindow
 
         Me.OneDriveAuthState = AuthStateEnum.Revoking
 
-        Await Me.OneDriveFileSystem.RevokeTokenAsync
-        Me.OneDriveAuthState = AuthStateEnum.Idle
+        Try
+            Await Me.OneDriveFileSystem.RevokeTokenAsync
+        Catch ex As Exception
+            ReportError(My.Resources.BackupResources.AuthenticatingWithOneDriveErrorText, ex, False)
+        Finally
+            Me.OneDriveAuthState = AuthStateEnum.Idle
+        End Try
 
     End Sub
 

@@ -83,6 +83,20 @@ Namespace Notifications
         Return CType(CInt(NotificationType) \ 1000 * 1000, NotificationTypeEnum)
       End Get
     End Property
+    <Newtonsoft.Json.JsonIgnore> Public ReadOnly Property NotificationTypeGroupDescription As String
+      Get
+        Return Common6.EnumDescription(NotificationTypeGroup)
+      End Get
+    End Property
+    ''' <summary>The recipients as one comma-separated text, for editing.</summary>
+    <Newtonsoft.Json.JsonIgnore> Public Property RecipientsText As String
+      Get
+        Return String.Join(", ", Recipients)
+      End Get
+      Set(value As String)
+        Recipients = If(value, "").Split(","c).Select(Function(r) r.Trim).Where(Function(r) r <> "").ToList
+      End Set
+    End Property
     Public ReadOnly Property NotificationClass As NotificationClassEnum
       Get
         Return GetNotificationClassForType(NotificationType)
