@@ -12,18 +12,49 @@ Public Class PlayoutBackupSettings
 
   Private _profileFile As String
 
-  Public Property FileSystems As New ObjectModel.ObservableCollection(Of FileSystem)
+  Private Sub NotifyPropertyChanged(name As String)
+    RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(name))
+  End Sub
+
+  Private _FileSystems As New ObjectModel.ObservableCollection(Of FileSystem)
+  Public Property FileSystems As ObjectModel.ObservableCollection(Of FileSystem)
+    Get
+      Return _FileSystems
+    End Get
+    Set(value As ObjectModel.ObservableCollection(Of FileSystem))
+      _FileSystems = value
+      NotifyPropertyChanged(NameOf(FileSystems))
+    End Set
+  End Property
   <JsonIgnore> Public ReadOnly Property EnabledFileSystems As List(Of FileSystem)
     Get
       Return FileSystems.Where(Function(f) f.Settings IsNot Nothing AndAlso f.Settings.IsEnabled).ToList
     End Get
   End Property
   Public Property MediaSyncItems As New List(Of MediaSyncGroupBase)
+  Private _TransferDBBackups As Boolean
   Public Property TransferDBBackups As Boolean
+    Get
+      Return _TransferDBBackups
+    End Get
+    Set(value As Boolean)
+      _TransferDBBackups = value
+      NotifyPropertyChanged(NameOf(TransferDBBackups))
+    End Set
+  End Property
   Public Property TransferDBBackupsSourcePath As String
   Public Property TransferDBBackupsMins As Integer = 60
   Public Property NotificationSubscriptions As New List(Of Notifications.Subscription)
+  Private _MyriadDatabaseName As String
   Public Property MyriadDatabaseName As String
+    Get
+      Return _MyriadDatabaseName
+    End Get
+    Set(value As String)
+      _MyriadDatabaseName = value
+      NotifyPropertyChanged(NameOf(MyriadDatabaseName))
+    End Set
+  End Property
   Public Property DeleteDelaySeconds As Integer = 300
   Public Property WriteDelaySeconds As Integer = 30
   Public Property FullCheckHours As Integer = 24

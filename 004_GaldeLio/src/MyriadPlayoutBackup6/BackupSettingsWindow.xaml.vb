@@ -87,8 +87,8 @@ Public Class BackupSettingsWindow
 
             'Only 1 file system of these types can be added at the moment
             Dim existingFileSystem = Settings.FileSystems.Where(Function(fs) fs.FileSystemType = addWindow.FileSystem.FileSystemType).FirstOrDefault
-            ' Only LocalOrNetwork and OneDrive are limited to one destination each; GoogleDrive
-            ' and Dropbox can be added repeatedly. Exiting here discards everything configured in
+            ' Only DiskDrive and OneDrive are limited to one destination each; FTP and Dropbox
+            ' can be added repeatedly. Exiting here discards everything configured in
             ' the add dialog.
             If existingFileSystem IsNot Nothing Then
                 Select Case existingFileSystem.FileSystemType
