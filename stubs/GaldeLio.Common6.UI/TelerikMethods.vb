@@ -18,8 +18,10 @@ Partial Public Class TelerikMethods
   End Sub
 
   ''' <summary>True only when a dark theme is in force, which the stand-in never applies.</summary>
-  Public Function IsDarkTheme() As Boolean
-    Return False
-  End Function
+  Public ReadOnly Property IsDarkTheme As Boolean
+    Get
+      Return False
+    End Get
+  End Property
 
 End Class

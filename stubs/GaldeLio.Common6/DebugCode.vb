@@ -6,6 +6,10 @@ Public Enum DebugMode
   Full
   Verbose
   Detailed
+  Trace
+  Sync
+  Notice
+  Important
 End Enum
 
 Public Enum DebugIndent

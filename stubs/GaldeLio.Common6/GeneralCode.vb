@@ -37,10 +37,6 @@ Partial Public Module GeneralCode
     End Try
   End Function
 
-  Public Function ToInvariantString(value As Object) As String
-    Return Convert.ToString(value, CultureInfo.InvariantCulture)
-  End Function
-
   Public Function IsSuccess(result As ResultBase) As Boolean
     Return result IsNot Nothing AndAlso result.FailOrExceptionMessage() = ""
   End Function
@@ -57,14 +53,6 @@ Partial Public Module GeneralCode
       fileName = fileName.Replace(c.ToString(), replacement)
     Next
     Return fileName
-  End Function
-
-  ''' <summary>The enum value's Description attribute, else its name.</summary>
-  <Runtime.CompilerServices.Extension>
-  Public Function EnumDescription(value As [Enum]) As String
-    Dim field = value.GetType().GetField(value.ToString())
-    Dim description = field?.GetCustomAttributes(GetType(ComponentModel.DescriptionAttribute), False).OfType(Of ComponentModel.DescriptionAttribute)().FirstOrDefault()
-    Return If(description?.Description, value.ToString())
   End Function
 
 End Module

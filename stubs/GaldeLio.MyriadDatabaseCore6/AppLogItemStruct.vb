@@ -23,6 +23,10 @@ Namespace Global.GaldeLio.MyriadMediaEngineCore6
     Public Property Source As String
     Public Property Message As String
 
+    Public Overrides Function ToString() As String
+      Return $"{DateTimeUtc.ToLocalTime:yyyy-MM-dd HH:mm:ss} {Source} {Message}"
+    End Function
+
   End Structure
 
 End Namespace

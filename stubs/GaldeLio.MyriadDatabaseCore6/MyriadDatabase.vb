@@ -19,7 +19,7 @@ Partial Public Class MyriadDatabase
   End Sub
 
   Public ReadOnly Property DirectoryDatabase As DirectoryDatabase
-  Public ReadOnly Property Media As MyriadMedia
+  Public ReadOnly Property Media As New MyriadMedia(Me)
   Public ReadOnly Property ImporterGroupStorage As ImporterGroupStorage
   Public Property LocationId As Integer
 
@@ -64,7 +64,6 @@ Partial Public Class MyriadDatabase
       ReportError($"Reading the settings of database {databaseName}", ex, params?.SilentMode)
       Return Task.FromResult(False)
     End Try
-    _Media = New MyriadMedia(folder)
     _ImporterGroupStorage = New ImporterGroupStorage(folder)
     _IsOpen = True
     Return Task.FromResult(True)
@@ -82,7 +81,6 @@ Partial Public Class MyriadDatabase
 
   Public Sub CloseDatabase()
     _IsOpen = False
-    _Media = Nothing
     _ImporterGroupStorage = Nothing
   End Sub
 
@@ -138,10 +136,11 @@ Partial Public Class MyriadDatabase
                                                   (params.SoftwareTypes Is Nothing OrElse params.SoftwareTypes.Contains(l.SoftwareType))).ToList())
   End Function
 
-  ''' <summary>The media item's audio file (Media\&lt;id&gt;.*), Nothing when the item has none.</summary>
+  ''' <summary>The media item's audio file, Nothing when there is no such item or it has none.</summary>
   Public Function GetMediaFilePath(mediaId As Integer) As String
-    If Media Is Nothing OrElse Not IO.Directory.Exists(Media.MediaFolder) Then Return Nothing
-    Return IO.Directory.GetFiles(Media.MediaFolder, $"{mediaId}.*").FirstOrDefault()
+    Dim item = Media.ReadItem(mediaId, False)
+    If item?.ContentFile Is Nothing Then Return Nothing
+    Return IO.Path.Combine(Media.MediaFolder, item.ContentFile)
   End Function
 
 End Class

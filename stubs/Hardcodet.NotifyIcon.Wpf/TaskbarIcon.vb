@@ -1,8 +1,9 @@
 ' Stand-in for Hardcodet's WPF tray icon (not served here): a Windows Forms NotifyIcon showing the
-' IconSource (else the program's own icon), the tooltip and balloon tips, opening the element's
-' ContextMenu on the chosen click.
+' IconSource (else the program's own icon), the tooltip and balloon tips; a double-click runs
+' DoubleClickCommand and the chosen click opens the element's ContextMenu.
 Imports System.Windows
 Imports System.Windows.Controls.Primitives
+Imports System.Windows.Input
 Imports System.Windows.Media
 
 <Assembly: System.Windows.Markup.XmlnsDefinition("http://www.hardcodet.net/taskbar", "Hardcodet.Wpf.TaskbarNotification")>
@@ -13,12 +14,19 @@ Namespace Global.Hardcodet.Wpf.TaskbarNotification
     Inherits FrameworkElement
     Implements IDisposable
 
+    Public Shared ReadOnly IconSourceProperty As DependencyProperty = DependencyProperty.Register(NameOf(IconSource), GetType(ImageSource), GetType(TaskbarIcon),
+      New PropertyMetadata(Nothing, Sub(d, e) DirectCast(d, TaskbarIcon).LoadIcon(TryCast(e.NewValue, ImageSource))))
+    Public Shared ReadOnly DoubleClickCommandProperty As DependencyProperty = DependencyProperty.Register(NameOf(DoubleClickCommand), GetType(ICommand), GetType(TaskbarIcon))
+
     Private ReadOnly _NotifyIcon As New System.Windows.Forms.NotifyIcon
 
     Public Property MenuActivation As PopupActivationMode = PopupActivationMode.RightClick
 
     Public Sub New()
       AddHandler _NotifyIcon.MouseUp, AddressOf NotifyIcon_MouseUp
+      AddHandler _NotifyIcon.DoubleClick, Sub()
+                                            If DoubleClickCommand?.CanExecute(Nothing) Then DoubleClickCommand.Execute(Nothing)
+                                          End Sub
       AddHandler Loaded, AddressOf ShowNotifyIcon
     End Sub
 
@@ -31,19 +39,31 @@ Namespace Global.Hardcodet.Wpf.TaskbarNotification
       _NotifyIcon.Visible = Visibility = Visibility.Visible
     End Sub
 
-    Private _IconSource As ImageSource
     Public Property IconSource As ImageSource
       Get
-        Return _IconSource
+        Return CType(GetValue(IconSourceProperty), ImageSource)
       End Get
       Set(value As ImageSource)
-        _IconSource = value
-        Try
-          Dim resource = Application.GetResourceStream(New Uri(value.ToString(), UriKind.RelativeOrAbsolute))
-          If resource IsNot Nothing Then _NotifyIcon.Icon = New System.Drawing.Icon(resource.Stream)
-        Catch ex As Exception
-          Trace.WriteLine($"Tray icon '{value}' could not be loaded: {ex.Message}")
-        End Try
+        SetValue(IconSourceProperty, value)
+      End Set
+    End Property
+
+    Private Sub LoadIcon(value As ImageSource)
+      If value Is Nothing Then Return
+      Try
+        Dim resource = Application.GetResourceStream(New Uri(value.ToString(), UriKind.RelativeOrAbsolute))
+        If resource IsNot Nothing Then _NotifyIcon.Icon = New System.Drawing.Icon(resource.Stream)
+      Catch ex As Exception
+        Trace.WriteLine($"Tray icon '{value}' could not be loaded: {ex.Message}")
+      End Try
+    End Sub
+
+    Public Property DoubleClickCommand As ICommand
+      Get
+        Return CType(GetValue(DoubleClickCommandProperty), ICommand)
+      End Get
+      Set(value As ICommand)
+        SetValue(DoubleClickCommandProperty, value)
       End Set
     End Property
 
@@ -67,6 +87,17 @@ Namespace Global.Hardcodet.Wpf.TaskbarNotification
 
     Public Sub ShowBalloonTip(title As String, message As String, icon As BalloonIcon)
       _NotifyIcon.ShowBalloonTip(5000, title, message, CType(icon, System.Windows.Forms.ToolTipIcon))
+    End Sub
+
+    ''' <summary>The NotifyIcon has no call to hide a balloon: hiding and showing the icon closes it.</summary>
+    Public Sub HideBalloonTip()
+      If _NotifyIcon.Visible Then
+        _NotifyIcon.Visible = False
+        _NotifyIcon.Visible = True
+      End If
+    End Sub
+
+    Public Sub ResetBalloonCloseTimer()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

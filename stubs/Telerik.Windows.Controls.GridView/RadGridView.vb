@@ -1,5 +1,5 @@
 ' Stand-in for Telerik UI for WPF's RadGridView and GridViewDataColumn (Telerik is not served here):
-' WPF's DataGrid and text column with the Telerik properties the XAML sets.
+' WPF's DataGrid and its columns with the Telerik properties the XAML sets and Telerik's selection event.
 Imports System.Collections.ObjectModel
 Imports System.Windows
 Imports System.Windows.Controls
@@ -22,6 +22,13 @@ Namespace Global.Telerik.Windows.Controls
         Return _Items
       End Get
     End Property
+
+    Public Shadows Event SelectionChanged As EventHandler(Of SelectionChangeEventArgs)
+
+    Protected Overrides Sub OnSelectionChanged(e As SelectionChangedEventArgs)
+      MyBase.OnSelectionChanged(e)
+      RaiseEvent SelectionChanged(Me, New SelectionChangeEventArgs(e.AddedItems, e.RemovedItems))
+    End Sub
 
     Public Property CanUserFreezeColumns As Boolean
     Public Property CanUserGroupColumns As Boolean
@@ -57,6 +64,28 @@ Namespace Global.Telerik.Windows.Controls
       End Set
     End Property
 
+  End Class
+
+  Partial Public Class SelectionChangeEventArgs
+    Inherits EventArgs
+    Public ReadOnly Property AddedItems As IList
+    Public ReadOnly Property RemovedItems As IList
+    Public Sub New(added As IList, removed As IList)
+      AddedItems = added
+      RemovedItems = removed
+    End Sub
+  End Class
+
+  Partial Public Class GridViewCheckBoxColumn
+    Inherits DataGridCheckBoxColumn
+    Public Property DataMemberBinding As BindingBase
+      Get
+        Return Binding
+      End Get
+      Set(value As BindingBase)
+        Binding = value
+      End Set
+    End Property
   End Class
 
 End Namespace

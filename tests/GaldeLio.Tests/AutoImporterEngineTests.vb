@@ -43,7 +43,7 @@ Public Class AutoImporterEngineTests
   End Function
 
   Private Function MediaFiles() As String()
-    Return If(Directory.Exists(_Db.Media.MediaFolder), Directory.GetFiles(_Db.Media.MediaFolder).Select(AddressOf Path.GetFileName).OrderBy(Function(f) f).ToArray(), {})
+    Return If(Directory.Exists(_Db.Media.MediaFolder), Directory.GetFiles(_Db.Media.MediaFolder, "*.wav").Select(AddressOf Path.GetFileName).OrderBy(Function(f) f).ToArray(), {})
   End Function
 
   <Fact>

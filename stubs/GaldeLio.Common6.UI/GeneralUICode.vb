@@ -25,4 +25,14 @@ Partial Public Module GeneralUICode
     Next
   End Sub
 
+  ''' <summary>Formats the element's bindings in the user's culture.</summary>
+  Public Sub SetFrameworkElementCulture(element As FrameworkElement)
+    element.Language = Markup.XmlLanguage.GetLanguage(Threading.Thread.CurrentThread.CurrentCulture.IetfLanguageTag)
+  End Sub
+
+  ''' <summary>Leaves only the close box: no minimise or maximise.</summary>
+  Public Sub RemoveWindowControlBoxes(window As Window)
+    window.ResizeMode = ResizeMode.NoResize
+  End Sub
+
 End Module

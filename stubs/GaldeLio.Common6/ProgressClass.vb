@@ -1,10 +1,6 @@
-' Stand-in for GaldeLio.Common6.UI's ProgressClass: the members the AutoImporter calls.
-Imports System.Windows
-Imports GaldeLio.Common6
+' Stand-in for GaldeLio.Common6's ProgressClass: the caption and percentage of the current action.
 Imports System.ComponentModel
 Imports System.Threading
-Imports System.Windows.Controls
-Imports System.Windows.Data
 
 Partial Public Class ProgressClass
   Implements INotifyPropertyChanged
@@ -36,6 +32,9 @@ Partial Public Class ProgressClass
   End Property
 
   Public Property IsFinished As Boolean
+
+  Public Sub New()
+  End Sub
 
   Public Sub New(caption As String)
     _CurrentActionCaption = caption
