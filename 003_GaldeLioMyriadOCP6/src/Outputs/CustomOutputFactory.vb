@@ -36,7 +36,7 @@ Namespace Outputs
                     newOutput.Settings = OcpShared.CreateSettingsFromFile(st, objIniFile, silentMode)
                     Return newOutput
 
-                Case OutputTypeEnum.IPSerialClient
+                Case OutputTypeEnum.IpSerial
                     Dim newOutput As New IpSerialOutput
                     newOutput.Settings = OcpShared.CreateSettingsFromFile(st, objIniFile, silentMode)
                     Return newOutput

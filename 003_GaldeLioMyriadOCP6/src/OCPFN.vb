@@ -1,0 +1,39 @@
+Imports GaldeLio.MyriadDatabaseCore6
+Imports GaldeLio.MyriadDatabaseCore6.OCP
+Imports GaldeLio.MyriadOCP6.OCP
+Imports GaldeLio.MyriadOCP6.Outputs
+
+''' <summary>Reading OCP stations and outputs from the database.</summary>
+Public Module OCPFN
+
+    ''' <summary>
+    ''' The station with its OCP settings (new ones named after the station when none are stored)
+    ''' and its outputs; Nothing when the database has no such station. Pro mode needs the station's
+    ''' enabler code to grant it and is off when standard mode is forced.
+    ''' </summary>
+    Public Async Function ReadOcpStationAsync(database As MyriadDatabase, stationId As Integer, forceStandardMode As Boolean, silentMode As Boolean) As Task(Of OCPStation)
+        Dim info = Await database.ReadStationInfoAsync(stationId, silentMode)
+        If info Is Nothing Then Return Nothing
+        Dim settings = If(Await database.OcpStorage.ReadStationSettingsAsync(stationId), New OCPStationSettings With {.StationReference = info.StationName})
+        Dim enablerCode = Await database.ReadStationEnablerCodeAsync(stationId, silentMode, False, True)
+        Dim station As New OCPStation(stationId, settings, Not forceStandardMode AndAlso enablerCode IsNot Nothing AndAlso enablerCode.OcpPro)
+        For Each outputInfo In Await database.OcpStorage.ReadOutputInfosAsync(stationId)
+            Try
+                Dim output = Await ReadOutputAsync(outputInfo.Reference, database)
+                If output IsNot Nothing Then station.AddOutput(output)
+            Catch ex As Exception
+                ___BRDebug.ReportError($"Reading output {outputInfo.Reference} of station {stationId}", ex, silentMode)
+            End Try
+        Next
+        Return station
+    End Function
+
+    ''' <summary>The output stored under the reference, or Nothing when there is none.</summary>
+    Public Async Function ReadOutputAsync(reference As Integer, database As MyriadDatabase) As Task(Of OcpOutputBase)
+        Dim settings = Await database.OcpStorage.ReadOutputSettingsAsync(reference)
+        Dim output = OcpOutputBase.CreateFromSettings(settings)
+        If output IsNot Nothing Then output.Reference = reference
+        Return output
+    End Function
+
+End Module

@@ -1,0 +1,52 @@
+' Stand-in for GaldeLio.MyriadDatabaseCore6's OcpShared (Myriad database library): the licence rule
+' for outputs and output settings read from a custom output's .ini file.
+' Licence: outside pro mode (which the stand-in licence never grants) only one output of each of
+' the standard types (HTTP, IP/serial, file/FTP, GaldeLio) is allowed per station.
+Imports GaldeLio.MyriadDatabaseCore6.OCP.Outputs
+
+Namespace OCP
+
+  Public Class OcpShared
+
+    Private Shared ReadOnly StandardTypes As OutputTypeEnum() = {OutputTypeEnum.Http, OutputTypeEnum.IpSerial, OutputTypeEnum.FileFtp, OutputTypeEnum.GaldeLio}
+
+    ''' <summary>summary: the number of outputs of each type the station has, the checked one included.</summary>
+    Public Shared Function IsOutputAllowed(isProMode As Boolean, summary As Dictionary(Of OutputTypeEnum, Integer), outputType As OutputTypeEnum, baseType As OutputTypeEnum, outputTypeReference As String) As OutputIsAllowedResultEnum
+      If isProMode Then Return OutputIsAllowedResultEnum.Allowed
+      If Not StandardTypes.Contains(outputType) Then Return OutputIsAllowedResultEnum.No
+      Dim count As Integer
+      If summary IsNot Nothing Then summary.TryGetValue(outputType, count)
+      Return If(count <= 1, OutputIsAllowedResultEnum.Allowed, OutputIsAllowedResultEnum.No)
+    End Function
+
+    ''' <summary>Settings from a custom output's .ini file: [General] Name, [Settings] keys; Nothing for other types.</summary>
+    Public Shared Function CreateSettingsFromFile(outputType As OutputTypeEnum, iniFile As cINIFile, silentMode As Boolean) As OcpOutputSettingsBase
+      Dim result As OcpOutputSettingsBase
+      Select Case outputType
+        Case OutputTypeEnum.Http
+          result = New HttpOutputSettings With {
+            .Host = iniFile.ReadString("Settings", "Host", ""),
+            .Port = iniFile.ReadInteger("Settings", "Port", 80),
+            .Url = iniFile.ReadString("Settings", "Url", ""),
+            .Method = CType(iniFile.ReadInteger("Settings", "Method", 0), HttpOutputSettings.HttpRequestTypeEnum),
+            .Protocol = CType(iniFile.ReadInteger("Settings", "Protocol", 0), HttpOutputSettings.HttpProtocolEnum)}
+        Case OutputTypeEnum.IpSerial
+          result = New IpSerialOutputSettings With {
+            .Mode = CType(iniFile.ReadInteger("Settings", "Mode", 1), IpSerialOutputSettings.IpSerialTypeEnum),
+            .NetworkAddress = iniFile.ReadString("Settings", "NetworkAddress", ""),
+            .NetworkPort = iniFile.ReadInteger("Settings", "NetworkPort", 0),
+            .ComPort = iniFile.ReadString("Settings", "ComPort", "COM1"),
+            .SerialSettings = iniFile.ReadString("Settings", "SerialSettings", "9600,8,0,1")}
+        Case Else
+          Return Nothing
+      End Select
+      result.Name = iniFile.ReadString("General", "Name", "")
+      result.OutputTypeReference = result.Name
+      result.BaseOutputType = outputType
+      result.SimpleTextFormat = iniFile.ReadString("Settings", "Format", "")
+      Return result
+    End Function
+
+  End Class
+
+End Namespace
