@@ -266,10 +266,10 @@ Public Class OCPStationSettingsViewModel
 
     Public Property UpdateDabOutputsPeriod As Integer
         Get
-            Return _Model.UpdateDabOutputPeriod
+            Return _Model.UpdateDabOutputsPeriod
         End Get
         Set(value As Integer)
-            _Model.UpdateDabOutputPeriod = value
+            _Model.UpdateDabOutputsPeriod = value
         End Set
     End Property
 
