@@ -1,6 +1,6 @@
 Imports System.Collections.ObjectModel
 Imports GaldeLio.MyriadDatabaseCore6
-Imports GaldeLio.MyriadDatabaseCore6.Stations.Settings.Connections
+Imports OcpConnection = GaldeLio.MyriadDatabaseCore6.Stations.Settings.Connections.OcpSettings
 Imports GaldeLio.MyriadOCP6.OCP
 
 ''' <summary>
@@ -23,7 +23,7 @@ Public Class OcpEngine
 
     Public Async Function AddStationAsync(database As MyriadDatabase, station As OCPStation) As Task
         Dim port = Await Task.Run(Function()
-                                      Dim connection = database.GetStationSettings(station.StationId, True)?.Connections.OfType(Of OcpSettings).
+                                      Dim connection = database.GetStationSettings(station.StationId, True)?.Connections.OfType(Of OcpConnection).
                                           FirstOrDefault(Function(c) c.IsEnabled AndAlso c.SendNowPlayingInformation AndAlso
                                                              String.Equals(c.StationReference, station.Settings.StationReference, StringComparison.InvariantCultureIgnoreCase))
                                       Return If(connection Is Nothing, 0, FeedBasePort + connection.ConnectionNumber)

@@ -6,6 +6,10 @@ Partial Public Module DebugCode
     Return $"{action}: {ex?.Message}"
   End Function
 
+  Public Sub Append(message As String)
+    Append(message, DebugMode.Normal, DebugIndent.None)
+  End Sub
+
   Public Sub EnterMethod2(mode As DebugMode, message As String)
     Append($"Enter {message}", mode, DebugIndent.Indent)
   End Sub

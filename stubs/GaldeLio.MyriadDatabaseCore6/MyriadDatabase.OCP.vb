@@ -15,6 +15,13 @@ Partial Public Class MyriadDatabase
 
   Public Property DatabaseName As String = ""
 
+  ''' <summary>The database's file locations (social media files under the data folder).</summary>
+  Public ReadOnly Property FileLocations As SharedSettings.FileLocationSettings
+    Get
+      Return New SharedSettings.FileLocationSettings With {.Data = DataFolder, .Social = Path.Combine(DataFolder, "Social")}
+    End Get
+  End Property
+
   Private _OcpStorage As OcpStorage
   Public ReadOnly Property OcpStorage As OcpStorage
     Get

@@ -1,0 +1,93 @@
+Imports System.Windows
+Imports GaldeLio.MyriadDatabaseCore6
+Imports NetSparkleUpdater
+
+''' <summary>
+''' Myriad OCP. Start: /Profile=name picks the profile (Profile1 by default), /silent shows no
+''' messages and starts minimised, /ForceStandardMode runs every station in standard mode. The
+''' profile's shared settings, the directory sign-in, the database, OcpSettings and the stations
+''' are loaded and started before the main window opens; ShutdownApplicationAsync stops them.
+''' </summary>
+Partial Public Class Application
+    Inherits System.Windows.Application
+
+    Public Enum ExitCodesEnum
+        Ok = 0
+        StartupFailed = 1
+    End Enum
+
+    Public CmdLineSilent As Boolean = False
+
+    Public Property ForceStandardMode As Boolean
+    Public Property SharedSettings As SharedSettings
+    Public Property MyriadDatabase As MyriadDatabase
+    Public Property OcpSettings As OcpSettings
+    Public Property OcpEngine As OcpEngine
+    Public WithEvents DirectoryDatabase As Directory6.DirectoryDatabase
+    Friend SparkleHandler As SparkleUpdater
+
+    Private _ExitInProgress As Boolean
+    Public Property ExitInProgress As Boolean
+        Get
+            Return _ExitInProgress
+        End Get
+        Friend Set(value As Boolean)
+            _ExitInProgress = value
+        End Set
+    End Property
+
+    Friend ReadOnly Property Info() As Microsoft.VisualBasic.ApplicationServices.AssemblyInfo
+        Get
+            Return New Microsoft.VisualBasic.ApplicationServices.AssemblyInfo(System.Reflection.Assembly.GetExecutingAssembly())
+        End Get
+    End Property
+
+    ''' <summary>The value of a /name=value argument, or Nothing.</summary>
+    Private Shared Function GetArgument(args As String(), name As String) As String
+        Dim prefix = "/" & name & "="
+        Return args.Where(Function(a) a.StartsWith(prefix, StringComparison.OrdinalIgnoreCase)).Select(Function(a) a.Substring(prefix.Length).Trim(""""c)).FirstOrDefault
+    End Function
+
+    Private Async Sub Application_Startup(sender As Object, e As StartupEventArgs) Handles Me.Startup
+        ___BRDebug.EnterMethod()
+        Dim args = e.Args
+        CmdLineSilent = args.Any(Function(a) a.Equals("/silent", StringComparison.OrdinalIgnoreCase))
+        ForceStandardMode = args.Any(Function(a) a.Equals("/ForceStandardMode", StringComparison.OrdinalIgnoreCase))
+        Dim profileName = If(GetArgument(args, "Profile"), "Profile1")
+        ShutdownMode = ShutdownMode.OnExplicitShutdown
+
+        Try
+            SharedSettings = New SharedSettings
+            SharedSettings.LoadProfile(profileName, CmdLineSilent, SharedSettings.LoadProfileReportingLevelFlags.All)
+            DirectoryDatabase = New Directory6.DirectoryDatabase
+
+            MyriadDatabase = New MyriadDatabase With {.DataFolder = SharedSettings.FileLocations.Data}
+            OcpSettings = New OcpSettings
+            Await OcpSettings.LoadProfileAsync(SharedSettings.ProfileName, CmdLineSilent)
+            If String.IsNullOrWhiteSpace(OcpSettings.InitialDatabase) Then
+                OcpSettings.InitialDatabase = "Myriad"
+                OcpSettings.SaveProfile()
+            End If
+            MyriadDatabase.DatabaseName = OcpSettings.InitialDatabase
+
+            OcpEngine = New OcpEngine
+            Await OcpEngine.StartAsync(MyriadDatabase, OcpSettings.Stations, ForceStandardMode, CmdLineSilent)
+
+            SparkleHandler = New SparkleUpdater
+        Catch ex As Exception
+            ___BRDebug.ReportError("Starting Myriad OCP", ex, CmdLineSilent)
+            Shutdown(ExitCodesEnum.StartupFailed)
+            Return
+        End Try
+        ShowMainWindow()
+        ___BRDebug.ExitMethod()
+    End Sub
+
+    Public Async Function ShutdownApplicationAsync(exitCode As ExitCodesEnum, silentMode As Boolean) As Task
+        ExitInProgress = True
+        Await Task.Run(Sub() OcpEngine?.Stop())
+        SparkleHandler?.Dispose()
+        Shutdown(exitCode)
+    End Function
+
+End Class
