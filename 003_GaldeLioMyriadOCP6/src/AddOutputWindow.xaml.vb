@@ -278,7 +278,7 @@ Public Class AddOutputWindow
         OutputType = OutputTypeInfos.FirstOrDefault
     End Sub
 
-    Private Async Function ListOutputTypesAsync() As Threading.Tasks.Task
+    Private Async Function ListOutputTypesAsync() As Task
         OutputTypeInfos = Await MyriadDatabaseCore6.OCP.OcpShared.GetOutputTypesAsync(_Station.IsProMode, _Station.GetOutputsSummary())
 
         ' Icons are only filled where the type info has none. Crispin, PSD and unlisted types

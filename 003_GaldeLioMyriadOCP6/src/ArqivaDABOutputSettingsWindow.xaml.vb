@@ -33,7 +33,7 @@ Public Class ArqivaDABOutputSettingsWindow : Implements INotifyPropertyChanged
 
     Private Sub ArqivaDABOutputSettingsWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' Need to set this so things like DateTimePicker localise.
-        Me.Language = Markup.XmlLanguage.GetLanguage(Threading.Thread.CurrentThread.CurrentCulture.Name)
+        Me.Language = Markup.XmlLanguage.GetLanguage(System.Threading.Thread.CurrentThread.CurrentCulture.Name)
 
         RemoveWindowControlBoxes(Me)
 
@@ -117,7 +117,7 @@ Public Class ArqivaDABOutputSettingsWindow : Implements INotifyPropertyChanged
 
     Private Sub AddAltString()
         Dim txt As String = ""
-        If GoodInputbox.Show(Me, My.Resources.OCPResources.EnterStringToAddToAlternateStringsText, txt, "", My.Resources.OCPResources.AddAlternateStringText, New GoodInputBoxParams(GoodInputBoxParams.ValidCharsEnum.Any)) Then
+        If GoodInputbox.Show(Me, My.Resources.OCPResources.EnterStringToAddToAlternateStringsText, txt, "", My.Resources.OCPResources.AddAlternateStringText, New GoodInputBoxParams(GoodInputBoxParams.ValidCharsEnum.All)) Then
             If Not String.IsNullOrWhiteSpace(txt) Then
                 ' All checks are internal to the OCP code.
                 Me.ViewModel.AlternateStrings.Add(txt)

@@ -187,7 +187,7 @@ Public Class DABOutputSettingsWindow
         Catch ex As Exception
             ' A failed save also leaves the dialog open. Reference is still 0 then, so a retry
             ' still adds the output.
-            BRDebug.ReportError(OCPResources.SavingTheOutputSettingsErrorText, ex, False)
+            ___BRDebug.ReportError(OCPResources.SavingTheOutputSettingsErrorText, ex, False)
         End Try
     End Sub
 End Class

@@ -7,7 +7,6 @@ Imports GaldeLio.Common6.UI
 Imports GaldeLio.Localisation
 Imports GaldeLio.MyriadOCP6.My.Resources
 Imports GaldeLio.MyriadCore6
-Imports GaldeLio.MyriadOCP6.My.Resources
 Imports GaldeLio.MyriadDatabaseCore6.OCP.Outputs
 Imports Telerik.Windows.Controls
 Imports Telerik.Windows.Data
@@ -220,6 +219,9 @@ Public Class FileFtpOutputSettingsWindow
     Private Async Sub OkButton_Click(sender As Object, e As RoutedEventArgs) Handles OkButton.Click
         Dim newStationOutput As Boolean = ViewModel.Model.Reference = 0
 
+        'set password from passwordTextbox
+        ViewModel.Model.Settings.Password = PasswordTextbox.Password
+
         Try
             ' Validation runs before anything is written; on failure the window stays open for
             ' correction.
@@ -234,9 +236,6 @@ Public Class FileFtpOutputSettingsWindow
             Dim msg As String = String.Format(OCPResources.NotAddedAnyFilesToOutputDoYouWantToContinuePromptText, vbLf)
             If TopMostMessageBox.Show(msg, GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.No Then Exit Sub
         End If
-
-        'set password from passwordTextbox
-        ViewModel.Model.Settings.Password = PasswordTextbox.Password
 
         Dim saved As Boolean = False
         Try
@@ -254,9 +253,9 @@ Public Class FileFtpOutputSettingsWindow
             ReportError(OCPResources.SavingTheOutputSettingsErrorText, ex, False)
         End Try
 
-        ' Setting DialogResult closes the window, so a failed save closes it with False after
-        ' the error is reported.
-        DialogResult = saved
+        ' Setting DialogResult closes the window, so it is set only after a successful save; a
+        ' failed save leaves the window open after the error is reported.
+        If saved Then DialogResult = True
     End Sub
 
     ''' <summary>

@@ -66,7 +66,7 @@ Public Class HttpOutputSettingsWindow
 
         ViewModel = vm
 
-        PasswordTextBox.Password = DirectCast(ViewModel.Model.Settings, OCP.Outputs.OcpOutputSettingsBase).Password
+        PasswordTextBox.Password = DirectCast(ViewModel.Model.Settings, MyriadDatabaseCore6.OCP.Outputs.OcpOutputSettingsBase).Password
 
     End Sub
 
@@ -89,13 +89,13 @@ Public Class HttpOutputSettingsWindow
     Private Sub ShowFormatCreator()
 
         Dim fcw = New FormatCreatorWindow(ViewModel.Model.Station) With {.Owner = Me}
-        fcw.FormatText = DirectCast(ViewModel.Model.Settings, OCP.Outputs.OcpOutputSettingsBase).SimpleTextFormat
+        fcw.FormatText = DirectCast(ViewModel.Model.Settings, MyriadDatabaseCore6.OCP.Outputs.OcpOutputSettingsBase).SimpleTextFormat
 
         Dim result = fcw.ShowDialog()
         ' ShowDialog returns a nullable Boolean; only True replaces the format, so Cancel keeps
         ' the old text.
         If result IsNot Nothing AndAlso result Then
-            DirectCast(ViewModel.Model.Settings, OCP.Outputs.OcpOutputSettingsBase).SimpleTextFormat = fcw.FormatText
+            DirectCast(ViewModel.Model.Settings, MyriadDatabaseCore6.OCP.Outputs.OcpOutputSettingsBase).SimpleTextFormat = fcw.FormatText
         End If
 
     End Sub
@@ -161,9 +161,9 @@ Public Class HttpOutputSettingsWindow
         ' is not changed just by opening the dialog.
         If Me._loaded Then
             ' Default values for http and https protocols
-            If ViewModel.Protocol = OCP.Outputs.HttpOutputSettings.HttpProtocolEnum.HTTP AndAlso ViewModel.Port = 443 Then
+            If ViewModel.Protocol = MyriadDatabaseCore6.OCP.Outputs.HttpOutputSettings.HttpProtocolEnum.Http AndAlso ViewModel.Port = 443 Then
                 ViewModel.Port = 80
-            ElseIf ViewModel.Protocol = OCP.Outputs.HttpOutputSettings.HttpProtocolEnum.SSLHTTPS AndAlso ViewModel.Port = 80 Then
+            ElseIf ViewModel.Protocol = MyriadDatabaseCore6.OCP.Outputs.HttpOutputSettings.HttpProtocolEnum.Https AndAlso ViewModel.Port = 80 Then
                 ViewModel.Port = 443
             End If
         End If
@@ -190,6 +190,9 @@ Public Class HttpOutputSettingsWindow
         ' The edited list is copied into the settings first, so that validation checks what the
         ' user sees.
         ViewModel.Model.Settings.AlternateStrings = ViewModel.AlternateStrings.ToList
+        ' The password box is not bound; its text is copied here by hand, before validation sees
+        ' the settings.
+        DirectCast(ViewModel.Model.Settings, MyriadDatabaseCore6.OCP.Outputs.OcpOutputSettingsBase).Password = PasswordTextBox.Password
 
         Try
 
@@ -204,15 +207,11 @@ Public Class HttpOutputSettingsWindow
 
         End Try
 
-        ' The password box is not bound; its text is copied here by hand, and only once validation
-        ' has passed.
-        DirectCast(ViewModel.Model.Settings, OCP.Outputs.OcpOutputSettingsBase).Password = PasswordTextBox.Password
-
         Try
             Await My.Application.MyriadDatabase.OcpStorage.WriteOutputSettingsAsync(ViewModel.Model.Station.StationId, ViewModel.Model.OutputType, ViewModel.Model.Settings, Nothing)
 
             If isnew Then
-                ViewModel.Model.Reference = DirectCast(ViewModel.Model.Settings, OCP.Outputs.OcpOutputSettingsBase).DBReference
+                ViewModel.Model.Reference = DirectCast(ViewModel.Model.Settings, MyriadDatabaseCore6.OCP.Outputs.OcpOutputSettingsBase).DBReference
                 ViewModel.Model.Station.AddOutput(ViewModel.Model)
             End If
 

@@ -4,7 +4,7 @@ Imports GaldeLio.MyriadOCP6.OCP
 Imports GaldeLio.MyriadOCP6.Outputs
 
 ''' <summary>Reading OCP stations and outputs from the database.</summary>
-Public Module OCPFN
+Partial Public Module OCPFN
 
     ''' <summary>
     ''' The station with its OCP settings (new ones named after the station when none are stored)

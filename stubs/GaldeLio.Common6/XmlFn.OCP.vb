@@ -19,6 +19,7 @@ Partial Public Module XmlFn
     Dim element = parent?.Element(name)
     If element Is Nothing Then Return defaultValue
     Try
+      If GetType(T).IsEnum Then Return CType([Enum].Parse(GetType(T), element.Value, True), T)
       Return CType(Convert.ChangeType(element.Value, GetType(T), Globalization.CultureInfo.InvariantCulture), T)
     Catch ex As Exception
       Return defaultValue

@@ -25,6 +25,17 @@ Public Class OCPSettingsViewModelTests
   End Sub
 
   <Fact>
+  Public Async Function AddOutputTypes_StandardModeOffersOnlyTheOutputsTheLicenceAllows() As Task
+    Dim station As New OCPStation(1, New OCPStationSettings, False)
+    station.AddOutput(New HttpOutput)
+
+    Dim types = Await OcpShared.GetOutputTypesAsync(station.IsProMode, station.GetOutputsSummary)
+
+    Assert.Equal({OutputTypeEnum.IpSerial, OutputTypeEnum.FileFtp, OutputTypeEnum.GaldeLio}, types.Where(Function(t) t.IsAvailable).Select(Function(t) t.Type).ToArray)
+    Assert.Contains(types, Function(t) t.Type = OutputTypeEnum.Dab AndAlso Not t.IsAvailable)
+  End Function
+
+  <Fact>
   Public Sub CustomOutputFactory_BuildsTheOutputTheIniNames()
     Dim file = Path.GetTempFileName()
     Try

@@ -10,7 +10,8 @@ Namespace Outputs
     ''' <summary>
     ''' Writes each file: the source file (a template) with its tags filled in, or the file's text
     ''' format when it has no source file, to the destination file in the chosen text encoding. With
-    ''' PublishToFtp on, each written file is then uploaded to the FTP server's root folder.
+    ''' PublishToFtp on, each written file is then uploaded to the FTP server's root folder. A file
+    ''' may also get no-cache and refresh meta tags and a numbered copy (name1.ext, name2.ext, ...).
     ''' </summary>
     Public Class FileFtpOutput
         Inherits OcpOutputBase
@@ -78,14 +79,32 @@ Namespace Outputs
             Dim written As New List(Of String)
             For Each file In Settings.Files
                 Dim isXml = {".xml", ".htm", ".html"}.Contains(Path.GetExtension(file.DestinationFile).ToLowerInvariant)
-                Dim contents = ProcessFormat(Template(file), If(isXml, OcpStringEncodingEnum.Xml, OcpStringEncodingEnum.None))
+                Dim contents = AddHeadTags(ProcessFormat(Template(file), If(isXml, OcpStringEncodingEnum.Xml, OcpStringEncodingEnum.None)), file)
                 Dim folder = Path.GetDirectoryName(file.DestinationFile)
                 If folder <> "" Then Directory.CreateDirectory(folder)
                 IO.File.WriteAllText(file.DestinationFile, contents, FileEncoding)
                 written.Add(file.DestinationFile)
+                If file.CreateNumberedVersions Then
+                    Dim numbered = Path.Combine(folder, Path.GetFileNameWithoutExtension(file.DestinationFile) & (_UpdateNumber + 1) & Path.GetExtension(file.DestinationFile))
+                    IO.File.WriteAllText(numbered, contents, FileEncoding)
+                    written.Add(numbered)
+                End If
             Next
+            _UpdateNumber += 1
             If Settings.PublishToFtp Then Await UploadAsync(written)
             Return New OutputStatus(0, $"Wrote {String.Join(", ", written)}{If(Settings.PublishToFtp, " and uploaded them to " & Settings.FtpServer, "")}", text)
+        End Function
+
+        Private _UpdateNumber As Integer
+
+        ''' <summary>The no-cache and refresh meta tags a file asks for, put after &lt;head&gt; (or first when there is none).</summary>
+        Private Shared Function AddHeadTags(contents As String, file As FileFtpFileSettings) As String
+            Dim tags = ""
+            If file.AddNoCacheTags Then tags &= "<meta http-equiv=""Cache-Control"" content=""no-cache""><meta http-equiv=""Pragma"" content=""no-cache""><meta http-equiv=""Expires"" content=""0"">"
+            If file.AddRefreshTag Then tags &= $"<meta http-equiv=""refresh"" content=""{file.RefreshTagValue}"">"
+            If tags = "" Then Return contents
+            Dim head = contents.IndexOf("<head>", StringComparison.OrdinalIgnoreCase)
+            Return If(head < 0, tags & contents, contents.Insert(head + 6, tags))
         End Function
 
         Private Async Function UploadAsync(files As List(Of String)) As Task

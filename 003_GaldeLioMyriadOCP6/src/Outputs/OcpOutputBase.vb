@@ -122,24 +122,31 @@ Namespace Outputs
             Return result
         End Function
 
-        ''' <summary>&lt;outputSettings outputType="..."&gt; holding the settings as XML.</summary>
+        ''' <summary>
+        ''' &lt;outputSettings&gt; with the type, base type and type reference (read by the add output
+        ''' window's import) and the settings as XML in &lt;settings&gt;.
+        ''' </summary>
         Public Function ToXElement() As XElement
             Dim doc As New XDocument
             Using writer = doc.CreateWriter
                 Call New XmlSerializer(Settings.GetType).Serialize(writer, Settings)
             End Using
-            Return New XElement("outputSettings", New XAttribute("outputType", OutputType.ToString), doc.Root)
+            Return New XElement("outputSettings",
+                                New XElement("type", OutputType.ToString),
+                                New XElement("baseOutputType", Settings.BaseOutputType.ToString),
+                                New XElement("outputTypeReference", Settings.OutputTypeReference),
+                                New XElement("settings", doc.Root))
         End Function
 
         Public Shared Function CreateFromXElement(element As XElement) As OcpOutputBase
             Dim outputType As OutputTypeEnum
-            If element Is Nothing OrElse Not [Enum].TryParse(element.Attribute("outputType")?.Value, True, outputType) Then Return Nothing
+            If element Is Nothing OrElse Not [Enum].TryParse(element.Element("type")?.Value, True, outputType) Then Return Nothing
             Return Create(outputType)
         End Function
 
         ''' <summary>Reads the settings written by ToXElement; the reference is not taken over.</summary>
         Public Sub LoadFromXElement(element As XElement)
-            Dim settingsElement = element.Elements.FirstOrDefault
+            Dim settingsElement = element.Element("settings")?.Elements.FirstOrDefault
             If settingsElement Is Nothing Then Return
             Using reader = settingsElement.CreateReader
                 Dim loaded = CType(New XmlSerializer(Settings.GetType).Deserialize(reader), OcpOutputSettingsBase)

@@ -10,6 +10,37 @@ Namespace OCP
 
     Private Shared ReadOnly StandardTypes As OutputTypeEnum() = {OutputTypeEnum.Http, OutputTypeEnum.IpSerial, OutputTypeEnum.FileFtp, OutputTypeEnum.GaldeLio}
 
+    Private Shared ReadOnly PremadeTypes As OutputTypeEnum() = {OutputTypeEnum.Http, OutputTypeEnum.IpSerial, OutputTypeEnum.FileFtp, OutputTypeEnum.GaldeLio,
+                                                                  OutputTypeEnum.Dab, OutputTypeEnum.ArqivaDab, OutputTypeEnum.DABify}
+
+    ''' <summary>
+    ''' The premade output types, then the custom outputs (CustomOutputs\*.ini beside the program,
+    ''' [General] Name and Type); IsAvailable tells whether the licence allows one more of each.
+    ''' </summary>
+    Public Shared Function GetOutputTypesAsync(isProMode As Boolean, summary As Dictionary(Of OutputTypeEnum, Integer)) As Threading.Tasks.Task(Of List(Of OutputTypeInfo))
+      Return Threading.Tasks.Task.Run(
+        Function()
+          Dim allowed = Function(t As OutputTypeEnum)
+                          Dim plusOne = New Dictionary(Of OutputTypeEnum, Integer)(If(summary, New Dictionary(Of OutputTypeEnum, Integer)))
+                          plusOne(t) = If(plusOne.ContainsKey(t), plusOne(t), 0) + 1
+                          Return IsOutputAllowed(isProMode, plusOne, t, OutputTypeEnum.None, "") = OutputIsAllowedResultEnum.Allowed
+                        End Function
+          Dim result = PremadeTypes.Select(Function(t) New OutputTypeInfo With {.Type = t, .TypeInfoType = OutputTypeInfo.TypeInfoEnum.PremadeOutput,
+                                                                                 .Text = GaldeLio.Common6.EnumFunctions.EnumDescription(t), .IsAvailable = allowed(t)}).ToList
+          Dim folder = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CustomOutputs")
+          If IO.Directory.Exists(folder) Then
+            For Each file In IO.Directory.GetFiles(folder, "*.ini")
+              Dim ini As New cINIFile(file)
+              Dim type As OutputTypeEnum
+              If Not [Enum].TryParse(ini.ReadString("General", "Type", ""), True, type) Then Continue For
+              result.Add(New OutputTypeInfo With {.Type = type, .TypeInfoType = OutputTypeInfo.TypeInfoEnum.VBControl, .IniFilename = file,
+                                                  .Text = ini.ReadString("General", "Name", IO.Path.GetFileNameWithoutExtension(file)), .IsAvailable = allowed(type)})
+            Next
+          End If
+          Return result
+        End Function)
+    End Function
+
     ''' <summary>summary: the number of outputs of each type the station has, the checked one included.</summary>
     Public Shared Function IsOutputAllowed(isProMode As Boolean, summary As Dictionary(Of OutputTypeEnum, Integer), outputType As OutputTypeEnum, baseType As OutputTypeEnum, outputTypeReference As String) As OutputIsAllowedResultEnum
       If isProMode Then Return OutputIsAllowedResultEnum.Allowed

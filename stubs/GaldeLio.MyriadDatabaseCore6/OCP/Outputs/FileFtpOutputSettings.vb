@@ -35,7 +35,6 @@ Namespace OCP.Outputs
 
     Public Overrides Sub ValidateSettings()
       MyBase.ValidateSettings()
-      If Files.Count = 0 Then Throw New ArgumentException("At least one file is required.")
       If PublishToFtp Then ValidateHostPort(FtpServer, FtpPort)
       For Each f In Files
         f.ValidateSettings(PublishToFtp)
@@ -48,6 +47,10 @@ Namespace OCP.Outputs
     Public Property SourceFile As String = ""
     Public Property DestinationFile As String = ""
     Public Property SimpleTextFormat As String = ""
+    Public Property AddNoCacheTags As Boolean
+    Public Property AddRefreshTag As Boolean
+    Public Property RefreshTagValue As Integer = 30
+    Public Property CreateNumberedVersions As Boolean
 
     Public Sub ValidateSettings(isFtpServer As Boolean)
       If String.IsNullOrWhiteSpace(DestinationFile) Then Throw New ArgumentException("A destination file is required.")
