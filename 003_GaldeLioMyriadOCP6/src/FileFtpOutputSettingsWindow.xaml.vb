@@ -233,7 +233,7 @@ Public Class FileFtpOutputSettingsWindow
 
         ' An empty file list is allowed, but only after the user confirms.
         If Not ViewModel.Files.Any() Then
-            Dim msg As String = String.Format(OCPResources.NotAddedAnyFilesToOutputDoYouWantToContinuePromptText, vbLf)
+            Dim msg As String = String.Format(My.Resources.OCPResources.NotAddedAnyFilesToOutputDoYouWantToContinuePromptText, vbLf)
             If TopMostMessageBox.Show(msg, GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.No Then Exit Sub
         End If
 
@@ -250,7 +250,7 @@ Public Class FileFtpOutputSettingsWindow
             End If
             saved = True
         Catch ex As Exception
-            ReportError(OCPResources.SavingTheOutputSettingsErrorText, ex, False)
+            ReportError(My.Resources.OCPResources.SavingTheOutputSettingsErrorText, ex, False)
         End Try
 
         ' Setting DialogResult closes the window, so it is set only after a successful save; a

@@ -85,7 +85,7 @@ Public Class HistoryWindow
     Private Sub HistoryWindow_Activated(sender As Object, e As EventArgs) Handles Me.Activated
         If Not _activatedOnce Then
             ' Runs once, so later reactivation does not move the user's scroll position.
-            ItemsGridView.ScrollIndexIntoView(57)
+            ItemsGridView.ScrollIndexIntoView(ItemsGridView.Items.Count - 1)
             _activatedOnce = True
         End If
     End Sub

@@ -61,6 +61,7 @@ Public Class ImportFromOCP4SEWindow
 
                     For Each outputTypeName As String In outputTypeNames
                         Dim output As LegacyOutput = Nothing
+                        Dim firstOfType = If(result.IsValueCreated, result.Value.Count, 0)
 
                         ' Upper-casing makes the match ignore case. The subkeys are then opened
                         ' with fixed casing, which works because Windows registry key names are
@@ -287,8 +288,10 @@ Public Class ImportFromOCP4SEWindow
 
                         ' TypeDesc keeps the type key name as stored, not upper-cased. It later
                         ' becomes part of SEImportedFrom.
-                        If output IsNot Nothing Then
-                            output.TypeDesc = outputTypeName
+                        If result.IsValueCreated Then
+                            For Each typeOutput In result.Value.Skip(firstOfType)
+                                typeOutput.TypeDesc = outputTypeName
+                            Next
                         End If
                     Next
 
@@ -422,9 +425,9 @@ Public Class ImportFromOCP4SEWindow
                         outputSettings = dabSettings
                     Case MyriadDatabaseCore6.OCP.OutputTypeEnum.Encoder
                         Dim httpSettings As New HttpOutput
-                        ' Only Icecast, or a missing EncoderType, is imported. Mount "/live" gives
+                        ' Only Icecast, or a missing EncodeType, is imported. Mount "/live" gives
                         ' "admin/metadata?mount=/live&mode=updinfo&song=".
-                        If Val(regKey0.GetValue("EncoderType", 3)) = 3 Then
+                        If Val(regKey0.GetValue("EncodeType", 3)) = 3 Then
                             'Icecast
                             httpSettings.Settings.Url = "admin/metadata?mount=" & regKey0.GetValue("CastMountPoint", "") & "&mode=updinfo&song="
                             httpSettings.Settings.OutputTypeReference = "Icecast"
@@ -533,7 +536,7 @@ Public Class ImportFromOCP4SEWindow
 
                                 'Probably should be an array to support more than 1 value, but we'll keep it
                                 'as a string to be consistent with other vxp settings
-                                Dim settingParts As String() = Split(CType(regKey0.GetValue("Settings", "9600,8,0,1"), String), ",")
+                                Dim settingParts As String() = Split(CType(regKey0.GetValue("Settings", "9600,0,8,1"), String), ",")
                                 Dim baud As Integer
                                 Dim serialParity As Parity
                                 Dim dataBits As Integer
@@ -640,6 +643,7 @@ Public Class ImportFromOCP4SEWindow
                     ' Storage is written first. AddOutput then runs on a thread-pool task that is
                     ' not awaited, so the loop and DialogResult do not wait for it to finish.
                     Await My.Application.MyriadDatabase.OcpStorage.WriteOutputSettingsAsync(outputSettings.Station.StationId, outputSettings.OutputType, outputSettings.Settings, Nothing)
+                    outputSettings.Reference = outputSettings.Settings.DBReference
                     Task.Run(Sub() Me.OCPStation.AddOutput(outputSettings))
                 Catch ex As Exception
                     ' A failed save is reported, and the loop goes on with the next ticked output.

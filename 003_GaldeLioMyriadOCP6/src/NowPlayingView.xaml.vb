@@ -286,7 +286,7 @@ Partial Public Class NowPlayingView
     Dim logItem As New OcpLogItem()
     MyriadLog.FillLogItemFromMediaItem(logItem,
                                         OcpInfo.MediaItem,
-                                        MediaItemTypes.News,
+                                        OcpInfo.ItemType,
                                         MyriadLog.FillLogItemChainTypeEnum.All,
                                         My.Application.MyriadDatabase,
                                         ActiveStation.StationId,
@@ -314,7 +314,7 @@ Partial Public Class NowPlayingView
     Dim logItem As New OcpLogItem()
     MyriadLog.FillLogItemFromMediaItem(logItem,
                                         New OcpMediaItem,
-                                        MediaItemTypes.News,
+                                        item.LogItem.ItemType,
                                         MyriadLog.FillLogItemChainTypeEnum.All,
                                         My.Application.MyriadDatabase,
                                         ActiveStation.StationId,
@@ -341,7 +341,7 @@ Partial Public Class NowPlayingView
   End Property
 
   ''' <summary>
-  ''' Only targets whose item is a FavouriteItemViewModel are handled; other drops are marked
+  ''' Only drops on the Now and Up Next content controls are handled; other drops are marked
   ''' NotHandled and left to the default handling. Copy is shown only when the data resolves to a
   ''' media item.
   ''' </summary>
@@ -353,7 +353,7 @@ Partial Public Class NowPlayingView
       Return
     End If
 
-    If Not TypeOf (dropInfo.TargetItem) Is FavouriteItemViewModel Then
+    If dropInfo.VisualTarget IsNot NowPlayingContentControl AndAlso dropInfo.VisualTarget IsNot NextToPlayContentControl Then
       dropInfo.NotHandled = True
       Return
     End If
@@ -384,7 +384,8 @@ Partial Public Class NowPlayingView
     Dim mediaId = mediaItem.MediaId
 
     If (mediaItem.TotalLength < TimeSpan.Zero) Then
-      mediaItem = Nothing
+      dropInfo.Effects = DragDropEffects.None
+      Return
     End If
 
     dropInfo.Effects = DragDropEffects.Copy

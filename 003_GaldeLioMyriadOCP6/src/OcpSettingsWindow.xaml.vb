@@ -58,6 +58,12 @@ Public Class OcpSettingsWindow
         HelperWpf.RemoveWindowControlBoxes(Me)
     End Sub
 
+    Public ReadOnly Property ApplicationTitle As String
+        Get
+            Return ___BRGeneral.GetApplicationTitle()
+        End Get
+    End Property
+
     Private _SharedSettings As GaldeLio.MyriadDatabaseCore6.SharedSettings
     Public Property SharedSettings() As GaldeLio.MyriadDatabaseCore6.SharedSettings
         Get

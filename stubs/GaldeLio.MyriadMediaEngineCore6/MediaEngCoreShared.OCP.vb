@@ -9,6 +9,11 @@ Partial Public Module MediaEngCoreShared
                            If(version = MyriadVersionEnum.Myriad5, "Myriad 5", "Myriad 6"), "Profiles", profileName)
   End Function
 
+  ''' <summary>The Myriad item type of a media item (its own type).</summary>
+  Public Function GetMyriadItemTypeFromMediaItem(mediaItem As Object) As MediaItemTypes
+    Return CType(mediaItem.ItemType, MediaItemTypes)
+  End Function
+
   Public Function CheckFileExists(filename As String) As Boolean
     Return Not String.IsNullOrWhiteSpace(filename) AndAlso IO.File.Exists(filename)
   End Function

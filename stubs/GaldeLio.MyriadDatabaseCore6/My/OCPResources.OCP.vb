@@ -15,6 +15,12 @@ Namespace My.Resources
     Public Shared ReadOnly Property IpSerialOutputSettingsWindowTitle As String = "IP/Serial output settings"
     Public Shared ReadOnly Property OutputSettingsWindowInstructionsText As String = "Enter the settings of the output, then press OK to save them."
     Public Shared ReadOnly Property RemoveAlternateStringContextMenuText As String = "Remove alternate string"
+    Public Shared ReadOnly Property NotSelectedAnyLegacyOutputsToImportErrorText As String = "You have not selected any outputs to import."
+    Public Shared ReadOnly Property SavingTheLegacyOutputErrorText As String = "Saving the imported output"
+    Public Shared ReadOnly Property ChangeDatabaseMyriadOCPIsUsingPromptText As String = "Change the database Myriad OCP is using?{0}The stations of this profile are removed from OCP."
+    Public Shared ReadOnly Property MayNeedToRestartMyriadOCPToChooseNewDatabaseText As String = "Restart Myriad OCP to choose the new database."
+    Public Shared ReadOnly Property OCPIsRunningTaskbarText As String = "Myriad OCP is still running here."
+    Public Shared ReadOnly Property RemoveStationFromOCPPromptText As String = "Remove the station {0} from Myriad OCP?"
   End Class
 
   Partial Public Class CommonResources

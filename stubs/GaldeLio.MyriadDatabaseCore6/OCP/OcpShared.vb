@@ -41,6 +41,14 @@ Namespace OCP
         End Function)
     End Function
 
+    ''' <summary>
+    ''' Passwords of the previous OCP version are stored encoded; the stand-in has no decoder, so
+    ''' an imported password comes back empty (and a password to encode is kept as it is).
+    ''' </summary>
+    Public Shared Function CodeDecode(text As String, decode As Boolean) As String
+      Return If(decode, "", text)
+    End Function
+
     ''' <summary>summary: the number of outputs of each type the station has, the checked one included.</summary>
     Public Shared Function IsOutputAllowed(isProMode As Boolean, summary As Dictionary(Of OutputTypeEnum, Integer), outputType As OutputTypeEnum, baseType As OutputTypeEnum, outputTypeReference As String) As OutputIsAllowedResultEnum
       If isProMode Then Return OutputIsAllowedResultEnum.Allowed
