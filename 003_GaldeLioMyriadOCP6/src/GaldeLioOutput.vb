@@ -8,6 +8,10 @@ Imports GaldeLio.MyriadOCP6.Outputs
 Public Class GaldeLioOutputSettings
     Inherits OcpOutputSettingsBase
 
+    Public Sub New()
+        MyBase.New(OutputTypeEnum.GaldeLio)
+    End Sub
+
     Public Property BRStationName As String = ""
     Public Property Method As HttpRequestTypeEnum = HttpRequestTypeEnum.Post
     Public Property Protocol As HttpProtocolEnum = HttpProtocolEnum.Https

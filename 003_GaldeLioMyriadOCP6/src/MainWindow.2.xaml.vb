@@ -54,7 +54,7 @@ Partial Friend Class MainWindow
                 Select Case _AddOutputWindow.OutputType.Type
                     Case OutputTypeEnum.Http
                         _NewOutput = New HttpOutput
-                    Case OutputTypeEnum.IpSerialOutput
+                    Case OutputTypeEnum.IpSerial
                         _NewOutput = New IpSerialOutput
                     Case OutputTypeEnum.DAB
                         _NewOutput = New DABOutput
@@ -93,7 +93,7 @@ Partial Friend Class MainWindow
             Select Case _NewOutput.OutputType
                 Case OutputTypeEnum.Http
                     _Window = New HttpOutputSettingsWindow(New HttpOutputSettingsViewModel(_NewOutput))
-                Case OutputTypeEnum.IpSerialOutput
+                Case OutputTypeEnum.IpSerial
                     _Window = New IpSerialOutputSettingsWindow(New IpSerialOutputSettingsViewModel(_NewOutput))
                 Case OutputTypeEnum.DAB
                     _Window = New DABOutputSettingsWindow(New DABOutputSettingsViewModel(_NewOutput))
@@ -121,8 +121,9 @@ Partial Friend Class MainWindow
 
 
     Public Sub OutputDoubleClick(sender As Object, e As MouseEventArgs)
-        If EditOutputCommand.CanExecute(sender) Then
-            EditOutputCommand.Execute(sender)
+        Dim output = TryCast(TryCast(sender, Telerik.Windows.Controls.RadGridView)?.SelectedItem, OcpOutputBase)
+        If EditOutputCommand.CanExecute(output) Then
+            EditOutputCommand.Execute(output)
         End If
     End Sub
 
@@ -208,7 +209,7 @@ Partial Friend Class MainWindow
             Dim _FileDateUtc = IO.File.GetLastWriteTimeUtc(_DocPath)
             If forceDisplay = False Then
                 ' An absent registry value reads as 1.
-                Dim _ShowOnStartup = CalriDex.ReadDWord(CalriDex.HiveConstants.HKeyLocalMachine,
+                Dim _ShowOnStartup = CalriDex.ReadDWord(CalriDex.HiveConstants.HKEY_CURRENT_USER,
                                                           SharedSettings.SharedHkcuRegistryKeyBase, "ShowVersionHistoryOnStartup", 1)
                 Select Case _ShowOnStartup
 

@@ -19,8 +19,6 @@ Partial Class MainWindow
     Inherits System.Windows.Window
     ' This part includes all the context menu event code
 
-    Private _contentLoaded As Boolean
-
 #Region "Context Menu"
     Private Async Sub SocialPostAsync(item As OCPStation)
         Dim newPost As New SocialMedia.SocialMediaPostParams

@@ -9,7 +9,6 @@ Imports GaldeLio.MyriadCore6.Connections
 Imports GaldeLio.MyriadCore6.Connections.Responses
 Imports GaldeLio.MyriadCore6.Replication
 Imports GaldeLio.MyriadDatabaseCore6
-Imports GaldeLio.MyriadOCP6.My.Resources
 Imports GaldeLio.MyriadDatabaseCore6.OCP
 Imports GaldeLio.MyriadDatabaseCore6.OCP.Outputs
 Imports GaldeLio.MyriadDatabaseCore6.OCP.Storage
@@ -177,11 +176,11 @@ Partial Class MainWindow
 
             Dim itemList As New List(Of SelectableReplicableItem)
 
-            ' Complement copies local outputs to the remote station; otherwise remote outputs are
-            ' copied to the local database. Items are matched by Reference, and FirstOrDefault
+            ' Upload (and Complement) copies local outputs to the remote station; Download copies remote
+            ' outputs to the local database. Items are matched by Reference, and FirstOrDefault
             ' takes the first one if a Reference repeats. Only items that are missing or newer at
             ' the source start selected.
-            If direction = ReplicationDirectionEnum.Complement Then
+            If direction <> ReplicationDirectionEnum.Download Then
                 For Each localOutputInfo In localOutputsResult.Result
                     Dim remoteOutputInfo As OCPOutputInfo = remoteOutputsResult.Result.Where(Function(x) x.Reference = localOutputInfo.Reference).FirstOrDefault
                     Dim newReplicableItem As New SelectableReplicableItem(localOutputInfo, True, ReplicationModeEnum.NewItemAtOtherStation)
@@ -251,7 +250,7 @@ Partial Class MainWindow
                     progress.CurrentActionProgress = 50 + (selectedItems.IndexOf(selectableReplicableItem) / selectedItems.Count * 50)
                     progress.CurrentActionCaption = String.Format(OCPResources.WritingOCPOutputValueText, selectableReplicableItem.Item.Name)
 
-                    If direction = ReplicationDirectionEnum.Complement Then
+                    If direction <> ReplicationDirectionEnum.Download Then
 
                         ' Write a local output to the remote station.
 

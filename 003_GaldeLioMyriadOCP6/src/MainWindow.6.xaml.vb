@@ -85,7 +85,7 @@ Partial Class MainWindow
                     settings = New ArqivaDABOutputSettingsViewModel(CType(destination, ArqivaDABOutput))
                     outputSettingsWindow = New ArqivaDABOutputSettingsWindow(CType(settings, ArqivaDABOutputSettingsViewModel))
 
-                Case OutputTypeEnum.DABfy
+                Case OutputTypeEnum.DABify
                     settings = New DABifyOutputSettingsViewModel(CType(destination, DABifyOutput))
                     outputSettingsWindow = New DABifyOutputSettingsWindow(CType(settings, DABifyOutputSettingsViewModel))
 
@@ -129,7 +129,7 @@ Partial Class MainWindow
                         CType(obj, DABOutput).Settings = CType(settings, DABOutputSettingsViewModel).Model.Settings
                     Case OutputTypeEnum.ArqivaDAB
                         CType(obj, ArqivaDABOutput).Settings = CType(settings, ArqivaDABOutputSettingsViewModel).Model.Settings
-                    Case OutputTypeEnum.DABfy
+                    Case OutputTypeEnum.DABify
                         CType(obj, DABifyOutput).Settings = CType(settings, DABifyOutputSettingsViewModel).Model.Settings
                     Case OutputTypeEnum.FileFtp
                         CType(obj, FileFtpOutput).Settings = CType(settings, FileFtpOutputSettingsViewModel).Model.Settings

@@ -66,7 +66,7 @@ Partial Class MainWindow
       ' A missing enabler code, or one without the OCP flag, stops the add before anything is
       ' saved.
       If enablerCode Is Nothing OrElse Not enablerCode.Ocp Then
-        MessageBox.Show(String.Format(OCPResources.StationHasNoAnOCPStationEnablerCodeErrorText, sii.Model.ToString, vbLf), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
+        MessageBox.Show(String.Format(My.Resources.OCPResources.StationHasNoAnOCPStationEnablerCodeErrorText, sii.Model.ToString, vbLf), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
         Exit Sub
       End If
       Dim ocpStation = Await OCPFN.ReadOcpStationAsync(My.Application.MyriadDatabase, sii.Model.StationId, My.Application.ForceStandardMode, False)
@@ -87,26 +87,26 @@ Partial Class MainWindow
           With stationSettings
             Dim ips = Net.Dns.GetHostEntry(Net.Dns.GetHostName()).AddressList.
                   Where(Function(i) i.AddressFamily = Net.Sockets.AddressFamily.InterNetwork).Select(Function(i) i.ToString).ToArray
-            Dim connection = stationSettings.Connections.Where(Function(c) TypeOf c Is OcpSettings).Select(Function(c) CType(c, OcpSettings))
+            Dim connection = stationSettings.Connections.Where(Function(c) TypeOf c Is MyriadDatabaseCore6.Stations.Settings.Connections.OcpSettings).Select(Function(c) CType(c, MyriadDatabaseCore6.Stations.Settings.Connections.OcpSettings))
             If connection.Any Then
-              For Each ocpConnection As OcpSettings In connection
+              For Each ocpConnection As MyriadDatabaseCore6.Stations.Settings.Connections.OcpSettings In connection
                 ' Connections already enabled for this station's reference (compared
                 ' case-insensitively) are left alone without a prompt. Every other connection gets
                 ' its own Yes/No prompt.
                 If Not (ocpConnection.IsEnabled AndAlso ocpConnection.StationReference.Equals(ocpStation.Settings.StationReference, StringComparison.InvariantCultureIgnoreCase)) AndAlso
-                  (MessageBox.Show(String.Format(OCPResources.AlreadyAnOCPConnectionConfiguredErrorText, vbLf), GetApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes) = MessageBoxResult.Yes) Then
+                  (MessageBox.Show(String.Format(My.Resources.OCPResources.AlreadyAnOCPConnectionConfiguredErrorText, vbLf), GetApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes) = MessageBoxResult.Yes) Then
                   ocpConnection.IsEnabled = True
                   ocpConnection.StationReference = ocpStation.Settings.StationReference
                   ' The whole connection list is written back, not just the edited entry.
                   Dim updateResult = Await DbCoreShared.WriteStationConnectionsAsync(My.Application.MyriadDatabase, stationSettings.SettingsStationId, .Connections)
                   If updateResult?.Result Then
-                    MessageBox.Show(OCPResources.ConnectionUpdatedReopenStationOnMyriadPlayoutComputerText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
+                    MessageBox.Show(My.Resources.OCPResources.ConnectionUpdatedReopenStationOnMyriadPlayoutComputerText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
                   End If
                 End If
               Next
             Else
-              If MessageBox.Show(OCPResources.AddConnectionToPlayoutPromptText, GetApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes) = MessageBoxResult.Yes Then
-                Dim newOcpSettings As New OcpSettings With
+              If MessageBox.Show(My.Resources.OCPResources.AddConnectionToPlayoutPromptText, GetApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes) = MessageBoxResult.Yes Then
+                Dim newOcpSettings As New MyriadDatabaseCore6.Stations.Settings.Connections.OcpSettings With
                   {.IsEnabled = True, .SendNowPlayingInformation = True, .StationId = ocpStation.StationId,
                   .StationReference = ocpStation.Settings.StationReference,
                   .ComputerAddress = If(ips.Count = 1, ips.First, Net.Dns.GetHostName)}
@@ -117,7 +117,7 @@ Partial Class MainWindow
                 .Connections.Add(newOcpSettings)
                 Dim addResult = Await DbCoreShared.WriteStationConnectionsAsync(My.Application.MyriadDatabase, stationSettings.SettingsStationId, .Connections)
                 If addResult?.Result Then
-                  MessageBox.Show(OCPResources.ConnectionAddedReOpenStationRequiredText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
+                  MessageBox.Show(My.Resources.OCPResources.ConnectionAddedReOpenStationRequiredText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
                 End If
               End If
             End If

@@ -52,27 +52,6 @@ Partial Friend Class MainWindow
     Inherits System.Windows.Window
     Implements INotifyPropertyChanged
 
-    Friend WithEvents ThisWindow As MainWindow
-    Friend WithEvents SystemTrayIcon As Hardcodet.Wpf.TaskbarNotification.TaskbarIcon
-    Friend WithEvents OpenMenu As System.Windows.Controls.MenuItem
-    Friend WithEvents ExitMenu As System.Windows.Controls.MenuItem
-    Friend WithEvents FileMenu As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents ChangeDatabaseMenuItem As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents FileExitMenu As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents AddStationMenuItem As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents RemoveStationMenuItem As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents StartAllStationsMenuItem As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents StopAllStationsMenuItem As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents MediaWallBrowserMenuItem As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents ExpandAllStationsMenuItem As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents CollapseAllStationsMenuItem As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents SettingsMenu As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents VersionHistoryMenuItem As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents CheckForUpdatesMenuSeparator As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents CheckForUpdatesMenuItem As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents AboutMenu As Telerik.Windows.Controls.RadMenuItem
-    Friend WithEvents GroupsListView As System.Windows.Controls.ListBox
-    Friend WithEvents HistoryListView As Telerik.Windows.Controls.RadGridView
 
     Public Sub New()
         InitializeComponent()
@@ -277,6 +256,7 @@ Partial Friend Class MainWindow
                 ShowFormatCreatorCommand.RaiseCanExecuteChanged()
                 OpenHistoryCommand.RaiseCanExecuteChanged()
                 SocialPostCommand.RaiseCanExecuteChanged()
+                ImportFromSECommand.RaiseCanExecuteChanged()
             End If
 
         End Set

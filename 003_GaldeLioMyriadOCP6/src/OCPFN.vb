@@ -17,7 +17,7 @@ Partial Public Module OCPFN
         Dim settings = If(Await database.OcpStorage.ReadStationSettingsAsync(stationId), New OCPStationSettings With {.StationReference = info.StationName})
         Dim enablerCode = Await database.ReadStationEnablerCodeAsync(stationId, silentMode, False, True)
         Dim station As New OCPStation(stationId, settings, Not forceStandardMode AndAlso enablerCode IsNot Nothing AndAlso enablerCode.OcpPro)
-        For Each outputInfo In Await database.OcpStorage.ReadOutputInfosAsync(stationId)
+        For Each outputInfo In (Await database.OcpStorage.ReadOutputInfosAsync(stationId)).Result
             Try
                 Dim output = Await ReadOutputAsync(outputInfo.Reference, database)
                 If output IsNot Nothing Then station.AddOutput(output)

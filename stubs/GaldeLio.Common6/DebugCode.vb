@@ -27,8 +27,9 @@ Partial Public Module DebugCode
     Trace.WriteLine($"{Date.Now:HH:mm:ss.fff} [{mode}] {message}")
   End Sub
 
-  Public Sub ReportError(action As String, ex As Exception, silentMode As Boolean, logOnly As Boolean)
+  Public Function ReportError(action As String, ex As Exception, silentMode As Boolean, logOnly As Boolean) As String
     Append($"Error {action}: {ex?.Message}", DebugMode.Error, DebugIndent.None)
-  End Sub
+    Return $"{action}: {ex?.Message}"
+  End Function
 
 End Module

@@ -2,6 +2,7 @@
 ' output settings and station settings are kept as JSON files under <data folder>\OCP, so what one
 ' call writes a later call reads. Output references are numbered from 1 in the order written.
 Imports System.IO
+Imports GaldeLio.MyriadCore6.Connections
 Imports GaldeLio.Common6
 Imports System.Threading.Tasks
 Imports Newtonsoft.Json
@@ -87,11 +88,15 @@ Namespace OCP
                       End Function)
     End Function
 
-    Public Function ReadOutputInfosAsync(stationId As Integer) As Task(Of List(Of OCPOutputInfo))
+    Public Function ReadOutputInfosAsync(stationId As Integer) As Task(Of ObjectResult(Of List(Of OCPOutputInfo)))
       Return Task.Run(Function()
-                        SyncLock _Lock
-                          Return ReadRecords().Select(Function(r) r.Info).Where(Function(i) i.StationId = stationId).OrderBy(Function(i) i.Reference).ToList
-                        End SyncLock
+                        Try
+                          SyncLock _Lock
+                            Return New ObjectResult(Of List(Of OCPOutputInfo))(ReadRecords().Select(Function(r) r.Info).Where(Function(i) i.StationId = stationId).OrderBy(Function(i) i.Reference).ToList)
+                          End SyncLock
+                        Catch ex As Exception
+                          Return New ObjectResult(Of List(Of OCPOutputInfo)) With {.Exception = ex}
+                        End Try
                       End Function)
     End Function
 

@@ -2,7 +2,7 @@
 ' connections of a station, among them the OCP connection that feeds now-playing data.
 Namespace Stations
 
-  Public Class StationSettings
+  Partial Public Class StationSettings
     Public Property SettingsStationId As Integer
     Public Property Connections As New List(Of Settings.Connections.ConnectionSettingsBase)
   End Class

@@ -5,6 +5,10 @@ Namespace OCP.Outputs
   Public Class ArqivaDABOutputSettings
     Inherits OcpOutputSettingsBase
 
+    Public Sub New()
+      MyBase.New(OutputTypeEnum.ArqivaDab)
+    End Sub
+
     Public Class DsgInfo
       Public Property Host As String = ""
       Public Property Port As Integer = 80

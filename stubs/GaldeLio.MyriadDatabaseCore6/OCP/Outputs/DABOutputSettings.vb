@@ -5,6 +5,10 @@ Namespace OCP.Outputs
   Public Class DABOutputSettings
     Inherits OcpOutputSettingsBase
 
+    Public Sub New()
+      MyBase.New(OutputTypeEnum.Dab)
+    End Sub
+
     Public Property Host As String = ""
     Public Property Port As Integer
     Public Property ServiceName As String = ""

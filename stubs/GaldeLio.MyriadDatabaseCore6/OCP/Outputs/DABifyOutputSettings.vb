@@ -5,6 +5,10 @@ Namespace OCP.Outputs
   Public Class DABifyOutputSettings
     Inherits OcpOutputSettingsBase
 
+    Public Sub New()
+      MyBase.New(OutputTypeEnum.DABify)
+    End Sub
+
     Public Property NetworkAddress As String = ""
     Public Property StationId As String = ""
 

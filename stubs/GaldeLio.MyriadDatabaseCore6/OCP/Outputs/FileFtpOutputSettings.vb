@@ -7,6 +7,10 @@ Namespace OCP.Outputs
   Public Class FileFtpOutputSettings
     Inherits OcpOutputSettingsBase
 
+    Public Sub New()
+      MyBase.New(OutputTypeEnum.FileFtp)
+    End Sub
+
     Public Enum TextEncodingEnum
       Ansi
       Utf8

@@ -7,6 +7,10 @@ Namespace OCP.Outputs
   Public Class HttpOutputSettings
     Inherits OcpOutputSettingsBase
 
+    Public Sub New()
+      MyBase.New(OutputTypeEnum.Http)
+    End Sub
+
     Public Enum HttpProtocolEnum
       <Description("http://")> Http
       <Description("https://")> Https

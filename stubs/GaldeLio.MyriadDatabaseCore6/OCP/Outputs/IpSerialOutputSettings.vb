@@ -6,6 +6,10 @@ Namespace OCP.Outputs
   Public Class IpSerialOutputSettings
     Inherits OcpOutputSettingsBase
 
+    Public Sub New()
+      MyBase.New(OutputTypeEnum.IpSerial)
+    End Sub
+
     Public Enum IpSerialTypeEnum
       Serial
       Tcp

@@ -4,6 +4,13 @@ Namespace OCP.Outputs
 
   Public MustInherit Class OcpOutputSettingsBase
 
+    Protected Sub New(outputType As OutputTypeEnum)
+      Me.OutputType = outputType
+    End Sub
+
+    ''' <summary>The type of output these settings are for.</summary>
+    Public ReadOnly Property OutputType As OutputTypeEnum
+
     Public Property Name As String = ""
     Public Property SimpleTextFormat As String = ""
     Public Property AppendText As String = ""
