@@ -1,7 +1,11 @@
 Partial Public Class Application
 
-    ''' <summary>Until the main window is in the build, the application has no window to show.</summary>
+    ''' <summary>Opens the main window (minimised when started with /silent).</summary>
     Private Sub ShowMainWindow()
+        Dim window As New MainWindow
+        MainWindow = window
+        If CmdLineSilent Then window.WindowState = WindowState.Minimized
+        window.Show()
     End Sub
 
 End Class
