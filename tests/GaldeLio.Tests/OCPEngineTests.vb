@@ -304,6 +304,30 @@ Public Class OCPEngineTests
     End Using
   End Function
 
+  <Fact>
+  Public Async Function Engine_StartsTheProfileStations_WithTheirFeedOnTheOcpConnectionPort() As Task
+    Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+    Directory.CreateDirectory(folder)
+    Dim engine As New OcpEngine
+    Try
+      File.WriteAllText(Path.Combine(folder, "stations.json"), "[{""StationId"":2,""StationName"":""Two FM""}]")
+      Dim database As New MyriadDatabase With {.DataFolder = folder}
+      Dim port = FreePort()
+      Dim connection As New MyriadDatabaseCore6.Stations.Settings.Connections.OcpSettings With {
+        .IsEnabled = True, .SendNowPlayingInformation = True, .StationReference = "two fm", .ConnectionNumber = port - OcpEngine.FeedBasePort}
+      Assert.True((Await DbCoreShared.WriteStationConnectionsAsync(database, 2, New List(Of MyriadDatabaseCore6.Stations.Settings.Connections.ConnectionSettingsBase) From {connection})).Result)
+
+      Await engine.StartAsync(database, database.ReadStationInfos(Nothing, True, False), False, True)
+
+      Dim station = engine.OCPStations.Single
+      Assert.Equal(2, station.StationId)
+      Assert.Equal(port, station.FeedPort)
+    Finally
+      engine.Stop()
+      Directory.Delete(folder, True)
+    End Try
+  End Function
+
   Private Shared Function FreePort() As Integer
     Dim probe As New TcpListener(IPAddress.Loopback, 0)
     probe.Start()
