@@ -202,6 +202,50 @@ Public Class OCPEngineTests
   End Function
 
   <Fact>
+  Public Async Function StationRules_StartTimeShowChanges_TravelFlag_AndPeriodicUpdates() As Task
+    Using server As New LoopbackServer(False)
+      Dim station = NewStation()
+      With station.Settings
+        .UpdateOnPresenterChange = True
+        .TurnOnTravelFlag = True
+        .TravelFlagPrefix = "TRAVEL"
+        .UpdateSerialOutputs = True
+        .UpdateSerialOutputsPeriod = 1
+      End With
+      Dim output = TcpTo(server.Port, "<OCP_NOW_ITEMTITLE>|<OCP_SHOW_PRESENTER>")
+      output.Settings.TravelActivateFormat = "ON"
+      output.Settings.TravelDeactivateFormat = "OFF"
+      station.AddOutput(output)
+      Dim first = Song("Song", "A")
+      first.SetBaseEstimatedStartDateTimeUtc(New Date(2026, 1, 1, 10, 0, 0, DateTimeKind.Utc))
+      Await station.SetCurrentItem(first, True)
+      Assert.Equal("Song|", server.NextText)
+
+      Dim moved As New OcpLogItem(first)
+      moved.SetBaseEstimatedStartDateTimeUtc(first.GetBaseEstimatedStartDateTimeUtc.AddMinutes(1))
+      Await station.SetCurrentItem(moved, True)
+      Await station.SetShowInfoAsync(New NowPlaying.ShowInformation With {.Title = "Breakfast"})
+      Await station.SetShowInfoAsync(New NowPlaying.ShowInformation With {.Title = "Breakfast", .Presenter = "Jo"})
+      Assert.Equal("Song|Jo", server.NextText)
+
+      Await station.SetCurrentItem(Song("TRAVEL news", "", 9), True)
+      Assert.True(station.TravelFlagIsActive)
+      Dim sent = {server.NextText, server.NextText}
+      Assert.Contains("ON", sent)
+      Assert.Contains("TRAVEL news|Jo", sent)
+      station.TravelClearFlag()
+      Assert.Equal("OFF", server.NextText)
+
+      station.Start(0)
+      Try
+        Assert.Equal("TRAVEL news|Jo", server.NextText)
+      Finally
+        station.Stop()
+      End Try
+    End Using
+  End Function
+
+  <Fact>
   Public Sub BuildText_AlternateWhenEmpty_AppendText_AndMaxChars()
     Dim station = NewStation()
     Dim output = TcpTo(1, "<OCP_NOW_NOTES>")

@@ -57,12 +57,7 @@ Namespace Outputs
         Public Async Function SendTravelAsync(activate As Boolean) As Task
             Dim format = If(activate, Settings.TravelActivateFormat, Settings.TravelDeactivateFormat)
             If String.IsNullOrEmpty(format) Then Return
-            Try
-                UpdateStatus = Await SendAsync(ProcessFormat(format, OcpStringEncodingEnum.None))
-            Catch ex As Exception
-                UpdateStatus = New OutputStatus(-1, ex.Message, ex.ToString)
-                Status = UpdateStatusEnum.Failed
-            End Try
+            Await SendTextAsync(ProcessFormat(format, OcpStringEncodingEnum.None))
         End Function
 
         Protected Overrides Async Function SendAsync(text As String) As Task(Of OutputStatus)

@@ -236,6 +236,19 @@ Namespace Outputs
             End Try
         End Function
 
+        ''' <summary>Sends a text as it is (outside the update rules), one send at a time with the updates.</summary>
+        Protected Async Function SendTextAsync(text As String) As Task
+            Await _SendLock.WaitAsync()
+            Try
+                UpdateStatus = Await SendAsync(text)
+            Catch ex As Exception
+                UpdateStatus = New OutputStatus(-1, ex.Message, ex.ToString)
+                Status = UpdateStatusEnum.Failed
+            Finally
+                _SendLock.Release()
+            End Try
+        End Function
+
         ''' <summary>Sends the text; returns the status (code 0 or 2xx when it was sent) or throws.</summary>
         Protected MustOverride Function SendAsync(text As String) As Task(Of OutputStatus)
 
