@@ -2,20 +2,6 @@
 Imports System.Windows
 Imports System.Windows.Controls
 
-Partial Public Class GoodInputBoxParams
-
-  Public Enum ValidCharsEnum
-    All
-  End Enum
-
-  Public Sub New(validChars As ValidCharsEnum)
-    Me.ValidChars = validChars
-  End Sub
-
-  Public ReadOnly Property ValidChars As ValidCharsEnum
-
-End Class
-
 Partial Public Class GoodInputbox
 
   ''' <summary>Shows the prompt with text in an edit box; True (and the edited text) when OK was pressed.</summary>

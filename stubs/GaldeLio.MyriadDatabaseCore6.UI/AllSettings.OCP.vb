@@ -5,11 +5,6 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Data
 
-Partial Public Class ContentControlWrapper
-  Inherits ContentControl
-  Public Property usage As String
-End Class
-
 Partial Public Class AllSettings
   Inherits UserControl
 

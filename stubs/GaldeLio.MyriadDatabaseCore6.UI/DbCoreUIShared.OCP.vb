@@ -1,6 +1,11 @@
 ' Stand-in for GaldeLio.MyriadDatabaseCore6.UI's shared dialogs (Myriad database UI library): the
-' media browser asks for a media id and reads the item from the database.
+' media picker asks for a media id and reads the item from the database; the media browser lists the
+' database's media; the social post editor asks for the message; the remote connection picker asks
+' for the remote edit server's address.
 Imports System.Windows
+Imports GaldeLio.MyriadDatabaseCore6.Stations.Settings.Connections
+Imports GaldeLio.Common6.UI
+Imports System.Windows.Controls
 Imports GaldeLio.MyriadCore6
 
 Partial Public Class DbCoreUIShared
@@ -19,6 +24,36 @@ Partial Public Class DbCoreUIShared
   ''' <summary>The media item dragged, when the data is one.</summary>
   Public Shared Function GetMediaItemFromObject(data As Object) As MediaItem
     Return TryCast(data, MediaItem)
+  End Function
+
+
+  Private Shared Function Ask(owner As DependencyObject, prompt As String, title As String, ByRef text As String) As Boolean
+    Return GoodInputbox.Show(If(owner Is Nothing, Nothing, Window.GetWindow(owner)), prompt, text, "", title, New GoodInputBoxParams(GoodInputBoxParams.ValidCharsEnum.All))
+  End Function
+
+  ''' <summary>Shows the database's media (media.json) in a list.</summary>
+  Public Shared Sub ShowSharedMediaBrowser(database As MyriadDatabase, stationId As Integer, filter As Object, owner As DependencyObject, mediaId As Integer, contentType As MediaContentTypesEnum)
+    Dim file = IO.Path.Combine(database.DataFolder, "media.json")
+    Dim items = If(IO.File.Exists(file), Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of MediaItem))(IO.File.ReadAllText(file)), New List(Of MediaItem))
+    Dim window As New Window With {.Title = "Media", .Width = 600, .Height = 400, .Owner = If(owner Is Nothing, Nothing, Window.GetWindow(owner)),
+      .Content = New DataGrid With {.ItemsSource = items, .IsReadOnly = True}}
+    window.Show()
+  End Sub
+
+  ''' <summary>Asks for the message to post; False when cancelled.</summary>
+  Public Shared Function EditSocialMediaPost(owner As DependencyObject, database As MyriadDatabase, folder As String, user As Object, post As SocialMedia.SocialMediaPostParams) As Boolean
+    Dim text = post.MessageToPost
+    If Not Ask(owner, "Message to post", "Social media post", text) Then Return False
+    post.MessageToPost = text
+    Return True
+  End Function
+
+  ''' <summary>The remote edit server (address[:port]) the user enters, or Nothing when cancelled.</summary>
+  Public Shared Function SelectRemoteDatabaseReplicationConnection(owner As DependencyObject, database As MyriadDatabase,
+                                                                   mode As SelectRemoteDatabaseWindow.SelectRemoteDatabaseParams.RemoteDatabaseDisplayModeEnum) As Task(Of RemoteDatabaseSettings)
+    Dim address = ""
+    If Not Ask(owner, "Remote edit server address (address:port)", "Remote station", address) OrElse String.IsNullOrWhiteSpace(address) Then Return Task.FromResult(Of RemoteDatabaseSettings)(Nothing)
+    Return Task.FromResult(New RemoteDatabaseSettings With {.ComputerAddress = address.Trim})
   End Function
 
 End Class

@@ -57,4 +57,26 @@ Partial Public Class MyriadDatabase
     Return JsonConvert.DeserializeObject(Of StationSettings)(IO.File.ReadAllText(file), New JsonSerializerSettings With {.TypeNameHandling = TypeNameHandling.Auto})
   End Function
 
+
+  ''' <summary>Every station of the database (the filter and flags are not used by the stand-in).</summary>
+  Public Function ReadStationInfos(filter As Object, silentMode As Boolean, includeDisabled As Boolean) As List(Of StationInfo)
+    Return ReadStationInfos()
+  End Function
+
+  ''' <summary>Station settings are read from their file on each call, so there is nothing to refresh.</summary>
+  Public Sub RefreshStationSettings(stationId As Integer, silentMode As Boolean)
+  End Sub
+
+
+  Public ReadOnly Property Media As MediaLibrary
+    Get
+      Return New MediaLibrary(Me)
+    End Get
+  End Property
+
+  ''' <summary>Each station has its own attributes set, numbered as the station.</summary>
+  Public Function GetStationAttributesId(stationId As Integer) As Integer
+    Return stationId
+  End Function
+
 End Class

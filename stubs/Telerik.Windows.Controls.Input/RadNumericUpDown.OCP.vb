@@ -5,10 +5,6 @@ Imports System.Windows.Controls
 
 Namespace Global.Telerik.Windows.Controls
 
-  Partial Public Class RadComboBox
-    Inherits ComboBox
-  End Class
-
   ''' <summary>A number box: Value follows the text typed (Nothing when it is not a number).</summary>
   Partial Public Class RadNumericUpDown
     Inherits TextBox

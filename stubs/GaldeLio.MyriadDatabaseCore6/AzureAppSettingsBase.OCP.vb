@@ -2,7 +2,7 @@
 ' settings can't be had): nothing is stored in Azure.
 Namespace AzureMethods
 
-  Public Class AzureAppSettingsBase
+  Partial Public Class AzureAppSettingsBase
   End Class
 
 End Namespace

@@ -11,13 +11,13 @@ End Namespace
 
 Namespace Stations.Settings.Connections
 
-  Public MustInherit Class ConnectionSettingsBase
+  Partial Public MustInherit Class ConnectionSettingsBase
     Public Property IsEnabled As Boolean
     Public Property ConnectionNumber As Integer
   End Class
 
   ''' <summary>An OCP connection: the playout sends the station's now-playing data to ComputerAddress.</summary>
-  Public Class OcpSettings
+  Partial Public Class OcpSettings
     Inherits ConnectionSettingsBase
     Public Property StationId As Integer
     Public Property StationReference As String = ""
