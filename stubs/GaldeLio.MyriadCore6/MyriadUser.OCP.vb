@@ -1,5 +1,5 @@
-' Stand-in for GaldeLio.MyriadCore6's Myriad user and station enabler information (Myriad playout core),
-' as a remote connection returns them.
+' Stand-in for GaldeLio.MyriadCore6's Myriad user (Myriad playout core),
+' as a remote connection returns it.
 Namespace Connections
 
 Partial Public Class MyriadUser
@@ -10,10 +10,6 @@ Partial Public Class MyriadUser
     Public Property General As New GeneralPermissions
   End Class
   Public Property MyriadPermissions As PermissionSet
-End Class
-
-Partial Public Class StationEnablerCodeInfo
-  Public Property IsMyriadCloudSubscription As Boolean
 End Class
 
 End Namespace
