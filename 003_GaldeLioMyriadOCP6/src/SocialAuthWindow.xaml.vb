@@ -65,7 +65,7 @@ Public Class SocialAuthWindow
         Else
             InfoTextBlock.Visibility = Visibility.Visible
             _webView2.Visibility = Visibility.Hidden
-            NoInternetTextblock.Visibility = Visibility.Hidden
+            NoInternetTextblock.Visibility = Visibility.Visible
             LoginButton.Visibility = Visibility.Hidden
             CloseTextblock.Visibility = Visibility.Visible
         End If
