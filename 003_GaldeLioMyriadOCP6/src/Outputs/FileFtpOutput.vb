@@ -10,7 +10,8 @@ Namespace Outputs
     ''' <summary>
     ''' Writes each file: the source file (a template) with its tags filled in, or the file's text
     ''' format when it has no source file, to the destination file in the chosen text encoding. With
-    ''' PublishToFtp on, each written file is then uploaded to the FTP server's root folder. A file
+    ''' PublishToFtp on, each written file is then uploaded to the FTP server's root folder (through the
+    ''' HTTP proxy when one is set). A file
     ''' may also get no-cache and refresh meta tags and a numbered copy (name1.ext, name2.ext, ...).
     ''' </summary>
     Public Class FileFtpOutput
@@ -108,8 +109,17 @@ Namespace Outputs
         End Function
 
         Private Async Function UploadAsync(files As List(Of String)) As Task
-            Using client As New AsyncFtpClient(Settings.FtpServer, If(Settings.RequireCredentials, Settings.Username, "anonymous"),
-                                               If(Settings.RequireCredentials, Settings.Password, "anonymous"), Settings.FtpPort)
+            Dim user = If(Settings.RequireCredentials, Settings.Username, "anonymous")
+            Dim password = If(Settings.RequireCredentials, Settings.Password, "anonymous")
+            Dim ftp As AsyncFtpClient
+            If Settings.UseProxyServer Then
+                ftp = New FluentFTP.Proxy.AsyncProxy.AsyncFtpClientHttp11Proxy(New FtpProxyProfile With {
+                    .ProxyHost = Settings.ProxyServer, .ProxyPort = Settings.ProxyPort, .FtpHost = Settings.FtpServer, .FtpPort = Settings.FtpPort,
+                    .FtpCredentials = New Net.NetworkCredential(user, password)})
+            Else
+                ftp = New AsyncFtpClient(Settings.FtpServer, user, password, Settings.FtpPort)
+            End If
+            Using client = ftp
                 client.Config.DataConnectionType = If(Settings.UsePassiveMode, FtpDataConnectionType.AutoPassive, FtpDataConnectionType.AutoActive)
                 Select Case Settings.FtpProtocol
                     Case FileFtpOutputSettings.FtpProtocolEnum.FtpsExplicit : client.Config.EncryptionMode = FtpEncryptionMode.Explicit
