@@ -16,7 +16,7 @@ Partial Public Module GeneralUICode
 
   ''' <summary>Raises CanExecuteChanged on every DelegateCommand property of the object.</summary>
   Public Sub RaiseAllDelegateCommandCanExecutes(source As Object)
-    For Each p In source.GetType().GetProperties(BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static)
+    For Each p In source.GetType().GetProperties(BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Static)
       If p.GetIndexParameters().Length > 0 Then Continue For
       Dim raise = p.PropertyType.GetMethod("RaiseCanExecuteChanged", Type.EmptyTypes)
       If raise Is Nothing OrElse Not p.PropertyType.FullName.StartsWith("Prism.Commands.DelegateCommand") Then Continue For
@@ -30,9 +30,20 @@ Partial Public Module GeneralUICode
     element.Language = Markup.XmlLanguage.GetLanguage(Threading.Thread.CurrentThread.CurrentCulture.IetfLanguageTag)
   End Sub
 
-  ''' <summary>Leaves only the close box: no minimise or maximise.</summary>
+  <Runtime.InteropServices.DllImport("user32.dll")>
+  Private Function GetWindowLong(hWnd As IntPtr, index As Integer) As Integer
+  End Function
+
+  <Runtime.InteropServices.DllImport("user32.dll")>
+  Private Function SetWindowLong(hWnd As IntPtr, index As Integer, newLong As Integer) As Integer
+  End Function
+
+  ''' <summary>Removes the minimise, maximise and close boxes (the system menu) from the window's title bar.</summary>
   Public Sub RemoveWindowControlBoxes(window As Window)
-    window.ResizeMode = ResizeMode.NoResize
+    Const GWL_STYLE As Integer = -16, WS_SYSMENU As Integer = &H80000
+    Dim handle = New Interop.WindowInteropHelper(window).Handle
+    If handle = IntPtr.Zero Then Return
+    SetWindowLong(handle, GWL_STYLE, GetWindowLong(handle, GWL_STYLE) And Not WS_SYSMENU)
   End Sub
 
 End Module

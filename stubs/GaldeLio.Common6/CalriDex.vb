@@ -21,6 +21,17 @@ Partial Public Class CalriDex
     End Try
   End Function
 
+  Public Shared Function KeyExists(hive As HiveConstants, key As String) As Boolean
+    Try
+      Dim root = If(hive = HiveConstants.HKEY_LOCAL_MACHINE, Microsoft.Win32.Registry.LocalMachine, Microsoft.Win32.Registry.CurrentUser)
+      Using k = root.OpenSubKey(key)
+        Return k IsNot Nothing
+      End Using
+    Catch ex As Exception
+      Return False
+    End Try
+  End Function
+
   Public Shared Function ReadString(hive As HiveConstants, key As String, name As String, defaultValue As String) As String
     Dim v = ReadValue(hive, key, name)
     Return If(v Is Nothing, defaultValue, v.ToString())

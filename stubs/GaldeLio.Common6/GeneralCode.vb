@@ -37,8 +37,10 @@ Partial Public Module GeneralCode
     End Try
   End Function
 
+  ''' <summary>True for a result without failure (and, for a Boolean result, True).</summary>
   Public Function IsSuccess(result As ResultBase) As Boolean
-    Return result IsNot Nothing AndAlso result.FailOrExceptionMessage() = ""
+    If result Is Nothing OrElse result.FailOrExceptionMessage() > "" Then Return False
+    Return Not (TypeOf result Is BooleanResult) OrElse CType(result, BooleanResult).Result
   End Function
 
   Public Function GetApplicationInformationalVersion(includeBuild As Boolean) As String

@@ -76,6 +76,15 @@ Partial Public Class Metrics
 
   End Class
 
+  Partial Public Class ViewWatcher
+    Inherits ObjectWatcher
+
+    Public Sub New(owner As Object)
+      MyBase.New(owner, True, True)
+    End Sub
+
+  End Class
+
   ''' <summary>Turns {"key1","value1","key2","value2",...} into a dictionary.</summary>
   Public Shared Function GetPropertiesFromPairsArray(pairs As String()) As Dictionary(Of String, String)
     Dim result As New Dictionary(Of String, String)

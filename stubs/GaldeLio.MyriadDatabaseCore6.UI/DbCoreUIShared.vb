@@ -1,6 +1,6 @@
 ' Stand-in for GaldeLio.MyriadDatabaseCore6.UI's shared dialogs: the database settings dialog (the
-' settings the stand-in database holds), a media ID prompt for browsing media, the media browser (lists
-' the database's media files) and the remote connection prompt (address:port).
+' settings the stand-in database holds), a media ID prompt for browsing media and the remote connection
+' prompt (address:port).
 Imports System.Windows.Controls
 Imports GaldeLio.MyriadDatabaseCore6.Stations.Settings.Connections
 Imports GaldeLio.MyriadCore6
@@ -35,15 +35,11 @@ Partial Public Class DbCoreUIShared
   End Function
 
   Public Shared Sub ShowSharedMediaBrowser(db As MyriadDatabase, mode As MediaBrowserStartingMode, startItem As Object, owner As Window, menus As MenuTotalsToTurnOff, contentTypes As MediaContentTypesEnum)
-    Dim folder = db?.Media?.MediaFolder
-    Dim files = If(folder > "" AndAlso IO.Directory.Exists(folder), IO.Directory.GetFiles(folder).Select(AddressOf IO.Path.GetFileName).ToList(), New List(Of String))
-    Dim win As New Window With {.Title = $"Media Wall - {db?.DatabaseName}", .Width = 480, .Height = 400, .Owner = owner,
-      .WindowStartupLocation = WindowStartupLocation.CenterOwner, .Content = New ListBox With {.ItemsSource = files}}
-    win.Show()
+    ShowSharedMediaBrowser(db, 0, Nothing, owner, 0, contentTypes)
   End Sub
 
-  Public Shared Function SelectRemoteDatabaseReplicationConnection(owner As Window, db As MyriadDatabase, mode As SelectRemoteDatabaseWindow.SelectRemoteDatabaseParams.RemoteDatabaseDisplayModeEnum) As Task(Of ReplicationConnection)
-    Dim address = DialogBuilder.PickName(owner, "Remote Edit Server address (computer:port)", {}, "", True)
+  Public Shared Function SelectRemoteDatabaseReplicationConnection(owner As DependencyObject, db As MyriadDatabase, mode As SelectRemoteDatabaseWindow.SelectRemoteDatabaseParams.RemoteDatabaseDisplayModeEnum) As Task(Of ReplicationConnection)
+    Dim address = DialogBuilder.PickName(If(owner Is Nothing, Nothing, Window.GetWindow(owner)), "Remote Edit Server address (computer:port)", {}, "", True)
     Return Task.FromResult(If(address > "", New ReplicationConnection With {.ComputerAddress = address}, Nothing))
   End Function
 

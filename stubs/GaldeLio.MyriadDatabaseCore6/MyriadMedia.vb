@@ -75,6 +75,11 @@ Partial Public Class MyriadMedia
     End SyncLock
   End Function
 
+  ''' <summary>The item as a station sees it (the stand-in keeps one set of attributes for all stations).</summary>
+  Public Function ReadItem(mediaId As Integer, stationAttributesId As Integer) As MediaItem
+    Return ReadItem(mediaId, False)
+  End Function
+
   Public Sub WriteItem(item As MediaItem)
     SyncLock _lock
       Directory.CreateDirectory(MediaFolder)

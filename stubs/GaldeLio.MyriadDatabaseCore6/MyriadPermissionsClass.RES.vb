@@ -7,6 +7,7 @@ Partial Public Class MyriadPermissionsClass
   End Class
   Partial Public Class GeneralPermissions
     Public Property CanEditApplicationSettings As Boolean
+    Public Property CanSyncRead As Boolean
   End Class
   Public Property MediaItems As New MediaItemsPermissions
   Public Property General As New GeneralPermissions

@@ -35,6 +35,12 @@ Partial Public Class SharedSettings
     InvalidFileLocations = ValidateSettingsResults.InvalidFileLocations
   End Enum
 
+  ''' <summary>The same results under the names OCP compares with.</summary>
+  Public Enum ValidationResult
+    Success = ValidateSettingsResults.Valid
+    Failed = ValidateSettingsResults.InvalidFileLocations
+  End Enum
+
   Public Shared ReadOnly Property SharedHkcuRegistryKeyBase As String = "Software\GaldeLio\Myriad v6"
 
   Partial Public Class FileLocationsClass
@@ -49,6 +55,8 @@ Partial Public Class SharedSettings
     Public Property News As String
     Public Property Users As String
     Public Property Logs As String
+    Public Property Data As String
+    Public Property Social As String
     Public Property UseCustomDirectoryName As Boolean
     Public Property CustomDirectoryName As String
 
@@ -62,6 +70,8 @@ Partial Public Class SharedSettings
       If String.IsNullOrWhiteSpace(News) Then News = IO.Path.Combine(data, "News")
       If String.IsNullOrWhiteSpace(Users) Then Users = IO.Path.Combine(data, "Users")
       If String.IsNullOrWhiteSpace(Logs) Then Logs = IO.Path.Combine(profileFolder, "Logs")
+      If String.IsNullOrWhiteSpace(Data) Then Data = data
+      If String.IsNullOrWhiteSpace(Social) Then Social = IO.Path.Combine(data, "Social")
     End Sub
 
   End Class

@@ -6,5 +6,6 @@ Imports System.Windows.Markup
 Namespace Global.Telerik.Windows.Controls
   Partial Public Class RadWatermarkTextBox
     Inherits System.Windows.Controls.TextBox
+    Public Property WatermarkContent As Object
   End Class
 End Namespace

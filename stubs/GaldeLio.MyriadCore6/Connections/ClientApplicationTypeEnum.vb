@@ -3,5 +3,6 @@ Namespace Connections
   Public Enum ClientApplicationTypeEnum
     MyriadAutoImporter
     MyriadRES6
+    RealEyesObjectControlCollaborator
   End Enum
 End Namespace

@@ -1,7 +1,11 @@
-' Stand-in for the Myriad core's replication directions.
+' Stand-in for GaldeLio.MyriadCore6's replication directions (the GaldeLio library can't be had); Out and
+' In are the names the AutoImporter uses for Upload and Download.
 Namespace Connections
   Public Enum ReplicationDirectionEnum
-    [In]
-    Out
+    Upload
+    Download
+    Complement
+    Out = Upload
+    [In] = Download
   End Enum
 End Namespace

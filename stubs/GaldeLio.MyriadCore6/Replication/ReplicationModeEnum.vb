@@ -1,4 +1,4 @@
-' Stand-in for the Myriad core's replication modes of an item.
+' Stand-in for GaldeLio.MyriadCore6's replication modes of an item (the GaldeLio library can't be had).
 Namespace Replication
   Public Enum ReplicationModeEnum
     None
@@ -6,5 +6,11 @@ Namespace Replication
     Update
     UpdateConflict
     Conflict
+    NoDifference
+    NewItemAtOtherStation
+    NewerAtOtherStation
+    OlderAtOtherStation
+    NewSelectedForReplication
+    CannotBeReplicatedToAnOcpOutputCloudSite
   End Enum
 End Namespace

@@ -1,5 +1,6 @@
 ' Stand-in for GaldeLio.MyriadDatabaseCore6's task manager (the GaldeLio library can't be had): holds
 ' the tasks in a list the UI can bind to; list changes go through the creator's synchronisation context.
+Imports GaldeLio.Common6
 Imports System.Collections.ObjectModel
 Imports System.Threading
 Imports GaldeLio.MyriadCore6.Connections.Responses

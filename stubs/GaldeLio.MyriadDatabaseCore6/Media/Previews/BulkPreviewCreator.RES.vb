@@ -1,6 +1,7 @@
 ' Stand-in for GaldeLio.MyriadDatabaseCore6's BulkPreviewCreator (the GaldeLio library can't be had):
 ' for each media item of the range that has an audio file, writes its preview (pre-seeded audio cache
 ' file, a copy of the audio) to the database's Previews folder unless it is already up to date.
+Imports GaldeLio.Common6
 Imports GaldeLio.MyriadCore6
 Imports GaldeLio.MyriadCore6.Connections.Responses
 
