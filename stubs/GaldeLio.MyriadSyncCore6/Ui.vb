@@ -27,8 +27,7 @@ Namespace Ui
 
   Public Class DropboxAuthenticatorUi
     Public Function AuthenticateWithDefaultBrowserAsync(owner As Object, settings As FileSystemSettings) As Task(Of Boolean)
-      Trace.WriteLine("Dropbox sign-in is not available in this build.")
-      Return Task.FromResult(False)
+      Return Task.FromException(Of Boolean)(New UnauthorizedAccessException("Dropbox sign-in is not available in this build."))
     End Function
   End Class
 End Namespace

@@ -140,6 +140,38 @@ Public Class BackupProviderTests
   End Sub
 
   <Fact>
+  Public Sub ItemUndeletedWithinTheDeleteDelay_KeepsItsBackup()
+    Directory.CreateDirectory(_db.Media.MediaFolder)
+    AddMedia(12, MediaItemTypes.Song)
+    _engine.StartupAsync(True).Wait()
+    Assert.True(WaitFor(Function() File.Exists(Backup(12))))
+
+    Assert.True(_db.Media.DeleteItemAsync(12, Nothing, False).Result)
+    Threading.Thread.Sleep(1000)
+    Dim item = _db.Media.ReadItem(12, True)
+    item.IsDeleted = False
+    item.LastModifiedDateTime = Date.UtcNow
+    _db.Media.WriteItem(item)
+    Threading.Thread.Sleep((_settings.DeleteDelaySeconds + 12) * 1000)
+    Assert.True(File.Exists(Backup(12)))
+    Assert.False(File.Exists(Path.Combine(_dest, DiskFileSystem.RECYCLE_FOLDER, "Myriad6", "Media", "12.zip")))
+  End Sub
+
+  <Fact>
+  Public Sub StopThenStart_BacksUpWhatChangedMeanwhile()
+    Directory.CreateDirectory(_db.Media.MediaFolder)
+    AddMedia(20, MediaItemTypes.Song)
+    _engine.StartupAsync(True).Wait()
+    Assert.True(WaitFor(Function() File.Exists(Backup(20))))
+    _engine.ShutdownAsync().Wait()
+
+    AddMedia(21, MediaItemTypes.Song)
+    _engine.StartupAsync(True).Wait()
+    Assert.Equal(SyncProviderStatusEnum.Started, _engine.BackupProvider.Status)
+    Assert.True(WaitFor(Function() File.Exists(Backup(21))))
+  End Sub
+
+  <Fact>
   Public Sub RestoreMedia_PutsABackedUpItemBackWithItsData()
     Directory.CreateDirectory(_db.Media.MediaFolder)
     AddMedia(8, MediaItemTypes.Song, "data of 8")
