@@ -293,7 +293,7 @@ Private Sub BackupRestore()
         fBadWindow(___BRMyriadResources.BackupResources.NoBackupDestinationsConfiguredText)
         Exit Sub
     End If
-    ' Any status other than Off blocks the restore, not just Running.
+    ' Any status other than Stopped blocks the restore, not just Started.
     If BackupAppContext.Current.BackupEngine.BackupProvider.Status <> SyncProviderStatusEnum.Stopped Then
         MessageBox.Show(___BRMyriadResources.BackupResources.CannotRestoreMediaWhileRunningTurnOffMediaBackupFirstText, ___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
         Exit Sub

@@ -24,8 +24,8 @@ Partial Public Class PlayoutBackupSyncProvider
         Set(value As Boolean)
             If Not _IsEnabled.Equals(value) Then
                 _IsEnabled = value
-                ' Only starts from Unavailable and only stops from Running; in any other status,
-                ' such as Pending, just the flag changes.
+                ' Only starts from Stopped and only stops from Started; in any other status,
+                ' such as Starting, just the flag changes.
                 If _IsEnabled AndAlso Status = SyncProviderStatusEnum.Stopped Then
                     'start if non running
                     StartAsync().Await
@@ -162,7 +162,7 @@ Partial Public Class PlayoutBackupSyncProvider
         Await Task.CompletedTask
 
         If Me.Status = SyncProviderStatusEnum.Stopped Then
-            ' Pending during setup means a second call made before Running is set does nothing.
+            ' Starting during setup means a second call made before Started is set does nothing.
             Me.Status = SyncProviderStatusEnum.Starting
 
             Me.Logging = BackupAppContext.Current.BackupEngine.SharedLogging

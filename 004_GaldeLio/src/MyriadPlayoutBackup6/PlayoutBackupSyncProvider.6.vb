@@ -590,7 +590,7 @@ Partial Public Class PlayoutBackupSyncProvider
                                         changedFile.LocalModifiedUtc = itemStatusResult.LastModifiedUtc
                                         changedFile.ExportTransportFile = True
 
-                                        ' Pending is not PostProcessed, so the create pass of this
+                                        ' None is not PostProcessed, so the create pass of this
                                         ' run does not pick the item up. It is backed up in a
                                         ' later run.
                                         changedFile.State = SyncDbRowStateEnum.None
