@@ -158,17 +158,20 @@ Public Class BackupProviderTests
   End Sub
 
   <Fact>
-  Public Sub StopThenStart_BacksUpWhatChangedMeanwhile()
+  Public Sub StopThenStart_BacksUpWhatChangedMeanwhile_AndClearsTheOldTransportFiles()
     Directory.CreateDirectory(_db.Media.MediaFolder)
     AddMedia(20, MediaItemTypes.Song)
     _engine.StartupAsync(True).Wait()
     Assert.True(WaitFor(Function() File.Exists(Backup(20))))
     _engine.ShutdownAsync().Wait()
+    Dim firstRunTempFiles = Directory.GetFiles(_settings.TempFolder)
+    Assert.NotEmpty(firstRunTempFiles)
 
     AddMedia(21, MediaItemTypes.Song)
     _engine.StartupAsync(True).Wait()
     Assert.Equal(SyncProviderStatusEnum.Started, _engine.BackupProvider.Status)
     Assert.True(WaitFor(Function() File.Exists(Backup(21))))
+    Assert.DoesNotContain(firstRunTempFiles, AddressOf File.Exists)
   End Sub
 
   <Fact>
