@@ -64,7 +64,7 @@ Public Class PlayoutBackupSettings
 
   ''' <summary>Reads the profile's file; a missing file leaves the defaults and gives False.</summary>
   Public Function LoadProfileAsync(profileName As String, database As MyriadDatabase, createIfMissing As Boolean, reportErrors As Boolean) As Task(Of Boolean)
-    _profileFile = Path.Combine(Common6.SqlConnectionSettings.GetDataFolder(database.FileLocations.SqlConnectionSettings.ConnectionString), "Settings", $"PlayoutBackup_{profileName}.json")
+    _profileFile = Path.Combine(Common6.Profiles.GetProfileDirectory(profileName), "PlayoutBackupSettings.json")
     If Not File.Exists(_profileFile) Then Return Task.FromResult(False)
     JsonConvert.PopulateObject(File.ReadAllText(_profileFile), Me, JsonSettings)
     RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(""))

@@ -32,7 +32,16 @@ Partial Class Application
         Dim database As New MyriadDatabase(Nothing, context.SharedSettings.FileLocations, context.DirectoryDatabase)
         Dim settings As New PlayoutBackupSettings
         Await settings.LoadProfileAsync(context.ProfileName, database, True, Not context.CommandLineSilent)
-        Await database.OpenDatabaseAsync(If(String.IsNullOrWhiteSpace(settings.MyriadDatabaseName), "Myriad", settings.MyriadDatabaseName), context.SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString, New OpenDatabaseParams(Not context.CommandLineSilent, context.CommandLineSilent))
+        Dim connectionString = context.SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString
+        If Not Await database.OpenDatabaseAsync(settings.MyriadDatabaseName, connectionString, New OpenDatabaseParams(False, True)) Then
+            settings.MyriadDatabaseName = Common6.UI.SelectDatabaseWindow.Show(Nothing, connectionString, Common6.DatabaseDescription.DatabaseTypeEnum.MyriadPlayout, "Select database",
+                                                                              New Common6.UI.SelectDatabaseParams With {.SelectedDatabase = settings.MyriadDatabaseName, .AllowEditing = True})
+            If Not Await database.OpenDatabaseAsync(settings.MyriadDatabaseName, connectionString, New OpenDatabaseParams(False, context.CommandLineSilent)) Then
+                Shutdown()
+                Return
+            End If
+            Await settings.SaveProfileAsync(False, True)
+        End If
         engine.MyriadDatabase = database
         engine.Settings = settings
         engine.BackupProvider = New PlayoutBackupSyncProvider With {.Settings = settings, .Context = context}
