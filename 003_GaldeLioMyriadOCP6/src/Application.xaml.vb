@@ -78,6 +78,8 @@ Partial Public Class Application
                 End If
                 OcpSettings.SaveProfile()
             End If
+            ' The profile's stations are read from the database, which is open only now.
+            Await OcpSettings.ReadStationsAsync(CmdLineSilent)
 
             OcpEngine = New OcpEngine
             Await OcpEngine.StartAsync(MyriadDatabase, OcpSettings.Stations, ForceStandardMode, CmdLineSilent)

@@ -41,7 +41,7 @@ Partial Public Class AllSettings
 
   Public Sub New()
     Dim panel As New StackPanel With {.MinWidth = 400}
-    For Each field In {("Data folder", "SharedSettings.FileLocations.Data"), ("Social media folder", "SharedSettings.FileLocations.Social"), ("Database", "OcpSettings.InitialDatabase")}
+    For Each field In {("Databases folder (Data Source)", "SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString"), ("Data folder", "SharedSettings.FileLocations.Data"), ("Social media folder", "SharedSettings.FileLocations.Social"), ("Database", "OcpSettings.InitialDatabase")}
       panel.Children.Add(New Label With {.Content = field.Item1})
       Dim box As New TextBox With {.Margin = New Thickness(2)}
       box.SetBinding(TextBox.TextProperty, New Binding(field.Item2) With {.Source = Me, .Mode = BindingMode.TwoWay})

@@ -13,7 +13,7 @@ Partial Public Class DbCoreUIShared
   Public Shared Function BrowseForMediaItem(database As MyriadDatabase, stationId As Integer, filter As Object, owner As DependencyObject,
                                             mediaId As Integer, contentType As MediaContentTypesEnum) As MediaItem
     Dim text = If(mediaId > 0, mediaId.ToString, "")
-    If Not GaldeLio.Common6.UI.GoodInputbox.Show(Window.GetWindow(owner), "Media id", text, "", "Browse for a media item",
+    If Not GaldeLio.Common6.UI.GoodInputbox.Show(Window.GetWindow(owner), "Media id", text, text, "Browse for a media item",
                                                  New GaldeLio.Common6.UI.GoodInputBoxParams(GaldeLio.Common6.UI.GoodInputBoxParams.ValidCharsEnum.All)) Then Return Nothing
     Dim id As Integer
     If Not Integer.TryParse(text, id) Then Return Nothing
@@ -27,7 +27,7 @@ Partial Public Class DbCoreUIShared
 
 
   Private Shared Function Ask(owner As DependencyObject, prompt As String, title As String, ByRef text As String) As Boolean
-    Return GoodInputbox.Show(If(owner Is Nothing, Nothing, Window.GetWindow(owner)), prompt, text, "", title, New GoodInputBoxParams(GoodInputBoxParams.ValidCharsEnum.All))
+    Return GoodInputbox.Show(If(owner Is Nothing, Nothing, Window.GetWindow(owner)), prompt, text, text, title, New GoodInputBoxParams(GoodInputBoxParams.ValidCharsEnum.All))
   End Function
 
   ''' <summary>Asks for the message to post; False when cancelled.</summary>
