@@ -11,6 +11,8 @@ Partial Public Class TelerikMethods
   Public Shared ReadOnly Property Current As New TelerikMethods
 
   Public Property RequestedTheme As ThemeEnum = ThemeEnum.Light
+  ''' <summary>The windows' scale: the standard look is at 1.</summary>
+  Public ReadOnly Property Scale As Double = 1.0
 
   Public Shared Sub SetTheme(theme As ThemeEnum, dictionaries As ICollection(Of ResourceDictionary))
     Current.RequestedTheme = theme
