@@ -224,6 +224,8 @@ Public Class PreSeedAudioWindow
 
         Using WC As New WaitCursor
 
+            ' A stop asked for in an earlier run would end this one at once.
+            BulkCreator.StopRequested = False
             IsConverting = True
 
             Dim createParams As New BulkPreviewCreator.CreatePreviewFilesParams With

@@ -67,8 +67,8 @@ Partial Public Class SharedSettings
     Friend Sub SetDefaults(profileFolder As String)
       Dim data = IO.Path.Combine(profileFolder, "Data")
       If String.IsNullOrWhiteSpace(SqlConnectionSettings?.ConnectionString) Then SqlConnectionSettings = New SqlConnectionSettings($"Data Source={data}")
-      If String.IsNullOrWhiteSpace(News) Then News = IO.Path.Combine(data, "News")
-      If String.IsNullOrWhiteSpace(Users) Then Users = IO.Path.Combine(data, "Users")
+      If String.IsNullOrWhiteSpace(News) Then News = IO.Path.Combine(profileFolder, "News")
+      If String.IsNullOrWhiteSpace(Users) Then Users = IO.Path.Combine(profileFolder, "Users")
       If String.IsNullOrWhiteSpace(Logs) Then Logs = IO.Path.Combine(profileFolder, "Logs")
       If String.IsNullOrWhiteSpace(Data) Then Data = data
       If String.IsNullOrWhiteSpace(Social) Then Social = IO.Path.Combine(data, "Social")

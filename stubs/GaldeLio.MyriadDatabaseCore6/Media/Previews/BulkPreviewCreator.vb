@@ -26,6 +26,7 @@ Namespace Media.Previews
 
     Public Function CreatePreviewFilesAsync(db As MyriadDatabase, params As CreatePreviewFilesParams) As Task(Of ObjectResult(Of CreatePreviewFilesResult))
       Dim result As New CreatePreviewFilesResult
+      If db Is Nothing OrElse Not db.IsOpen Then Return Task.FromResult(New ObjectResult(Of CreatePreviewFilesResult)(result) With {.FailMessage = "There is no database open."})
       Dim previews = IO.Path.Combine(db.DatabaseFolder, "Previews")
       IO.Directory.CreateDirectory(previews)
       OverallProgress.Maximum = Math.Max(1, params.EndID - params.StartID + 1)
