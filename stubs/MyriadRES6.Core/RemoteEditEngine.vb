@@ -1,5 +1,5 @@
 ' Stand-in for GaldeLio.MyriadRemote6.Core's RemoteEditEngine (the remote edit engine can't be had): it
-' opens the profile's single database and runs the task manager, and logs to its shared log; its
+' opens the profile's single database, makes its staging folder, runs the task manager, and logs to its shared log; its
 ' network side (the web control service users connect to) is not available, so starting reports that
 ' no users can connect and there are never any connections.
 Imports System.Collections.ObjectModel
@@ -47,6 +47,11 @@ Public Class RemoteEditEngine
     Else
       SharedLogging.Add(AppLogItemStruct.SourceTypeEnum.System, $"Database {_Settings.SingleDatabaseName} could not be opened")
     End If
+    Try
+      IO.Directory.CreateDirectory(_Settings.StagingDirectory)
+    Catch ex As Exception
+      SharedLogging.Add(AppLogItemStruct.SourceTypeEnum.System, $"The staging folder {_Settings.StagingDirectory} could not be created: {ex.Message}")
+    End Try
     SharedLogging.Add(AppLogItemStruct.SourceTypeEnum.System, $"The web control service on port {WebControlPort} is not available: no users can connect")
   End Function
 
