@@ -2,8 +2,8 @@ Imports System.ComponentModel
 Imports System.IO
 Imports GaldeLio.MyriadDatabaseCore6
 Imports Newtonsoft.Json
-' Stand-in for GaldeLio.MyriadSyncCore6's Playout Backup settings: one JSON file per profile in
-' the "Settings" folder beside the databases (the database's connection string folder).
+' Stand-in for GaldeLio.MyriadSyncCore6's Playout Backup settings: one JSON file per profile,
+' PlayoutBackupSettings.json in the profile's folder.
 Public Class PlayoutBackupSettings
   Implements INotifyPropertyChanged
   Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
