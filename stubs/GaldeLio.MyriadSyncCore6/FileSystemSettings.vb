@@ -31,7 +31,17 @@ End Class
 
 Public Class DiskFileSystemSettings
   Inherits FileSystemSettings
+  Private _Path As String
+  ''' <summary>Notifies, so a folder chosen with Browse shows in the destination window.</summary>
   Public Property Path As String
+    Get
+      Return _Path
+    End Get
+    Set(value As String)
+      _Path = value
+      NotifyPropertyChanged(NameOf(Path))
+    End Set
+  End Property
   Public Overrides ReadOnly Property InfoText As String
     Get
       Return Path

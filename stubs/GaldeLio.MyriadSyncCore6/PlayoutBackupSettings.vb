@@ -42,7 +42,16 @@ Public Class PlayoutBackupSettings
       NotifyPropertyChanged(NameOf(TransferDBBackups))
     End Set
   End Property
+  Private _TransferDBBackupsSourcePath As String
   Public Property TransferDBBackupsSourcePath As String
+    Get
+      Return _TransferDBBackupsSourcePath
+    End Get
+    Set(value As String)
+      _TransferDBBackupsSourcePath = value
+      NotifyPropertyChanged(NameOf(TransferDBBackupsSourcePath))
+    End Set
+  End Property
   Public Property TransferDBBackupsMins As Integer = 60
   Public Property NotificationSubscriptions As New List(Of Notifications.Subscription)
   Private _MyriadDatabaseName As String
