@@ -32,7 +32,7 @@ Public Class SharedMethods
       ExitMethod("Success")
       Return True
     Catch ex As Exception
-      ReportError($"checking to see if the folder '{directory}' exists", ex, silentMode, False)
+      ReportError($"creating the folder '{directory}'", ex, silentMode, False)
       ExitMethod()
       Return False
     End Try
