@@ -2,8 +2,8 @@ Imports System.ComponentModel
 Imports System.IO
 Imports GaldeLio.MyriadDatabaseCore6
 Imports Newtonsoft.Json
-' Stand-in for GaldeLio.MyriadSyncCore6's Playout Backup settings: one JSON file per profile in
-' the "Settings" folder beside the databases (the database's connection string folder).
+' Stand-in for GaldeLio.MyriadSyncCore6's Playout Backup settings: one JSON file per profile,
+' PlayoutBackupSettings.json in the profile's folder.
 Public Class PlayoutBackupSettings
   Implements INotifyPropertyChanged
   Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
@@ -42,7 +42,16 @@ Public Class PlayoutBackupSettings
       NotifyPropertyChanged(NameOf(TransferDBBackups))
     End Set
   End Property
+  Private _TransferDBBackupsSourcePath As String
   Public Property TransferDBBackupsSourcePath As String
+    Get
+      Return _TransferDBBackupsSourcePath
+    End Get
+    Set(value As String)
+      _TransferDBBackupsSourcePath = value
+      NotifyPropertyChanged(NameOf(TransferDBBackupsSourcePath))
+    End Set
+  End Property
   Public Property TransferDBBackupsMins As Integer = 60
   Public Property NotificationSubscriptions As New List(Of Notifications.Subscription)
   Private _MyriadDatabaseName As String

@@ -1,5 +1,5 @@
 ' Stand-in for Telerik's RadGridView (Telerik is not served here): the WPF DataGrid, whose Items raise
-' CollectionChanged publicly.
+' CollectionChanged publicly and as INotifyCollectionChanged.
 Imports System.Collections.Specialized
 Imports System.Windows.Markup
 
