@@ -71,7 +71,7 @@ Partial Public Class SharedSettings
       If String.IsNullOrWhiteSpace(Users) Then Users = IO.Path.Combine(profileFolder, "Users")
       If String.IsNullOrWhiteSpace(Logs) Then Logs = IO.Path.Combine(profileFolder, "Logs")
       If String.IsNullOrWhiteSpace(Data) Then Data = data
-      If String.IsNullOrWhiteSpace(Social) Then Social = IO.Path.Combine(data, "Social")
+      If String.IsNullOrWhiteSpace(Social) Then Social = IO.Path.Combine(profileFolder, "Social")
     End Sub
 
   End Class

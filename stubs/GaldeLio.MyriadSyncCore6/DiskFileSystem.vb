@@ -73,12 +73,16 @@ Public Class DiskFileSystem
           source = File.OpenRead(sourceFile)
           If writeTime = Date.MinValue Then writeTime = File.GetLastWriteTimeUtc(sourceFile)
         End If
+        ' The copy goes to a .partial file first, so the target only appears once it is complete.
+        Dim partialFile = target & ".partial"
         Try
-          Using output = File.Create(target)
+          Using output = File.Create(partialFile)
             Await source.CopyToAsync(output, 81920, token)
           End Using
+          If File.Exists(target) Then File.Delete(target)
+          File.Move(partialFile, target)
         Catch ex As OperationCanceledException
-          File.Delete(target)
+          File.Delete(partialFile)
           Throw
         Finally
           If op.Source.EntityStream Is Nothing Then source.Dispose()
