@@ -34,7 +34,8 @@ Namespace AutoImporter
     Private _Watching As Boolean
     Private _StoredVersions As New Dictionary(Of Integer, Date)
 
-    Public ReadOnly Property SharedLogging As New AppLog
+    ''' <summary>The application log the libraries share, which also takes the final tidy-up line at shutdown.</summary>
+    Public ReadOnly Property SharedLogging As AppLog = MediaEngCoreShared.AppLog
 
     ''' <summary>The groups, which are also the list MainWindow shows.</summary>
     Public ReadOnly Property Groups As ObservableCollection(Of ImporterGroup)

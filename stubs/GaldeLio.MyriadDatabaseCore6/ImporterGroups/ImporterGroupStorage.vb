@@ -71,7 +71,13 @@ Namespace ImporterGroups.Storage
             SyncLock _Lock
               Directory.CreateDirectory(_Folder)
               Dim all = ReadAll()
-              If group.Reference = 0 Then group.Reference = If(all.Count = 0, 1, all.Max(Function(g) g.Reference) + 1)
+              If group.Reference = 0 Then
+                ' A new group (a duplicate or a copy from another station) has imported nothing here
+                ' yet, and a Guid already held by a stored group (a duplicate's) is replaced.
+                group.Reference = If(all.Count = 0, 1, all.Max(Function(g) g.Reference) + 1)
+                group.ImportedFiles.Clear()
+                If all.Any(Function(g) g.Guid = group.Guid) Then group.Guid = Guid.NewGuid()
+              End If
               If group.Guid = Guid.Empty Then group.Guid = Guid.NewGuid()
               If params Is Nothing OrElse Not params.PreserveLastModifiedDate Then group.LastModifiedUtc = Date.UtcNow
               Dim subscriptions = group.NotificationSubscriptions
