@@ -467,6 +467,8 @@ Friend Class MainWindow
     Private Async Sub ExitApplication()
         If My.Application.ExitInProgress Then Exit Sub
 
+        ' Set first, as the update handler's exit does, so closing the window asks no confirmation.
+        My.Application.ExitInProgress = True
         Await My.Application.ShutdownApplicationAsync(Application.ExitCodesEnum.Ok, False)
     End Sub
 
