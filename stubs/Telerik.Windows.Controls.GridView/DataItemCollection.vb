@@ -5,6 +5,7 @@ Imports System.Windows.Markup
 
 Namespace Global.Telerik.Windows.Controls
   Partial Public Class DataItemCollection
+    Implements INotifyCollectionChanged
     Private ReadOnly _Items As System.Windows.Controls.ItemCollection
 
     Friend Sub New(items As System.Windows.Controls.ItemCollection)
@@ -17,7 +18,7 @@ Namespace Global.Telerik.Windows.Controls
       End Get
     End Property
 
-    Public Custom Event CollectionChanged As NotifyCollectionChangedEventHandler
+    Public Custom Event CollectionChanged As NotifyCollectionChangedEventHandler Implements INotifyCollectionChanged.CollectionChanged
       AddHandler(value As NotifyCollectionChangedEventHandler)
         AddHandler DirectCast(_Items, INotifyCollectionChanged).CollectionChanged, value
       End AddHandler
