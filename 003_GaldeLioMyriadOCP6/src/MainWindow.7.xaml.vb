@@ -62,10 +62,9 @@ Partial Class MainWindow
       Dim sii = selectStationsWindow.Stations.Where(Function(s) s.Selected).FirstOrDefault
       If sii Is Nothing Then Exit Sub
 
-      Dim enablerCode = Await My.Application.MyriadDatabase.ReadStationEnablerCodeAsync(sii.Model.StationId, False, False, True)
       ' A missing enabler code, or one without the OCP flag, stops the add before anything is
       ' saved.
-      If enablerCode Is Nothing OrElse Not enablerCode.Ocp Then
+      If Not Await OCPFN.StationAllowsOcpAsync(My.Application.MyriadDatabase, sii.Model.StationId, False) Then
         MessageBox.Show(String.Format(My.Resources.OCPResources.StationHasNoAnOCPStationEnablerCodeErrorText, sii.Model.ToString, vbLf), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
         Exit Sub
       End If

@@ -8,8 +8,8 @@ Partial Public Module OCPFN
 
     ''' <summary>
     ''' The station with its OCP settings (new ones named after the station when none are stored)
-    ''' and its outputs; Nothing when the database has no such station. Pro mode needs the station's
-    ''' enabler code to grant it and is off when standard mode is forced.
+    ''' and the outputs its licence allows; Nothing when the database has no such station. Pro mode
+    ''' needs the station's enabler code to grant it and is off when standard mode is forced.
     ''' </summary>
     Public Async Function ReadOcpStationAsync(database As MyriadDatabase, stationId As Integer, forceStandardMode As Boolean, silentMode As Boolean) As Task(Of OCPStation)
         Dim info = Await database.ReadStationInfoAsync(stationId, silentMode)
@@ -20,12 +20,21 @@ Partial Public Module OCPFN
         For Each outputInfo In (Await database.OcpStorage.ReadOutputInfosAsync(stationId)).Result
             Try
                 Dim output = Await ReadOutputAsync(outputInfo.Reference, database)
-                If output IsNot Nothing Then station.AddOutput(output)
+                If output Is Nothing Then Continue For
+                ' An output the station's licence refuses (as adding one would be) is logged below and not started.
+                station.AssertCanAddOutput(output)
+                station.AddOutput(output)
             Catch ex As Exception
                 ___BRDebug.ReportError($"Reading output {outputInfo.Reference} of station {stationId}", ex, silentMode)
             End Try
         Next
         Return station
+    End Function
+
+    ''' <summary>True when the station's enabler code allows OCP: Add Station and the start of the profile's stations ask this.</summary>
+    Public Async Function StationAllowsOcpAsync(database As MyriadDatabase, stationId As Integer, silentMode As Boolean) As Task(Of Boolean)
+        Dim enablerCode = Await database.ReadStationEnablerCodeAsync(stationId, silentMode, False, True)
+        Return enablerCode IsNot Nothing AndAlso enablerCode.Ocp
     End Function
 
     ''' <summary>The output stored under the reference, or Nothing when there is none.</summary>

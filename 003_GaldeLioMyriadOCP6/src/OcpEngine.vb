@@ -13,9 +13,14 @@ Public Class OcpEngine
 
     Public ReadOnly Property OCPStations As New ObservableCollection(Of OCPStation)
 
-    ''' <summary>Reads and starts the stations of the profile; stations that can't be read are left out.</summary>
+    ''' <summary>Reads and starts the stations of the profile; stations that can't be read or have no OCP licence are left out.</summary>
     Public Async Function StartAsync(database As MyriadDatabase, stations As IEnumerable(Of StationInfo), forceStandardMode As Boolean, silentMode As Boolean) As Task
         For Each info In stations
+            ' A station runs only when its enabler code allows OCP, as Add Station asks.
+            If Not Await OCPFN.StationAllowsOcpAsync(database, info.StationId, silentMode) Then
+                ___BRDebug.Append($"Station {info} not started: it has no OCP station enabler code.")
+                Continue For
+            End If
             Dim station = Await OCPFN.ReadOcpStationAsync(database, info.StationId, forceStandardMode, silentMode)
             If station IsNot Nothing Then Await AddStationAsync(database, station)
         Next
