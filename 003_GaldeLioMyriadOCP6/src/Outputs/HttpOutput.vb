@@ -6,7 +6,8 @@ Imports GaldeLio.MyriadDatabaseCore6.Outputs
 Namespace Outputs
 
     ''' <summary>
-    ''' Sends to a web server. GET requests the URL with its tags filled in (URL-escaped). POST sends
+    ''' Sends to a web server. GET requests the URL with its tags filled in (URL-escaped) and, where
+    ''' the URL ends with "=" and a format is set, the URL-escaped text after it. POST sends
     ''' the text as the body to that URL when UseQueryStringInPostMode is on; otherwise the URL's query
     ''' string, when it has one, becomes the form body. The text is the format string, or the URL
     ''' when there is none.
@@ -55,6 +56,7 @@ Namespace Outputs
             Dim url = ProcessFormat(Settings.FullOutputUrl, OcpStringEncodingEnum.Url)
             Dim user = If(Settings.RequireCredentials, Settings.Username, Nothing)
             If Settings.Method = HttpOutputSettings.HttpRequestTypeEnum.Get Then
+                If Not String.IsNullOrEmpty(Settings.SimpleTextFormat) AndAlso url.EndsWith("=") Then url &= Uri.EscapeDataString(text)
                 Return SendHttpAsync("GET", url, Nothing, Nothing, user, Settings.Password)
             End If
             Dim queryStart = url.IndexOf("?"c)
