@@ -38,7 +38,8 @@ End Class
 
 ''' <summary>
 ''' Sends to the GaldeLio service with the station's API key (header X-API-Key): GET requests the
-''' URL with its tags filled in; POST sends {"station":..,"text":..} as JSON.
+''' URL with its tags filled in; POST sends {"station":..,"text":..} as JSON. Its settings window
+''' sets no text format: the text is then the now-playing artist and title.
 ''' </summary>
 Public Class GaldeLioOutput
     Inherits OcpOutputBase
@@ -65,6 +66,12 @@ Public Class GaldeLioOutput
     Public Overrides ReadOnly Property DestinationText As String
         Get
             Return Settings.FullOutputUrl
+        End Get
+    End Property
+
+    Protected Overrides ReadOnly Property FormatString As String
+        Get
+            Return If(String.IsNullOrEmpty(Settings.SimpleTextFormat), "[(<OCP_NOW_ARTISTNAMES>!=)<OCP_NOW_ARTISTNAMES> - ]<OCP_NOW_ITEMTITLE>", Settings.SimpleTextFormat)
         End Get
     End Property
 

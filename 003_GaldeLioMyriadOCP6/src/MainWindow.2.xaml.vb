@@ -105,9 +105,10 @@ Partial Friend Class MainWindow
                     _Window = New FileFtpOutputSettingsWindow(New FileFtpOutputSettingsViewModel(_NewOutput))
                 Case OutputTypeEnum.GaldeLio
                     Dim _Vm = New GaldeLioOutputSettingsViewModel(_NewOutput)
-                    ' When no station info is found, the API key is an empty string rather than
-                    ' Nothing.
+                    ' When no station info is found, the API key and station name are empty strings
+                    ' rather than Nothing.
                     _Vm.APIKey = If(My.Application.MyriadDatabase.GetStationInfo(_NewOutput.Station.StationId)?.BRApiKey, "")
+                    _Vm.Model.Settings.BRStationName = If(My.Application.MyriadDatabase.GetStationInfo(_NewOutput.Station.StationId)?.StationName, "")
                     _Window = New GaldeLioOutputSettingsWindow(_Vm)
             End Select
         End If
