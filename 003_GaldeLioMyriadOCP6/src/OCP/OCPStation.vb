@@ -76,6 +76,7 @@ Namespace OCP
 
         Public Sub RemoveOutput(output As OcpOutputBase)
             OnContext(Sub() Outputs.Remove(output))
+            output.CloseConnection()
         End Sub
 
         ''' <summary>The number of outputs of each type.</summary>
@@ -290,6 +291,7 @@ Namespace OCP
         End Sub
 
         Private Sub SendTravel(activate As Boolean)
+            If Not Settings.IsEnabled Then Return
             For Each output In Outputs.OfType(Of IpSerialOutput).ToList
                 Dim sending = output.SendTravelAsync(activate)
             Next
@@ -345,6 +347,9 @@ Namespace OCP
             _TravelTimer?.Dispose()
             _Feed?.Dispose()
             _Feed = Nothing
+            For Each output In Outputs.ToList
+                output.CloseConnection()
+            Next
         End Sub
 
 #End Region

@@ -57,11 +57,11 @@ Namespace Outputs
         Public Async Function SendTravelAsync(activate As Boolean) As Task
             Dim format = If(activate, Settings.TravelActivateFormat, Settings.TravelDeactivateFormat)
             If String.IsNullOrEmpty(format) Then Return
-            Await SendTextAsync(ProcessFormat(format, OcpStringEncodingEnum.None))
+            Await SendTextAsync(DecodeEscapes(ProcessFormat(format, OcpStringEncodingEnum.None)))
         End Function
 
         Protected Overrides Async Function SendAsync(text As String) As Task(Of OutputStatus)
-            Dim data = System.Text.Encoding.Default.GetBytes(text.Replace("%0D", vbCr).Replace("%0A", vbLf))
+            Dim data = System.Text.Encoding.Default.GetBytes(text)
             Select Case Settings.Mode
                 Case IpSerialOutputSettings.IpSerialTypeEnum.Udp
                     Using udp As New UdpClient
@@ -88,6 +88,11 @@ Namespace Outputs
             Return New OutputStatus(0, $"Sent {data.Length} bytes to {DestinationText}", text)
         End Function
 
+        ''' <summary>%0D and %0A as CR and LF, before the text is cut to its maximum length.</summary>
+        Protected Overrides Function DecodeEscapes(text As String) As String
+            Return text.Replace("%0D", vbCr).Replace("%0A", vbLf)
+        End Function
+
         Private Async Function WriteAsync(write As Func(Of Byte(), Integer, Integer, Task), data As Byte()) As Task
             If Settings.UseSlowSend Then
                 For i = 0 To data.Length - 1
@@ -112,7 +117,7 @@ Namespace Outputs
             Return port
         End Function
 
-        Protected Overrides Sub CloseConnection()
+        Protected Friend Overrides Sub CloseConnection()
             _Tcp?.Close()
             _Tcp = Nothing
             _Port?.Close()

@@ -169,7 +169,8 @@ Namespace Outputs
             End If
         End Sub
 
-        Protected Overridable Sub CloseConnection()
+        ''' <summary>Closes a connection the output keeps open (the station calls it when the output is removed or the station stops).</summary>
+        Protected Friend Overridable Sub CloseConnection()
         End Sub
 
         Protected Overridable ReadOnly Property FormatString As String
@@ -186,7 +187,8 @@ Namespace Outputs
         ''' The text to send: the format string processed, or an alternate string in its place. An
         ''' empty text is replaced by the next alternate string. Unless alternates are only for empty
         ''' text, a periodic update sends the text and then each alternate string in turn. The append
-        ''' text is added and the whole cut to the maximum number of characters.
+        ''' text is added, escapes the output sends as characters are decoded and the whole is cut to
+        ''' the maximum number of characters.
         ''' </summary>
         Public Function BuildText(periodic As Boolean) As String
             Dim text = ProcessFormat(FormatString, OcpStringEncodingEnum.None)
@@ -201,7 +203,13 @@ Namespace Outputs
                 End If
             End If
             If text <> "" AndAlso Not String.IsNullOrEmpty(Settings.AppendText) Then text &= Settings.AppendText
+            text = DecodeEscapes(text)
             If Settings.UseMaxChars AndAlso Settings.MaxChars > 0 AndAlso text.Length > Settings.MaxChars Then text = text.Substring(0, Settings.MaxChars)
+            Return text
+        End Function
+
+        ''' <summary>The text with the escapes the destination sends as characters turned into them (none here).</summary>
+        Protected Overridable Function DecodeEscapes(text As String) As String
             Return text
         End Function
 
