@@ -32,7 +32,7 @@ Namespace Formats
             Return result
         End Function
 
-        Public Property MediaItem As OcpMediaItem
+        Public Property MediaItem As New OcpMediaItem
         Public Property MediaId As Integer
         Public Property ItemType As MediaItemTypes
         Public Property Notes As String = ""
@@ -49,11 +49,11 @@ Namespace Formats
             End Get
         End Property
 
-        ''' <summary>The artists' names joined with " / ", or the media item's artist when there are none.</summary>
+        ''' <summary>The media item's artist (the one the now-playing editor edits), or the artists' names joined with " / " when it has none.</summary>
         Public ReadOnly Property ArtistNames As String
             Get
-                Dim names = Artists.Select(Function(a) a.ArtistName).Where(Function(n) Not String.IsNullOrWhiteSpace(n)).ToList
-                Return If(names.Count > 0, String.Join(" / ", names), If(MediaItem?.Event?.Artist, ""))
+                If Not String.IsNullOrWhiteSpace(MediaItem?.Event?.Artist) Then Return MediaItem.Event.Artist
+                Return String.Join(" / ", Artists.Select(Function(a) a.ArtistName).Where(Function(n) Not String.IsNullOrWhiteSpace(n)))
             End Get
         End Property
 
