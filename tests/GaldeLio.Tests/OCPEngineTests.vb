@@ -327,6 +327,80 @@ Public Class OCPEngineTests
   End Function
 
   <Fact>
+  Public Async Function StandardMode_AStoredOutputTheLicenceRefusesSendsNothing_TheAllowedOneSends() As Task
+    Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+    Directory.CreateDirectory(folder)
+    Try
+      Using tcpServer As New LoopbackServer(False), dabServer As New LoopbackServer(False)
+        File.WriteAllText(Path.Combine(folder, "stations.json"), "[{""StationId"":3,""StationName"":""Three FM""}]")
+        Dim database = OpenDatabase(folder)
+        Await database.OcpStorage.WriteOutputSettingsAsync(3, OutputTypeEnum.Dab, New DABOutputSettings With {.Host = "127.0.0.1", .Port = dabServer.Port, .SimpleTextFormat = "<OCP_NOW_ITEMTITLE>"}, Nothing)
+        Await database.OcpStorage.WriteOutputSettingsAsync(3, OutputTypeEnum.IpSerial, TcpTo(tcpServer.Port, "<OCP_NOW_ITEMTITLE>").Settings, Nothing)
+
+        Dim station = Await OCPFN.ReadOcpStationAsync(database, 3, False, True)
+        Await station.SetCurrentItem(Song("Song", "Artist"), True)
+
+        Assert.Equal("Song", tcpServer.NextText)
+        Assert.False(dabServer.Received.TryTake(Nothing, 1000))
+      End Using
+    Finally
+      Directory.Delete(folder, True)
+    End Try
+  End Function
+
+  <Fact>
+  Public Async Function HttpGet_CarriesTheBuiltTextWhereTheUrlEndsWithEquals() As Task
+    Using server As New LoopbackServer(True)
+      Dim station = NewStation()
+      Dim output = HttpTo(server.Port, HttpOutputSettings.HttpRequestTypeEnum.Get, "admin/metadata?mount=/live&mode=updinfo&song=", "<OCP_NOW_ARTISTNAMES> - <OCP_NOW_ITEMTITLE>")
+      output.Settings.AppendText = "!"
+      station.AddOutput(output)
+
+      Await station.SetCurrentItem(Song("Rock & Roll", "Band"), True)
+
+      Assert.StartsWith("GET /admin/metadata?mount=/live&mode=updinfo&song=Band%20-%20Rock%20%26%20Roll%21 HTTP/1.1", server.NextText)
+    End Using
+  End Function
+
+  <Fact>
+  Public Async Function GaldeLioOutput_SetUpWithItsWindowsFieldsOnly_PostsTheItem() As Task
+    Using server As New LoopbackServer(True)
+      Dim station = NewStation()
+      Dim output As New GaldeLioOutput
+      With output.Settings
+        .Protocol = HttpProtocolEnum.Http
+        .Host = "127.0.0.1"
+        .Port = server.Port
+        .Url = "nowplaying"
+        .APIKey = "key"
+      End With
+      station.AddOutput(output)
+
+      Await station.SetCurrentItem(Song("Title", "Artist"), True)
+
+      Dim request = server.NextText
+      Assert.StartsWith("POST /nowplaying HTTP/1.1", request)
+      Assert.Contains("X-API-Key: key", request)
+      Assert.EndsWith("{""station"":"""",""text"":""Artist - Title""}", request)
+    End Using
+  End Function
+
+  <Fact>
+  Public Async Function MaxChars_CutsAfterTheLineEndEscapesAreCharacters() As Task
+    Using server As New LoopbackServer(False)
+      Dim station = NewStation()
+      Dim output = TcpTo(server.Port, "C:<OCP_NOW_ITEMTITLE>%0D%0A")
+      output.Settings.UseMaxChars = True
+      output.Settings.MaxChars = 12
+      station.AddOutput(output)
+
+      Await station.SetCurrentItem(Song("First", "Artist"), True)
+
+      Assert.Equal("C:First" & vbCrLf, server.NextText)
+    End Using
+  End Function
+
+  <Fact>
   Public Async Function PlayoutFeed_ItemXmlBecomesTheCurrentItemAndIsSent() As Task
     Using server As New LoopbackServer(False)
       Dim station = NewStation()
@@ -349,7 +423,7 @@ Public Class OCPEngineTests
   End Function
 
   <Fact>
-  Public Async Function Engine_StartsTheProfileStations_WithTheirFeedOnTheOcpConnectionPort() As Task
+  Public Async Function Engine_StartsNoUnlicensedProfileStation_AnAddedOneFeedsOnItsOcpConnectionPort() As Task
     Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
     Directory.CreateDirectory(folder)
     Dim engine As New OcpEngine
@@ -362,6 +436,8 @@ Public Class OCPEngineTests
       Assert.True((Await DbCoreShared.WriteStationConnectionsAsync(database, 2, New List(Of MyriadDatabaseCore6.Stations.Settings.Connections.ConnectionSettingsBase) From {connection})).Result)
 
       Await engine.StartAsync(database, database.ReadStationInfos(Nothing, True, False), False, True)
+      Assert.Empty(engine.OCPStations)
+      Await engine.AddStationAsync(database, Await OCPFN.ReadOcpStationAsync(database, 2, False, True))
 
       Dim station = engine.OCPStations.Single
       Assert.Equal(2, station.StationId)
