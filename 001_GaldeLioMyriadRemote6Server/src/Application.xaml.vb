@@ -608,8 +608,7 @@ Partial Public Class Application
   Private Async Function SparkleHandler_CloseApplicationAsync() As Task Handles SparkleHandler.CloseApplicationAsync
 
     Try
-      ' The shutdown sets ExitInProgress itself and closes MainWindow on the UI thread; setting the
-      ' flag first made it return at once and skip the engine shutdown and clean-up.
+      ' The shutdown sets ExitInProgress itself and closes MainWindow; it runs on the UI thread.
       Await Dispatcher.Invoke(Function() ShutdownApplicationAsync(ExitCodesEnum.Ok, False))
     Catch ex As Exception
     End Try

@@ -219,9 +219,6 @@ Public Class FileFtpOutputSettingsWindow
     Private Async Sub OkButton_Click(sender As Object, e As RoutedEventArgs) Handles OkButton.Click
         Dim newStationOutput As Boolean = ViewModel.Model.Reference = 0
 
-        'set password from passwordTextbox
-        ViewModel.Model.Settings.Password = PasswordTextbox.Password
-
         Try
             ' Validation runs before anything is written; on failure the window stays open for
             ' correction.
@@ -236,6 +233,9 @@ Public Class FileFtpOutputSettingsWindow
             Dim msg As String = String.Format(My.Resources.OCPResources.NotAddedAnyFilesToOutputDoYouWantToContinuePromptText, vbLf)
             If TopMostMessageBox.Show(msg, GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.No Then Exit Sub
         End If
+
+        'set password from passwordTextbox
+        ViewModel.Model.Settings.Password = PasswordTextbox.Password
 
         Dim saved As Boolean = False
         Try
@@ -253,9 +253,9 @@ Public Class FileFtpOutputSettingsWindow
             ReportError(My.Resources.OCPResources.SavingTheOutputSettingsErrorText, ex, False)
         End Try
 
-        ' Setting DialogResult closes the window, so it is set only after a successful save; a
-        ' failed save leaves the window open after the error is reported.
-        If saved Then DialogResult = True
+        ' Setting DialogResult closes the window, so a failed save closes it with False after
+        ' the error is reported.
+        DialogResult = saved
     End Sub
 
     ''' <summary>

@@ -190,9 +190,6 @@ Public Class HttpOutputSettingsWindow
         ' The edited list is copied into the settings first, so that validation checks what the
         ' user sees.
         ViewModel.Model.Settings.AlternateStrings = ViewModel.AlternateStrings.ToList
-        ' The password box is not bound; its text is copied here by hand, before validation sees
-        ' the settings.
-        DirectCast(ViewModel.Model.Settings, MyriadDatabaseCore6.OCP.Outputs.OcpOutputSettingsBase).Password = PasswordTextBox.Password
 
         Try
 
@@ -206,6 +203,10 @@ Public Class HttpOutputSettingsWindow
             Exit Sub
 
         End Try
+
+        ' The password box is not bound; its text is copied here by hand, and only once validation
+        ' has passed.
+        DirectCast(ViewModel.Model.Settings, MyriadDatabaseCore6.OCP.Outputs.OcpOutputSettingsBase).Password = PasswordTextBox.Password
 
         Try
             Await My.Application.MyriadDatabase.OcpStorage.WriteOutputSettingsAsync(ViewModel.Model.Station.StationId, ViewModel.Model.OutputType, ViewModel.Model.Settings, Nothing)

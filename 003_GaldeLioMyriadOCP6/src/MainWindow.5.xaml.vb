@@ -176,7 +176,7 @@ Partial Class MainWindow
 
             Dim itemList As New List(Of SelectableReplicableItem)
 
-            ' Upload (and Complement) copies local outputs to the remote station; Download copies remote
+            ' Upload copies local outputs to the remote station; Download copies remote
             ' outputs to the local database. Items are matched by Reference, and FirstOrDefault
             ' takes the first one if a Reference repeats. Only items that are missing or newer at
             ' the source start selected.

@@ -50,7 +50,7 @@ Public Class SocialAuthWindow
     End Property
 
     Private Sub NavigateToFacebookLogin()
-        ' When offline, the info text and the countdown message are shown instead of navigating.
+        ' When offline, the info text, the no-internet text and the countdown message are shown instead of navigating.
         If My.Computer.Network.IsAvailable Then
             InfoTextBlock.Visibility = Visibility.Hidden
             NoInternetTextblock.Visibility = Visibility.Hidden

@@ -1,5 +1,6 @@
 ' Stand-in helper for GaldeLio.Common6.UI's small dialogs (the GaldeLio library can't be had), also used by
-' the other stand-in libraries' windows: builds a plain WPF dialog with a prompt, one input control and OK/Cancel.
+' the other stand-in libraries' windows: builds a plain WPF dialog with a prompt, one input control and OK/Cancel,
+' or a window's list of items to tick with OK.
 Imports System.Windows.Controls
 
 Public Module DialogBuilder
@@ -22,6 +23,20 @@ Public Module DialogBuilder
     AddHandler win.Loaded, Sub() input.Focus()
     Return win.ShowDialog() = True
   End Function
+
+  ''' <summary>Makes the grid of items to tick the window's content, with OK below it (commits the grid, closes with True).</summary>
+  Public Sub SetCheckListContent(win As Window, grid As DataGrid)
+    Dim ok As New Button With {.Content = "OK", .IsDefault = True, .Width = 80, .Margin = New Thickness(4), .HorizontalAlignment = HorizontalAlignment.Right}
+    AddHandler ok.Click, Sub()
+                           grid.CommitEdit(DataGridEditingUnit.Row, True)
+                           win.DialogResult = True
+                         End Sub
+    Dim panel As New DockPanel
+    DockPanel.SetDock(ok, Dock.Bottom)
+    panel.Children.Add(ok)
+    panel.Children.Add(grid)
+    win.Content = panel
+  End Sub
 
   ''' <summary>Lets the user pick (or, when editable, type) one of the names; "" when cancelled.</summary>
   Public Function PickName(owner As Window, title As String, names As IEnumerable(Of String), selected As String, editable As Boolean) As String

@@ -1,4 +1,4 @@
-' Stand-in for GaldeLio.Common6's general helpers (the GaldeLio library can't be had): members the Remote Edit Server calls.
+' Stand-in for GaldeLio.Common6's CalriDex registry reader (the GaldeLio library can't be had): reads values the programs ask for.
 Imports System.Globalization
 Imports System.Reflection
 

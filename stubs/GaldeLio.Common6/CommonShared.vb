@@ -1,4 +1,4 @@
-' Stand-in for GaldeLio.Common6's general helpers (the GaldeLio library can't be had): members the Remote Edit Server calls.
+' Stand-in for GaldeLio.Common6's CommonShared (the GaldeLio library can't be had): the debug mode setting.
 Imports System.Globalization
 Imports System.Reflection
 

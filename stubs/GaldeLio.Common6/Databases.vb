@@ -1,4 +1,4 @@
-' Stand-in for GaldeLio.Common6's general helpers (the GaldeLio library can't be had): members the Remote Edit Server calls.
+' Stand-in for GaldeLio.Common6's Databases helpers (the GaldeLio library can't be had): a database is a folder under the data source.
 Imports System.Globalization
 Imports System.Reflection
 

@@ -1,4 +1,4 @@
-' Stand-in for GaldeLio.Common6's general helpers (the GaldeLio library can't be had): members the Remote Edit Server calls.
+' Stand-in for GaldeLio.Common6's ProfileDescription (the GaldeLio library can't be had): its location type flags.
 Imports System.Globalization
 Imports System.Reflection
 

@@ -1,4 +1,4 @@
-' Stand-in for GaldeLio.Common6's general helpers (the GaldeLio library can't be had): members the Remote Edit Server calls.
+' Stand-in for GaldeLio.Common6's Profiles (the GaldeLio library can't be had): the profile folders the programs use.
 Imports System.Globalization
 Imports System.Reflection
 

@@ -1,4 +1,4 @@
-' Stand-in for GaldeLio.Common6's general helpers (the GaldeLio library can't be had): members the Remote Edit Server calls.
+' Stand-in for GaldeLio.Common6's SqlConnectionSettings (the GaldeLio library can't be had): the data folder that replaces the SQL server.
 Imports System.Globalization
 Imports System.Reflection
 

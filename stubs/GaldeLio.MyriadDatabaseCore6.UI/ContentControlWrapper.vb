@@ -1,6 +1,5 @@
-' Stand-in for GaldeLio.MyriadDatabaseCore6.UI's settings pages (Myriad database UI library): edits
-' the profile's file locations and, when given, a program's settings object (its InitialDatabase
-' and MinimiseToSystemTray), inside a ContentControlWrapper.
+' Stand-in for GaldeLio.MyriadDatabaseCore6.UI's ContentControlWrapper (Myriad database UI library): the
+' ContentControl that holds a settings page, with its usage name.
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Data

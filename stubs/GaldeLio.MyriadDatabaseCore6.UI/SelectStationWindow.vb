@@ -33,16 +33,7 @@ Partial Public Class SelectStationWindow
     Dim grid As New DataGrid With {.ItemsSource = Stations, .AutoGenerateColumns = False, .CanUserAddRows = False}
     grid.Columns.Add(New DataGridCheckBoxColumn With {.Header = "", .Binding = New Data.Binding("Selected")})
     grid.Columns.Add(New DataGridTextColumn With {.Header = "Station", .Binding = New Data.Binding("Model"), .IsReadOnly = True, .Width = New DataGridLength(1, DataGridLengthUnitType.Star)})
-    Dim ok As New Button With {.Content = "OK", .IsDefault = True, .Width = 80, .Margin = New Thickness(4), .HorizontalAlignment = HorizontalAlignment.Right}
-    AddHandler ok.Click, Sub()
-                           grid.CommitEdit(DataGridEditingUnit.Row, True)
-                           DialogResult = True
-                         End Sub
-    Dim panel As New DockPanel
-    DockPanel.SetDock(ok, Dock.Bottom)
-    panel.Children.Add(ok)
-    panel.Children.Add(grid)
-    Content = panel
+    DialogBuilder.SetCheckListContent(Me, grid)
   End Sub
 
 End Class

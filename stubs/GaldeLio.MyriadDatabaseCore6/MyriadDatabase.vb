@@ -58,25 +58,15 @@ Partial Public Class MyriadDatabase
     End If
     _DatabaseName = databaseName
     _DatabaseFolder = folder
-    Try
-      If IO.File.Exists(SettingsFile) Then DatabaseSettings = JsonConvert.DeserializeObject(Of DatabaseSettingsClass)(IO.File.ReadAllText(SettingsFile))
-    Catch ex As Exception
-      ReportError($"Reading the settings of database {databaseName}", ex, params?.SilentMode)
-      Return Task.FromResult(False)
-    End Try
+    DatabaseSettings = New DatabaseSettingsClass
+    If IO.File.Exists(SettingsFile) AndAlso Not ReadJsonFile(SettingsFile, DatabaseSettings, $"Reading the settings of database {databaseName}", params?.SilentMode) Then Return Task.FromResult(False)
     _ImporterGroupStorage = New ImporterGroupStorage(folder)
     _IsOpen = True
     Return Task.FromResult(True)
   End Function
 
   Public Function SaveDatabaseSettings() As Boolean
-    Try
-      IO.File.WriteAllText(SettingsFile, JsonConvert.SerializeObject(DatabaseSettings, Formatting.Indented))
-      Return True
-    Catch ex As Exception
-      ReportError($"Saving the settings of database {DatabaseName}", ex, False)
-      Return False
-    End Try
+    Return WriteJsonFile(SettingsFile, DatabaseSettings, $"Saving the settings of database {DatabaseName}")
   End Function
 
   Public Sub CloseDatabase()

@@ -91,27 +91,15 @@ Partial Public Class SharedSettings
   ''' <summary>Reads the profile's settings; a profile without them gets defaults, saved at once.</summary>
   Public Function LoadProfile(profileName As String, readOnlyMode As Boolean, reporting As LoadProfileReportingLevelFlags) As LoadSettingsResultEnum
     Me.ProfileName = profileName
-    Try
-      Dim created = Not IO.File.Exists(FilePath)
-      If Not created Then JsonConvert.PopulateObject(IO.File.ReadAllText(FilePath), Me, New JsonSerializerSettings With {.ObjectCreationHandling = ObjectCreationHandling.Replace})
-      FileLocations.SetDefaults(Profiles.GetProfileDirectory(profileName))
-      If created AndAlso Not SaveProfile() Then Return LoadSettingsResultEnum.Failed
-      Return If(created, LoadSettingsResultEnum.SuccessCreatedNew, LoadSettingsResultEnum.Success)
-    Catch ex As Exception
-      ReportError($"Loading shared settings of profile {profileName}", ex, reporting = LoadProfileReportingLevelFlags.None)
-      Return LoadSettingsResultEnum.Failed
-    End Try
+    Dim created = Not IO.File.Exists(FilePath)
+    If Not created AndAlso Not ReadJsonFile(FilePath, Me, $"Loading shared settings of profile {profileName}", reporting = LoadProfileReportingLevelFlags.None) Then Return LoadSettingsResultEnum.Failed
+    FileLocations.SetDefaults(Profiles.GetProfileDirectory(profileName))
+    If created AndAlso Not SaveProfile() Then Return LoadSettingsResultEnum.Failed
+    Return If(created, LoadSettingsResultEnum.SuccessCreatedNew, LoadSettingsResultEnum.Success)
   End Function
 
   Public Function SaveProfile() As Boolean
-    Try
-      IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(FilePath))
-      IO.File.WriteAllText(FilePath, JsonConvert.SerializeObject(Me, Formatting.Indented))
-      Return True
-    Catch ex As Exception
-      ReportError($"Saving shared settings of profile {ProfileName}", ex, False)
-      Return False
-    End Try
+    Return WriteJsonFile(FilePath, Me, $"Saving shared settings of profile {ProfileName}")
   End Function
 
   ''' <summary>The file locations must be full paths.</summary>

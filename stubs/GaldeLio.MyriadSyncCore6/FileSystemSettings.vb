@@ -72,11 +72,9 @@ Public Class DropboxBackupAppFileSystemSettings
   Public Property AppName As String
   Public Property AppKey As String
   Public Property AppSecret As String
-  Public Property AccountName As String
 End Class
 
 Public Class OneDriveAppFileSystemSettings
   Inherits FileSystemSettings
   Public Property AppID As String
-  Public Property AccountName As String
 End Class

@@ -1,9 +1,9 @@
+' Stand-in for GaldeLio.MyriadSyncCore6's Playout Backup settings: one JSON file per profile,
+' PlayoutBackupSettings.json in the profile's folder.
 Imports System.ComponentModel
 Imports System.IO
 Imports GaldeLio.MyriadDatabaseCore6
 Imports Newtonsoft.Json
-' Stand-in for GaldeLio.MyriadSyncCore6's Playout Backup settings: one JSON file per profile,
-' PlayoutBackupSettings.json in the profile's folder.
 Public Class PlayoutBackupSettings
   Implements INotifyPropertyChanged
   Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
@@ -74,16 +74,13 @@ Public Class PlayoutBackupSettings
   ''' <summary>Reads the profile's file; a missing file leaves the defaults and gives False.</summary>
   Public Function LoadProfileAsync(profileName As String, database As MyriadDatabase, createIfMissing As Boolean, reportErrors As Boolean) As Task(Of Boolean)
     _profileFile = Path.Combine(Common6.Profiles.GetProfileDirectory(profileName), "PlayoutBackupSettings.json")
-    If Not File.Exists(_profileFile) Then Return Task.FromResult(False)
-    JsonConvert.PopulateObject(File.ReadAllText(_profileFile), Me, JsonSettings)
+    If Not Common6.ReadJsonFile(_profileFile, Me, $"Loading the Playout Backup settings of profile {profileName}", Not reportErrors, JsonSettings) Then Return Task.FromResult(False)
     RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(""))
     Return Task.FromResult(True)
   End Function
 
   Public Function SaveProfileAsync(silent As Boolean, reportErrors As Boolean) As Task(Of Boolean)
     If _profileFile Is Nothing Then Return Task.FromResult(False)
-    Directory.CreateDirectory(Path.GetDirectoryName(_profileFile))
-    File.WriteAllText(_profileFile, JsonConvert.SerializeObject(Me, JsonSettings))
-    Return Task.FromResult(True)
+    Return Task.FromResult(Common6.WriteJsonFile(_profileFile, Me, "Saving the Playout Backup settings", JsonSettings))
   End Function
 End Class

@@ -4,22 +4,28 @@ Imports System.ComponentModel
 Imports System.Security.Cryptography
 Imports Newtonsoft.Json
 
-Public Class RESSettings
+''' <summary>Settings that raise PropertyChanged when a value changes.</summary>
+Public MustInherit Class NotifyingSettings
   Implements INotifyPropertyChanged
+
+  Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+
+  Protected Sub SetField(Of T)(ByRef field As T, value As T, name As String)
+    If Equals(field, value) Then Return
+    field = value
+    RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(name))
+  End Sub
+
+End Class
+
+Public Class RESSettings
+  Inherits NotifyingSettings
 
   Public Shared ReadOnly Property DefaultStagingDirectory As String =
     IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "GaldeLio", "Myriad v6", "RES Staging")
 
   Public Class OpenApiSettings
-    Implements INotifyPropertyChanged
-
-    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
-
-    Private Sub SetField(Of T)(ByRef field As T, value As T, name As String)
-      If Equals(field, value) Then Return
-      field = value
-      RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(name))
-    End Sub
+    Inherits NotifyingSettings
 
     Private _IsEnabled As Boolean = False
     Public Property IsEnabled As Boolean
@@ -72,14 +78,6 @@ Public Class RESSettings
     End Function
 
   End Class
-
-  Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
-
-  Private Sub SetField(Of T)(ByRef field As T, value As T, name As String)
-    If Equals(field, value) Then Return
-    field = value
-    RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(name))
-  End Sub
 
   Private _ShowStatusWindow As Boolean = True
   Public Property ShowStatusWindow As Boolean
@@ -313,25 +311,11 @@ Public Class RESSettings
   ''' <summary>Reads the profile's settings; False (defaults kept) when the profile has none or they can't be read.</summary>
   Public Function LoadProfile(profileName As String, silentMode As Boolean) As Boolean
     Me.ProfileName = profileName
-    Try
-      If Not IO.File.Exists(FilePath) Then Return False
-      JsonConvert.PopulateObject(IO.File.ReadAllText(FilePath), Me, New JsonSerializerSettings With {.ObjectCreationHandling = ObjectCreationHandling.Replace})
-      Return True
-    Catch ex As Exception
-      ReportError($"Loading the Remote Edit Server settings of profile {profileName}", ex, silentMode)
-      Return False
-    End Try
+    Return ReadJsonFile(FilePath, Me, $"Loading the Remote Edit Server settings of profile {profileName}", silentMode)
   End Function
 
   Public Function SaveProfile() As Boolean
-    Try
-      IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(FilePath))
-      IO.File.WriteAllText(FilePath, JsonConvert.SerializeObject(Me, Formatting.Indented))
-      Return True
-    Catch ex As Exception
-      ReportError($"Saving the Remote Edit Server settings of profile {ProfileName}", ex, False)
-      Return False
-    End Try
+    Return WriteJsonFile(FilePath, Me, $"Saving the Remote Edit Server settings of profile {ProfileName}")
   End Function
 
 End Class

@@ -1,5 +1,4 @@
-' Stand-in for NetSparkleUpdater's SparkleUpdater (not served here): there is no update server, so every
-' check reports CouldNotDetermine and no update UI is ever shown.
+' Stand-in for NetSparkleUpdater's UpdateInfo (not served here): the status of an update check.
 Imports System.ComponentModel
 Imports NetSparkleUpdater.Configurations
 Imports NetSparkleUpdater.Enums

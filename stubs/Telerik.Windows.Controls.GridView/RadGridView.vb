@@ -27,7 +27,7 @@ Namespace Global.Telerik.Windows.Controls
 
     Protected Overrides Sub OnSelectionChanged(e As SelectionChangedEventArgs)
       MyBase.OnSelectionChanged(e)
-      RaiseEvent SelectionChanged(Me, New SelectionChangeEventArgs(e.AddedItems, e.RemovedItems))
+      RaiseEvent SelectionChanged(Me, New SelectionChangeEventArgs())
     End Sub
 
     Public Property CanUserFreezeColumns As Boolean
@@ -68,12 +68,6 @@ Namespace Global.Telerik.Windows.Controls
 
   Partial Public Class SelectionChangeEventArgs
     Inherits EventArgs
-    Public ReadOnly Property AddedItems As IList
-    Public ReadOnly Property RemovedItems As IList
-    Public Sub New(added As IList, removed As IList)
-      AddedItems = added
-      RemovedItems = removed
-    End Sub
   End Class
 
   Partial Public Class GridViewCheckBoxColumn

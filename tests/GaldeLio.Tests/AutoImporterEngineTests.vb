@@ -1,12 +1,9 @@
 Imports System.IO
-Imports FubarDev.FtpServer
-Imports FubarDev.FtpServer.FileSystem.DotNet
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadAutoImporter6
 Imports GaldeLio.MyriadAutoImporter6.AutoImporter
 Imports GaldeLio.MyriadDatabaseCore6
 Imports GaldeLio.MyriadDatabaseCore6.ImporterGroups
-Imports Microsoft.Extensions.DependencyInjection
 Imports Xunit
 
 Public Class AutoImporterEngineTests
@@ -75,36 +72,19 @@ Public Class AutoImporterEngineTests
     Directory.CreateDirectory(Path.Combine(ftpRoot, "in"))
     File.WriteAllText(Path.Combine(ftpRoot, "in", "a.wav"), "audio")
     File.WriteAllText(Path.Combine(ftpRoot, "in", "notes.txt"), "notes")
-    Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-    listener.Start()
-    Dim port = DirectCast(listener.LocalEndpoint, Net.IPEndPoint).Port
-    listener.Stop()
-    Dim services As New ServiceCollection()
-    services.Configure(Of DotNetFileSystemOptions)(Sub(o) o.RootPath = ftpRoot)
-    services.Configure(Of FtpServerOptions)(Sub(o)
-                                              o.ServerAddress = "127.0.0.1"
-                                              o.Port = port
-                                            End Sub)
-    services.AddFtpServer(Sub(b) b.UseDotNetFileSystem().EnableAnonymousAuthentication())
-    Using provider = services.BuildServiceProvider()
-      Dim host = provider.GetRequiredService(Of IFtpServerHost)()
-      host.StartAsync(Threading.CancellationToken.None).Wait()
-      Try
-        Dim engine = StartEngine(True)
-        With engine.Groups(0).Settings
-          .SourceType = GroupSettings.SourceTypeEnum.Ftp
-          .FtpServer = "127.0.0.1"
-          .FtpPort = port
-          .SourceFolder = "/in"
-          .Username = "anonymous"
-          .Password = "importer@example.com"
-        End With
-        engine.CheckGroupsAsync().Wait()
-        Assert.True(MediaFiles().SequenceEqual({"1.wav"}), String.Join(vbLf, ImporterEvents.Default.ItemList.Select(Function(e) e.FormattedMessage)))
-        Assert.Equal("audio", File.ReadAllText(Path.Combine(_Db.Media.MediaFolder, "1.wav")))
-      Finally
-        host.StopAsync(Threading.CancellationToken.None).Wait()
-      End Try
+    Using ftp As New LoopbackFtpServer(ftpRoot)
+      Dim engine = StartEngine(True)
+      With engine.Groups(0).Settings
+        .SourceType = GroupSettings.SourceTypeEnum.Ftp
+        .FtpServer = "127.0.0.1"
+        .FtpPort = ftp.Port
+        .SourceFolder = "/in"
+        .Username = "anonymous"
+        .Password = "importer@example.com"
+      End With
+      engine.CheckGroupsAsync().Wait()
+      Assert.True(MediaFiles().SequenceEqual({"1.wav"}), String.Join(vbLf, ImporterEvents.Default.ItemList.Select(Function(e) e.FormattedMessage)))
+      Assert.Equal("audio", File.ReadAllText(Path.Combine(_Db.Media.MediaFolder, "1.wav")))
     End Using
   End Sub
 

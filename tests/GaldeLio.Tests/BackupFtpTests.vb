@@ -1,11 +1,8 @@
 Imports System.IO
-Imports FubarDev.FtpServer
-Imports FubarDev.FtpServer.FileSystem.DotNet
 Imports GaldeLio.MyriadCore6
 Imports GaldeLio.MyriadDatabaseCore6
 Imports GaldeLio.MyriadPlayoutBackup6
 Imports GaldeLio.MyriadSyncCore6
-Imports Microsoft.Extensions.DependencyInjection
 Imports Xunit
 
 ''' <summary>The Playout Backup backing up to an FTP destination (a loopback FTP server).</summary>
@@ -17,20 +14,7 @@ Public Class BackupFtpTests
     Dim root = Path.Combine(Path.GetTempPath(), "bkftp" & Guid.NewGuid().ToString("N"))
     Dim ftpRoot = Path.Combine(root, "ftp")
     Directory.CreateDirectory(ftpRoot)
-    Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-    listener.Start()
-    Dim port = DirectCast(listener.LocalEndpoint, Net.IPEndPoint).Port
-    listener.Stop()
-    Dim services As New ServiceCollection()
-    services.Configure(Of DotNetFileSystemOptions)(Sub(o) o.RootPath = ftpRoot)
-    services.Configure(Of FtpServerOptions)(Sub(o)
-                                              o.ServerAddress = "127.0.0.1"
-                                              o.Port = port
-                                            End Sub)
-    services.AddFtpServer(Sub(b) b.UseDotNetFileSystem().EnableAnonymousAuthentication())
-    Using provider = services.BuildServiceProvider()
-      Dim host = provider.GetRequiredService(Of IFtpServerHost)()
-      host.StartAsync(Threading.CancellationToken.None).Wait()
+    Using ftp As New LoopbackFtpServer(ftpRoot)
       Dim locations As New SharedSettings.FileLocationsClass With {.SqlConnectionSettings = New Common6.SqlConnectionSettings(Path.Combine(root, "db")), .Logs = Path.Combine(root, "logs")}
       Dim db As New MyriadDatabase(Nothing, locations, Nothing)
       Directory.CreateDirectory(Path.Combine(locations.SqlConnectionSettings.ConnectionString, "Myriad"))
@@ -39,7 +23,7 @@ Public Class BackupFtpTests
       File.WriteAllText(Path.Combine(db.Media.MediaFolder, "4.wav"), "audio")
       db.Media.WriteItem(New MediaItem With {.MediaId = 4, .ContentFile = "4.wav", .LastModifiedDateTime = Date.UtcNow.AddMinutes(-1)})
       Dim settings As New PlayoutBackupSettings With {.TempFolder = Path.Combine(root, "temp"), .WriteDelaySeconds = 0}
-      settings.FileSystems.Add(New FTPFileSystem(New FTPFileSystemSettings With {.Host = "127.0.0.1/backup", .Port = port, .UserName = "anonymous", .Password = "backup@example.com"}))
+      settings.FileSystems.Add(New FTPFileSystem(New FTPFileSystemSettings With {.Host = "127.0.0.1/backup", .Port = ftp.Port, .UserName = "anonymous", .Password = "backup@example.com"}))
       settings.MediaSyncItems.Add(New MediaSyncGroupMediaRange With {.MediaStartID = 1, .MediaEndID = 10})
       Dim engine As New BackupEngine(False) With {.MyriadDatabase = db, .Settings = settings, .BackupProvider = New PlayoutBackupSyncProvider With {.Settings = settings}}
       BackupAppContext.Current = New BackupAppContext With {.BackupEngine = engine}
@@ -53,7 +37,6 @@ Public Class BackupFtpTests
         Assert.True(File.Exists(backup), String.Join(vbLf, engine.SharedLogging.Items))
       Finally
         engine.ShutdownAsync().Wait()
-        host.StopAsync(Threading.CancellationToken.None).Wait()
         Directory.Delete(root, True)
       End Try
     End Using

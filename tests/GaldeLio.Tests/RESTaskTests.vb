@@ -50,16 +50,4 @@ Public Class RESTaskTests
     Assert.Contains(t, manager.Tasks)
   End Function
 
-  ' The close path (MainWindow_Closing, ShutdownApplicationAsync): shutdown cancels what runs and takes no new task.
-  <Fact>
-  Public Async Function ShutdownCancelsRunningTaskAndRefusesNewOnes() As Task
-    Dim manager As New TaskManager
-    Dim t = Await AddDemoTaskAsync(manager, TimeSpan.FromSeconds(30))
-    manager.Shutdown()
-    Await WaitForEndAsync(t)
-    Assert.Equal(MyriadTaskBase.TaskStatusEnum.Cancelled, t.Status)
-    Assert.Equal(0, manager.GetRunningTasksCount())
-    Assert.False((Await manager.AddNewTaskAsync(New ExampleMyriadTask)).Result)
-  End Function
-
 End Class

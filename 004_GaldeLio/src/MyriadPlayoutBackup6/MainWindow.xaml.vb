@@ -54,7 +54,8 @@ Public Property BackupEngine() As BackupEngine
         ' The first assignment always notifies. After that, only a different engine does.
         If _BackupEngine Is Nothing OrElse _BackupEngine.Equals(value) = False Then
             _BackupEngine = value
-            NotifyPropertyChanged("BackupEngine")
+            NotifyPropertyChanged("AppLog")
+        NotifyPropertyChanged("BackupEngine")
         End If
     End Set
 End Property

@@ -4,7 +4,6 @@ Namespace Connections
   Public Enum ReplicationDirectionEnum
     Upload
     Download
-    Complement
     Out = Upload
     [In] = Download
   End Enum

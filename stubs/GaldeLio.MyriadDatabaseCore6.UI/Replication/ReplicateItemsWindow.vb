@@ -21,20 +21,11 @@ Namespace Replication
       grid.Columns.Add(New DataGridCheckBoxColumn With {.Header = "", .Binding = New Data.Binding("IsSelected")})
       grid.Columns.Add(New DataGridTextColumn With {.Header = "Item", .Binding = New Data.Binding("Item.Name"), .IsReadOnly = True, .Width = New DataGridLength(1, DataGridLengthUnitType.Star)})
       grid.Columns.Add(New DataGridTextColumn With {.Header = "Difference", .Binding = New Data.Binding("ReplicationMode"), .IsReadOnly = True})
-      Dim ok As New Button With {.Content = "OK", .IsDefault = True, .Width = 80, .Margin = New Thickness(4), .HorizontalAlignment = HorizontalAlignment.Right}
-      AddHandler ok.Click, Sub()
-                             grid.CommitEdit(DataGridEditingUnit.Row, True)
-                             DialogResult = True
-                           End Sub
       AddHandler Loaded, Sub()
                            Title = $"Replicate ({ReplicationDirection})"
                            grid.ItemsSource = SourceItems
                          End Sub
-      Dim panel As New DockPanel
-      DockPanel.SetDock(ok, Dock.Bottom)
-      panel.Children.Add(ok)
-      panel.Children.Add(grid)
-      Content = panel
+      Common6.UI.DialogBuilder.SetCheckListContent(Me, grid)
     End Sub
 
   End Class

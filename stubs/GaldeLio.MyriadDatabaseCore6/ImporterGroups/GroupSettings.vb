@@ -45,7 +45,6 @@ Namespace ImporterGroups
     Public Property RequiresCredentials As Boolean
     Public Property Username As String = ""
     Public Property Password As String = ""
-    Public Property CloudAccountToken As String = ""
     Public Property DestinationMediaItemType As MediaItemTypeEnum
     Public Property DestinationMediaRangeType As MediaRangeTypeEnum
     Public Property DestinationRangeStart As Integer
@@ -62,13 +61,11 @@ Namespace ImporterGroups
       End Set
     End Property
 
-    ''' <summary>Clears the login name and password, or else the cloud account details.</summary>
+    ''' <summary>Clears the login name and password; cloud account details are not kept in the settings here.</summary>
     Public Sub ClearCredentials(loginCredentials As Boolean)
       If loginCredentials Then
         Username = ""
         Password = ""
-      Else
-        CloudAccountToken = ""
       End If
     End Sub
 

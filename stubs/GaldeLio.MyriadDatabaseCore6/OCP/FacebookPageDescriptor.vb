@@ -2,8 +2,6 @@
 Namespace OCP.SocialMedia
 
   Public Class FacebookPageDescriptor
-    Public Property PageId As String = ""
-    Public Property PageName As String = ""
   End Class
 
 End Namespace

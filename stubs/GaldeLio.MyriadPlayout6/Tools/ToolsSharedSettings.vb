@@ -24,27 +24,13 @@ Namespace Tools
     Public Function LoadProfile(profileName As String, silentMode As Boolean) As Boolean
       Me.ProfileName = profileName
       Updates = New MyriadUpdateSettings
-      Try
-        If Not IO.File.Exists(FilePath) Then Return False
-        JsonConvert.PopulateObject(IO.File.ReadAllText(FilePath), Me, New JsonSerializerSettings With {.ObjectCreationHandling = ObjectCreationHandling.Replace})
-        Return True
-      Catch ex As Exception
-        ReportError($"Loading the tools settings of profile {profileName}", ex, silentMode)
-        Return False
-      End Try
+      Return ReadJsonFile(FilePath, Me, $"Loading the tools settings of profile {profileName}", silentMode)
     End Function
 
     ''' <summary>Saves the settings; saved update settings count as configured.</summary>
     Public Function SaveProfile() As Boolean
-      Try
-        Updates.IsSettingsConfigured = True
-        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(FilePath))
-        IO.File.WriteAllText(FilePath, JsonConvert.SerializeObject(Me, Formatting.Indented))
-        Return True
-      Catch ex As Exception
-        ReportError($"Saving the tools settings of profile {ProfileName}", ex, False)
-        Return False
-      End Try
+      Updates.IsSettingsConfigured = True
+      Return WriteJsonFile(FilePath, Me, $"Saving the tools settings of profile {ProfileName}")
     End Function
 
   End Class

@@ -21,6 +21,8 @@ Namespace My.Resources
     Public Shared ReadOnly Property CommunicatingWithTheRemoteStationErrorText As String = "communicating with the remote station"
     Public Shared ReadOnly Property FileLocationsCouldNotBeSavedText As String = "The file locations could not be saved."
     Public Shared ReadOnly Property ToolsSharedSettingsCouldNotBeSavedText As String = "The tools shared settings could not be saved."
+    Public Shared ReadOnly Property FailedToImportIntoMediaCouldNotDeleteExistingItemValueText As String = "Failed to import '{0}' into media {1}: the existing item could not be deleted."
+    Public Shared ReadOnly Property ThisIsATestNotificationFromMyriadText As String = "This is a test notification from Myriad."
   End Class
 
 End Namespace

@@ -13,11 +13,9 @@ Namespace Connections.SignalR
     Public Event ConnectionStateException(sender As PlayoutManagerClient, e As ConnectionStateExceptionEventArgs)
 
     Public Sub New(clientType As ClientApplicationTypeEnum, softwareType As LocationInfo.SoftwareTypeEnum)
-      Me.ClientType = clientType
       Me.SoftwareType = softwareType
     End Sub
 
-    Public ReadOnly Property ClientType As ClientApplicationTypeEnum
     Public ReadOnly Property SoftwareType As LocationInfo.SoftwareTypeEnum
     Public ReadOnly Property HubProxy As IHubProxy
     Public ReadOnly Property ConnectionState As ConnectionStateEnum = ConnectionStateEnum.Disconnected
