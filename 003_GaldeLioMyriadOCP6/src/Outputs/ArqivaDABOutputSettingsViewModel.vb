@@ -1,4 +1,5 @@
 Imports System.Collections.ObjectModel
+Imports GaldeLio.MyriadDatabaseCore6.OCP
 Imports GaldeLio.MyriadDatabaseCore6.OCP.Outputs
 
 Namespace Outputs
@@ -6,8 +7,9 @@ Namespace Outputs
 Public Class ArqivaDABOutputSettingsViewModel : Inherits OcpOutputSettingsViewModelBase
 
     Public Sub New(output As ArqivaDABOutput)
-        ' IsFullyEditable is not set here, so it keeps the base class's value.
         Model = output
+        ' Full editing is allowed only when IsOutputAllowed returns Allowed.
+        IsFullyEditable = OcpShared.IsOutputAllowed(output.Station.IsProMode, output.Station.GetOutputsSummary, output.OutputType, output.Settings.BaseOutputType, output.Settings.OutputTypeReference) = OutputIsAllowedResultEnum.Allowed
     End Sub
 
     ''' <summary>
