@@ -337,6 +337,23 @@ Public Class FormatCreatorWindow
         Dim filePath As String = ""
         Try
             filePath = IO.Path.Combine(My.Application.SharedSettings.FileLocations.Data, "MyriadOCPv6Tags.txt")
+            ' The tag decoder's tags, group by group, are written to the file before it is opened.
+            Dim lines As New List(Of String)
+            For Each tagGroup In Formats.OcpTagDecoder.GetTagsList()
+                lines.Add(tagGroup.Title)
+                For Each item In tagGroup.Items
+                    If item.IsGroup Then
+                        Dim subGroup = CType(item, OCP.OcpTagGroup)
+                        lines.Add("  " & subGroup.Title)
+                        lines.AddRange(subGroup.Items.Cast(Of OcpTagGroupItem).Select(Function(t) $"    {t.Tag}  {t.Name}"))
+                    Else
+                        Dim tagItem = CType(item, OcpTagGroupItem)
+                        lines.Add($"  {tagItem.Tag}  {tagItem.Name}")
+                    End If
+                Next
+                lines.Add("")
+            Next
+            IO.File.WriteAllLines(filePath, lines)
             ' Opens the file with its associated application.
             Process.Start(filePath)
         Catch ex As Exception
