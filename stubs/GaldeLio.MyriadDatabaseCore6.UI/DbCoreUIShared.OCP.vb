@@ -1,6 +1,7 @@
 ' Stand-in for GaldeLio.MyriadDatabaseCore6.UI's shared dialogs (Myriad database UI library): the
 ' media picker asks for a media id and reads the item from the database; the media browser lists the
-' database's media; the social post editor asks for the message.
+' database's media; the social post editor asks for the message and the networks (Twitter, Facebook,
+' Bluesky, in-app notification) to post it to.
 Imports System.Windows
 Imports GaldeLio.MyriadDatabaseCore6.Stations.Settings.Connections
 Imports GaldeLio.Common6.UI
@@ -26,15 +27,25 @@ Partial Public Class DbCoreUIShared
   End Function
 
 
-  Private Shared Function Ask(owner As DependencyObject, prompt As String, title As String, ByRef text As String) As Boolean
-    Return GoodInputbox.Show(If(owner Is Nothing, Nothing, Window.GetWindow(owner)), prompt, text, text, title, New GoodInputBoxParams(GoodInputBoxParams.ValidCharsEnum.All))
-  End Function
-
-  ''' <summary>Asks for the message to post; False when cancelled.</summary>
+  ''' <summary>Asks for the message to post and the networks to post it to; False when cancelled.</summary>
   Public Shared Function EditSocialMediaPost(owner As DependencyObject, database As MyriadDatabase, folder As String, user As Object, post As SocialMedia.SocialMediaPostParams) As Boolean
-    Dim text = post.MessageToPost
-    If Not Ask(owner, "Message to post", "Social media post", text) Then Return False
-    post.MessageToPost = text
+    Dim message As New TextBox With {.Text = post.MessageToPost, .AcceptsReturn = True, .TextWrapping = TextWrapping.Wrap, .MinHeight = 60}
+    Dim networks = {"Twitter", "Facebook", "Bluesky", "In-app notification"}.Select(Function(n) New CheckBox With {.Content = n, .Margin = New Thickness(0, 4, 0, 0)}).ToArray
+    networks(0).IsChecked = If(post.PostToTwitter, False)
+    networks(1).IsChecked = If(post.PostToFacebook, False)
+    networks(2).IsChecked = If(post.PostToBluesky, False)
+    networks(3).IsChecked = If(post.InAppNotification, False)
+    Dim panel As New StackPanel
+    panel.Children.Add(message)
+    For Each network In networks
+      panel.Children.Add(network)
+    Next
+    If Not DialogBuilder.ShowInputDialog(If(owner Is Nothing, Nothing, Window.GetWindow(owner)), "Social media post", "Message to post, and the networks to post it to", New ContentControl With {.Content = panel, .Focusable = False}) Then Return False
+    post.MessageToPost = message.Text
+    post.PostToTwitter = networks(0).IsChecked
+    post.PostToFacebook = networks(1).IsChecked
+    post.PostToBluesky = networks(2).IsChecked
+    post.InAppNotification = networks(3).IsChecked
     Return True
   End Function
 

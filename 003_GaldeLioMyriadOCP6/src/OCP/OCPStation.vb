@@ -305,10 +305,17 @@ Namespace OCP
             Logging = New OcpStationLog(Me)
         End Sub
 
-        ''' <summary>OCP has no social media outputs: the post is only logged as not sent.</summary>
-        Public Function DoSocialPostAsync(keywords As String, message As String, silentMode As Boolean) As Task
-            Logging?.Write($"Social post ({keywords}) not sent: the station has no social media output. {message}")
-            Return Task.CompletedTask
+        ''' <summary>
+        ''' Hands the post to each network the keywords name ("twit", "face", "blue", "app") through
+        ''' the database library; keywords naming no network send nothing.
+        ''' </summary>
+        Public Async Function DoSocialPostAsync(keywords As String, message As String, silentMode As Boolean) As Task
+            For Each network In {("twit", Global.GaldeLio.MyriadDatabaseCore6.SocialMedia.SocialNetworkEnum.Twitter), ("face", Global.GaldeLio.MyriadDatabaseCore6.SocialMedia.SocialNetworkEnum.Facebook),
+                                 ("blue", Global.GaldeLio.MyriadDatabaseCore6.SocialMedia.SocialNetworkEnum.Bluesky), ("app", Global.GaldeLio.MyriadDatabaseCore6.SocialMedia.SocialNetworkEnum.InAppNotification)}
+                If Not If(keywords, "").Contains(network.Item1) Then Continue For
+                Await My.Application.MyriadDatabase.PostToSocialNetworkAsync(network.Item2, StationId, message)
+                Logging?.Write($"Social post ({network.Item2}): {message}")
+            Next
         End Function
 
 #End Region
