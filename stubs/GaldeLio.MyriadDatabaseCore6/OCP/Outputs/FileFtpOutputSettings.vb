@@ -1,6 +1,9 @@
 ' Stand-in for GaldeLio.MyriadDatabaseCore6's OCP output settings (Myriad database, can't be had):
-' files written from templates and optionally published to an FTP server.
+' files written from templates and optionally published to an FTP server; a file's settings raise
+' PropertyChanged.
 Imports System.Collections.ObjectModel
+Imports System.ComponentModel
+Imports System.Runtime.CompilerServices
 
 Namespace OCP.Outputs
 
@@ -48,13 +51,86 @@ Namespace OCP.Outputs
   End Class
 
   Public Class FileFtpFileSettings
-    Public Property SourceFile As String = ""
-    Public Property DestinationFile As String = ""
-    Public Property SimpleTextFormat As String = ""
+    Implements INotifyPropertyChanged
+
+    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+
+    Private Sub SetField(Of T)(ByRef field As T, value As T, <CallerMemberName> Optional name As String = Nothing)
+      If Not Equals(field, value) Then
+        field = value
+        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(name))
+      End If
+    End Sub
+
+    Private _SourceFile As String = ""
+    Public Property SourceFile As String
+      Get
+        Return _SourceFile
+      End Get
+      Set(value As String)
+        SetField(_SourceFile, value)
+      End Set
+    End Property
+
+    Private _DestinationFile As String = ""
+    Public Property DestinationFile As String
+      Get
+        Return _DestinationFile
+      End Get
+      Set(value As String)
+        SetField(_DestinationFile, value)
+      End Set
+    End Property
+
+    Private _SimpleTextFormat As String = ""
+    Public Property SimpleTextFormat As String
+      Get
+        Return _SimpleTextFormat
+      End Get
+      Set(value As String)
+        SetField(_SimpleTextFormat, value)
+      End Set
+    End Property
+
+    Private _AddNoCacheTags As Boolean
     Public Property AddNoCacheTags As Boolean
+      Get
+        Return _AddNoCacheTags
+      End Get
+      Set(value As Boolean)
+        SetField(_AddNoCacheTags, value)
+      End Set
+    End Property
+
+    Private _AddRefreshTag As Boolean
     Public Property AddRefreshTag As Boolean
-    Public Property RefreshTagValue As Integer = 30
+      Get
+        Return _AddRefreshTag
+      End Get
+      Set(value As Boolean)
+        SetField(_AddRefreshTag, value)
+      End Set
+    End Property
+
+    Private _RefreshTagValue As Integer = 30
+    Public Property RefreshTagValue As Integer
+      Get
+        Return _RefreshTagValue
+      End Get
+      Set(value As Integer)
+        SetField(_RefreshTagValue, value)
+      End Set
+    End Property
+
+    Private _CreateNumberedVersions As Boolean
     Public Property CreateNumberedVersions As Boolean
+      Get
+        Return _CreateNumberedVersions
+      End Get
+      Set(value As Boolean)
+        SetField(_CreateNumberedVersions, value)
+      End Set
+    End Property
 
     Public Sub ValidateSettings(isFtpServer As Boolean)
       If String.IsNullOrWhiteSpace(DestinationFile) Then Throw New ArgumentException("A destination file is required.")

@@ -1,8 +1,21 @@
 ' Stand-in for GaldeLio.MyriadDatabaseCore6's OCP output settings (Myriad database, can't be had):
-' what every output keeps: name, format string, alternate strings, limits and credentials.
+' what every output keeps: name, format string, alternate strings, limits and credentials; the settings
+' the output windows bind raise PropertyChanged.
+Imports System.ComponentModel
+Imports System.Runtime.CompilerServices
 Namespace OCP.Outputs
 
   Public MustInherit Class OcpOutputSettingsBase
+    Implements INotifyPropertyChanged
+
+    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+
+    Private Sub SetField(Of T)(ByRef field As T, value As T, <CallerMemberName> Optional name As String = Nothing)
+      If Not Equals(field, value) Then
+        field = value
+        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(name))
+      End If
+    End Sub
 
     Protected Sub New(outputType As OutputTypeEnum)
       Me.OutputType = outputType
@@ -11,17 +24,86 @@ Namespace OCP.Outputs
     ''' <summary>The type of output these settings are for.</summary>
     Public ReadOnly Property OutputType As OutputTypeEnum
 
-    Public Property Name As String = ""
-    Public Property SimpleTextFormat As String = ""
-    Public Property AppendText As String = ""
+    Private _Name As String = ""
+    Public Property Name As String
+      Get
+        Return _Name
+      End Get
+      Set(value As String)
+        SetField(_Name, value)
+      End Set
+    End Property
+
+    Private _SimpleTextFormat As String = ""
+    Public Property SimpleTextFormat As String
+      Get
+        Return _SimpleTextFormat
+      End Get
+      Set(value As String)
+        SetField(_SimpleTextFormat, value)
+      End Set
+    End Property
+
+    Private _AppendText As String = ""
+    Public Property AppendText As String
+      Get
+        Return _AppendText
+      End Get
+      Set(value As String)
+        SetField(_AppendText, value)
+      End Set
+    End Property
     Public Property AlternateStrings As New List(Of String)
-    Public Property OnlySendAlternateStringWhenEmpty As Boolean = True
+    Private _OnlySendAlternateStringWhenEmpty As Boolean = True
+    Public Property OnlySendAlternateStringWhenEmpty As Boolean
+      Get
+        Return _OnlySendAlternateStringWhenEmpty
+      End Get
+      Set(value As Boolean)
+        SetField(_OnlySendAlternateStringWhenEmpty, value)
+      End Set
+    End Property
+
+    Private _UseMaxChars As Boolean
     Public Property UseMaxChars As Boolean
+      Get
+        Return _UseMaxChars
+      End Get
+      Set(value As Boolean)
+        SetField(_UseMaxChars, value)
+      End Set
+    End Property
+
+    Private _MaxChars As Integer
     Public Property MaxChars As Integer
+      Get
+        Return _MaxChars
+      End Get
+      Set(value As Integer)
+        SetField(_MaxChars, value)
+      End Set
+    End Property
     Public Property UpdateOnlyOnChange As Boolean
     Public Property UpdateWhenEmpty As Boolean
+    Private _RequireCredentials As Boolean
     Public Property RequireCredentials As Boolean
-    Public Property Username As String = ""
+      Get
+        Return _RequireCredentials
+      End Get
+      Set(value As Boolean)
+        SetField(_RequireCredentials, value)
+      End Set
+    End Property
+
+    Private _Username As String = ""
+    Public Property Username As String
+      Get
+        Return _Username
+      End Get
+      Set(value As String)
+        SetField(_Username, value)
+      End Set
+    End Property
     Public Property Password As String = ""
     Public Property SEImportedFrom As String = ""
     Public Property BaseOutputType As OutputTypeEnum
