@@ -35,10 +35,11 @@ Partial Public Module DebugCode
     AppendException(DebugMode.Error, ex)
   End Sub
 
-  ''' <summary>Logs the error and returns the text logged.</summary>
+  ''' <summary>Logs the error (shown too unless silentMode, see ReportError in DebugCode.vb) and returns its text.</summary>
   Public Function ReportError(action As String, ex As Exception, silentMode As Boolean) As String
     Dim details = $"{action}: {ex?.Message}"
     Append($"Error {details}", DebugMode.Error, DebugIndent.None)
+    If Not silentMode Then ShowError($"Error {details}")
     Return details
   End Function
 
