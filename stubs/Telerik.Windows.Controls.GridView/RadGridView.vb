@@ -1,5 +1,6 @@
 ' Stand-in for Telerik UI for WPF's RadGridView and GridViewDataColumn (Telerik is not served here):
 ' WPF's DataGrid and its columns with the Telerik properties the XAML sets and Telerik's selection event.
+' Like Telerik's grid it shows no new-item row unless the XAML sets CanUserAddRows.
 Imports System.Collections.ObjectModel
 Imports System.Windows
 Imports System.Windows.Controls
@@ -13,6 +14,10 @@ Namespace Global.Telerik.Windows.Controls
   <System.Windows.Markup.ContentProperty("Columns")>
   Partial Public Class RadGridView
     Inherits DataGrid
+
+    Shared Sub New()
+      CanUserAddRowsProperty.OverrideMetadata(GetType(RadGridView), New FrameworkPropertyMetadata(False))
+    End Sub
 
     Private _Items As DataItemCollection
 
