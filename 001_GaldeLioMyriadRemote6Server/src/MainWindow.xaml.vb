@@ -348,6 +348,7 @@ Friend Class MainWindow
             ' Only the RES settings object is replaced. The shared tools settings instance is
             ' reloaded from the saved profile.
             My.Application.RemoteEditServerSettings = tempRESSettings
+            NotifyPropertyChanged("RvtSettings")
 
             ToolsSharedSettings.Current.LoadProfile(My.Application.SharedSettings.ProfileName, False)
         End If

@@ -40,7 +40,7 @@ Public Class PreSeedAudioWindow
 
         If MyriadDatabase IsNot Nothing Then
 
-            Dim nID = UI.DbCoreUIShared.BrowseForMediaId(MyriadDatabase, -1, MyriadDatabase.CurrentUser, Me, CInt(EndIdTextBox.Value),
+            Dim nID = UI.DbCoreUIShared.BrowseForMediaId(MyriadDatabase, -1, MyriadDatabase.CurrentUser, Me, CInt(EndIdTextBox.Value.GetValueOrDefault),
                                                          MediaContentTypesEnum.Show)
             ' A result of zero or less leaves the current value unchanged.
             If nID > 0 Then
@@ -55,7 +55,7 @@ Public Class PreSeedAudioWindow
 
         If MyriadDatabase IsNot Nothing Then
 
-            Dim nID = UI.DbCoreUIShared.BrowseForMediaId(MyriadDatabase, 0, MyriadDatabase.CurrentUser, Me, CInt(StartIdTextBox.Value),
+            Dim nID = UI.DbCoreUIShared.BrowseForMediaId(MyriadDatabase, 0, MyriadDatabase.CurrentUser, Me, CInt(StartIdTextBox.Value.GetValueOrDefault),
                                                          MediaContentTypesEnum.Show)
             If nID > 0 Then
                 StartIdTextBox.Value = nID
@@ -74,13 +74,13 @@ Public Class PreSeedAudioWindow
             Return False
         End If
 
-        If StartIdTextBox.Value <= 0 Then
+        If StartIdTextBox.Value.GetValueOrDefault <= 0 Then
             MessageBox.Show(Me, MyriadDatabaseCore6.My.Resources.DatabaseResources.YouHaveNotEnteredAStartMediaIdWarningText, GetApplicationTitle(),
                             MessageBoxButton.OK, MessageBoxImage.Warning)
             Return False
         End If
 
-        If EndIdTextBox.Value <= 0 Then
+        If EndIdTextBox.Value.GetValueOrDefault <= 0 Then
             MessageBox.Show(Me, MyriadDatabaseCore6.My.Resources.DatabaseResources.TheEndMediaIdIsInvalidWarningText, GetApplicationTitle(),
                             MessageBoxButton.OK, MessageBoxImage.Warning)
             Return False

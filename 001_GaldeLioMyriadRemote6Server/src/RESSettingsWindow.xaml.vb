@@ -155,7 +155,7 @@ Partial Public Class RESSettingsWindow
 
         If Settings IsNot Nothing Then
             With Settings
-                Dim newWebControlPort As Integer = CInt(Me.WebControlNumeric.Value)
+                Dim newWebControlPort As Integer = CInt(Me.WebControlNumeric.Value.GetValueOrDefault)
                 ' This repeats the 1 to 65535 limits set on the numeric control.
                 If newWebControlPort < 1 OrElse newWebControlPort > UShort.MaxValue Then
                     Dim s As String = String.Format(RemoteResources.MyriadAnywherePortNotWithinValidRangeText, ToInvariantString(UShort.MaxValue))
