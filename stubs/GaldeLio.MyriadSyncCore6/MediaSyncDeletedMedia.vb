@@ -8,11 +8,12 @@ Public Class MediaSyncDeletedMedia
     _database = database
   End Sub
 
-  ''' <summary>Items deleted after the date; with useLastSyncDate, also only those not returned before.</summary>
+  ''' <summary>Items deleted after the date; with useLastSyncDate, after the first such read all those deleted
+  ''' since the last one returned (or since the date last read from), so none falls between two reads.</summary>
   Public Function GetDeletedItemsAsync(useLastSyncDate As Boolean, deletedAfterUtc As Date) As Task(Of List(Of MediaItemDeletedInfo))
-    If useLastSyncDate AndAlso _lastSyncDateUtc > deletedAfterUtc Then deletedAfterUtc = _lastSyncDateUtc
+    If useLastSyncDate AndAlso _lastSyncDateUtc > Date.MinValue Then deletedAfterUtc = _lastSyncDateUtc
     Dim items = _database.Media.ReadItemsDeletedSince(deletedAfterUtc)
-    If useLastSyncDate AndAlso items.Any Then _lastSyncDateUtc = items.Max(Function(m) m.DeletedDateUtc.Value)
+    If useLastSyncDate Then _lastSyncDateUtc = items.Select(Function(m) m.DeletedDateUtc.Value).DefaultIfEmpty(deletedAfterUtc).Max
     Return Task.FromResult(items.Select(Function(m) New MediaItemDeletedInfo With {.MediaId = m.MediaId, .DeletedDateUtc = m.DeletedDateUtc.Value}).ToList)
   End Function
 End Class
