@@ -80,7 +80,7 @@ Namespace Notifications
     Public Property ChannelReference As String
     Public ReadOnly Property NotificationTypeGroup As NotificationTypeEnum
       Get
-        Return CType(CInt(NotificationType) \ 1000 * 1000, NotificationTypeEnum)
+        Return CType((CInt(NotificationType) \ 1000) * 1000, NotificationTypeEnum)
       End Get
     End Property
     <Newtonsoft.Json.JsonIgnore> Public ReadOnly Property NotificationTypeGroupDescription As String
@@ -131,8 +131,11 @@ Namespace Notifications
       IO.File.WriteAllText(IO.Path.Combine(_database.DatabaseFolder, name), Newtonsoft.Json.JsonConvert.SerializeObject(value, GetType(Object), Json))
     End Sub
 
+    ''' <summary>With none stored, the database's one e-mail and one Pushover channel, with empty settings.</summary>
     Public Function ReadChannelsAsync(filter As Object, includeDeleted As Boolean) As Task(Of List(Of ChannelBase))
-      Return Task.FromResult(Read(Of List(Of ChannelBase))("NotificationChannels.json"))
+      Dim channels = Read(Of List(Of ChannelBase))("NotificationChannels.json")
+      If channels.Count = 0 Then channels.AddRange(New ChannelBase() {New EmailChannel, New PushoverChannel})
+      Return Task.FromResult(channels)
     End Function
 
     Public Function WriteChannelsAsync(channels As List(Of ChannelBase), editedOnly As Boolean, silent As Boolean) As Task
