@@ -140,6 +140,35 @@ Public Class AutoImporterEngineTests
   End Sub
 
   <Fact>
+  Public Sub GroupEditedInTheStore_ImportsByTheNewMask_AndTheStoreKeepsTheEdit()
+    Dim engine = StartEngine(True, "a.wav", "b.mp3")
+    engine.CheckGroupsAsync().Wait()
+    Dim edited = _Db.ImporterGroupStorage.ReadImporterGroupAsync(engine.Groups(0).Reference, True, True).Result
+    edited.Settings.FileMask = "*.mp3"
+    Assert.True(GeneralCode.IsSuccess(_Db.ImporterGroupStorage.WriteImporterGroupAsync(edited, Nothing).Result))
+    engine.CheckGroupsAsync().Wait()
+    engine.CheckForSettingsChangesAsync().Wait()
+    engine.CheckGroupsAsync().Wait()
+    Assert.Equal({"1.wav"}, MediaFiles())
+    Assert.True(File.Exists(Path.Combine(_Db.Media.MediaFolder, "2.mp3")))
+    Assert.Equal("*.mp3", _Db.ImporterGroupStorage.ReadImporterGroupAsync(edited.Reference, True, True).Result.Settings.FileMask)
+  End Sub
+
+  <Fact>
+  Public Sub GroupDeletedFromTheStore_StopsImporting()
+    Dim engine = StartEngine(True, "a.wav")
+    Dim reference = engine.Groups(0).Reference
+    Assert.True(_Db.ImporterGroupStorage.DeleteImporterGroupAsync(reference, True).Result)
+    engine.CheckGroupsAsync().Wait()
+    engine.CheckForSettingsChangesAsync().Wait()
+    File.WriteAllText(Path.Combine(_Source, "b.wav"), "b")
+    engine.CheckGroupsAsync().Wait()
+    Assert.Equal({"1.wav"}, MediaFiles())
+    Assert.Empty(engine.Groups)
+    Assert.Null(_Db.ImporterGroupStorage.ReadImporterGroupAsync(reference, False, True).Result)
+  End Sub
+
+  <Fact>
   Public Sub Settings_RoundTripThroughSaveAndLoadProfile()
     Dim profile = "AutoImporterTest_" & Guid.NewGuid().ToString("N")
     Try

@@ -151,7 +151,7 @@ Namespace AutoImporter
     End Function
 
     ''' <summary>Re-reads the groups whose stored copy changed, adds new ones and drops deleted ones.</summary>
-    Private Async Function CheckForSettingsChangesAsync() As Task
+    Public Async Function CheckForSettingsChangesAsync() As Task
       Dim infos = Await _Database.ImporterGroupStorage.ReadImporterGroupInfosAsync(Nothing)
       If Not IsSuccess(infos) OrElse Not _Watching Then Return
       For Each info In infos.Result
@@ -171,6 +171,7 @@ Namespace AutoImporter
       Next
       For Each live In Groups.Where(Function(g) Not infos.Result.Any(Function(i) i.Reference = g.Reference)).ToList()
         RemoveGroup(live)
+        LogEvent(live, "Deleted from the database, group stopped")
       Next
       _StoredVersions = infos.Result.ToDictionary(Function(i) i.Reference, Function(i) i.LastModifiedUtc)
     End Function
@@ -256,8 +257,13 @@ Namespace AutoImporter
 
       group.LastCheckedDateUtc = Date.UtcNow
       ' While watching is off a window is writing groups, and a replaced group's copy is stale:
-      ' neither may overwrite what was written. The state is stored at a later check.
+      ' neither may overwrite what was written, nor may a stored version other than the one last
+      ' read (edited or deleted elsewhere; the settings check re-reads or drops the group). The
+      ' state is stored at a later check.
       If Not _Watching OrElse Not Groups.Contains(group) Then Return
+      Dim infos = Await _Database.ImporterGroupStorage.ReadImporterGroupInfosAsync(Nothing)
+      Dim known As Date
+      If Not IsSuccess(infos) OrElse Not _StoredVersions.TryGetValue(group.Reference, known) OrElse Not infos.Result.Any(Function(i) i.Reference = group.Reference AndAlso i.LastModifiedUtc = known) Then Return
       Dim writeResult = Await _Database.ImporterGroupStorage.WriteImporterGroupAsync(group, New WriteImporterGroupParams With {.PreserveLastModifiedDate = True})
       If Not IsSuccess(writeResult) Then LogEvent(group, writeResult.FailOrExceptionMessage())
     End Function
