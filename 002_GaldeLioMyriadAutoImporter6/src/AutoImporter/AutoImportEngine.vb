@@ -206,6 +206,8 @@ Namespace AutoImporter
     Private Async Function CheckGroupAsync(group As ImporterGroup) As Task
       Dim s = group.Settings
       Dim ftp As AsyncFtpClient = Nothing
+      ' Downloads a remote source file (FTP or cloud) to a local temp copy: (local file, remote path).
+      Dim download As Func(Of String, String, Task) = Nothing
       Try
         Dim files As List(Of SourceFile)
         Select Case s.SourceType
@@ -217,12 +219,19 @@ Namespace AutoImporter
             files = (Await ftp.GetListing(s.SourceFolder, If(s.IncludeSubDirectories, FtpListOption.Recursive, FtpListOption.Auto))).
               Where(Function(i) i.Type = FtpObjectType.File AndAlso MatchesMask(i.Name, s.FileMask)).
               Select(Function(i) New SourceFile With {.FullName = i.FullName, .Name = i.Name, .ModifiedUtc = i.Modified}).ToList()
+            download = Function(localFile, remotePath) ftp.DownloadFile(localFile, remotePath)
           Case GroupSettings.SourceTypeEnum.Dropbox
-            Await New DropboxHelper().InitialiseAsync(s, "Myriad Auto Importer", True, DROPBOX_APP_KEY, DROPBOX_APP_SECRET, s.IncludeSubDirectories)
-            Throw New NotSupportedException("Dropbox sources can't be read in this build.")
+            Dim dropbox As New DropboxHelper
+            Await dropbox.InitialiseAsync(s, "Myriad Auto Importer", True, DROPBOX_APP_KEY, DROPBOX_APP_SECRET, s.IncludeSubDirectories)
+            files = (Await dropbox.ListFilesAsync(s.SourceFolder, s.IncludeSubDirectories)).Where(Function(i) MatchesMask(i.Name, s.FileMask)).
+              Select(Function(i) New SourceFile With {.FullName = i.FullName, .Name = i.Name, .ModifiedUtc = i.ModifiedUtc}).ToList()
+            download = AddressOf dropbox.DownloadFileAsync
           Case Else
-            Await New AutoImporterOneDriveHelper().InitialiseAsync(group, "Myriad Auto Importer", _Database)
-            Throw New NotSupportedException("OneDrive sources can't be read in this build.")
+            Dim oneDrive As New AutoImporterOneDriveHelper
+            Await oneDrive.InitialiseAsync(group, "Myriad Auto Importer", _Database)
+            files = (Await oneDrive.ListFilesAsync(s.SourceFolder, s.IncludeSubDirectories)).Where(Function(i) MatchesMask(i.Name, s.FileMask)).
+              Select(Function(i) New SourceFile With {.FullName = i.FullName, .Name = i.Name, .ModifiedUtc = i.ModifiedUtc}).ToList()
+            download = AddressOf oneDrive.DownloadFileAsync
         End Select
 
         Dim pending = files.Where(Function(f) Not group.ImportedFiles.Contains(f.Key)).OrderBy(Function(f) f.ModifiedUtc).ToList()
@@ -232,14 +241,14 @@ Namespace AutoImporter
 
         For Each f In pending
           Dim localFile = f.FullName
-          If ftp IsNot Nothing Then
+          If download IsNot Nothing Then
             localFile = Path.Combine(Path.GetTempPath(), "MyriadAutoImporter6", group.Guid.ToString("N"), f.Name)
-            Await ftp.DownloadFile(localFile, f.FullName)
+            Await download(localFile, f.FullName)
           End If
           Dim rangeStart = If(s.DestinationMediaRangeType = GroupSettings.MediaRangeTypeEnum.WithinRange, s.DestinationRangeStart, 0)
           Dim rangeEnd = If(s.DestinationMediaRangeType = GroupSettings.MediaRangeTypeEnum.WithinRange, s.DestinationRangeEnd, 0)
           Dim result = Await _Database.Media.ImportMediaFileAsync(localFile, Path.GetFileNameWithoutExtension(f.Name), s.DestinationMediaItemType.ToString(), rangeStart, rangeEnd)
-          If ftp IsNot Nothing Then File.Delete(localFile)
+          If download IsNot Nothing Then File.Delete(localFile)
           If IsSuccess(result) Then
             group.ImportedFiles.Add(f.Key)
             group.LastSuccessfulImportMediaId = result.Result
