@@ -5,12 +5,14 @@ Imports System.Reflection
 
 Partial Public Module ModGeneral
 
-  ''' <summary>The value of "key&lt;separator&gt;value" in text, up to the terminator; "" when the key is missing.</summary>
+  ''' <summary>The value of "key&lt;separator&gt;value" in text, up to the terminator (a quoted value up to its closing quote); "" when the key is missing.</summary>
   Public Function GetStringSection2(text As String, key As String, separator As String, caseSensitive As Boolean, terminator As String, removeQuotes As Boolean) As String
     Dim start = If(text, "").IndexOf(key & separator, If(caseSensitive, StringComparison.Ordinal, StringComparison.OrdinalIgnoreCase))
     If start < 0 Then Return ""
     start += key.Length + separator.Length
-    Dim finish = text.IndexOf(terminator, start, StringComparison.Ordinal)
+    Dim quoted = start < text.Length AndAlso text(start) = """"c
+    Dim finish = If(quoted, text.IndexOf(""""c, start + 1), text.IndexOf(terminator, start, StringComparison.Ordinal))
+    If quoted AndAlso finish >= 0 Then finish += 1
     Dim value = If(finish < 0, text.Substring(start), text.Substring(start, finish - start))
     Return If(removeQuotes, value.Trim(""""c), value)
   End Function
