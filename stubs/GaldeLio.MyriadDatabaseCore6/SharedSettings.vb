@@ -92,7 +92,12 @@ Partial Public Class SharedSettings
   Public Function LoadProfile(profileName As String, readOnlyMode As Boolean, reporting As LoadProfileReportingLevelFlags) As LoadSettingsResultEnum
     Me.ProfileName = profileName
     Dim created = Not IO.File.Exists(FilePath)
-    If Not created AndAlso Not ReadJsonFile(FilePath, Me, $"Loading shared settings of profile {profileName}", reporting = LoadProfileReportingLevelFlags.None) Then Return LoadSettingsResultEnum.Failed
+    If Not created AndAlso Not ReadJsonFile(FilePath, Me, $"Loading shared settings of profile {profileName}", reporting = LoadProfileReportingLevelFlags.None) Then
+      ' An unreadable file gives the defaults, as a missing one does, so the settings window can mend it.
+      FileLocations = New FileLocationsClass
+      FileLocations.SetDefaults(Profiles.GetProfileDirectory(profileName))
+      Return LoadSettingsResultEnum.Failed
+    End If
     FileLocations.SetDefaults(Profiles.GetProfileDirectory(profileName))
     If created AndAlso Not SaveProfile() Then Return LoadSettingsResultEnum.Failed
     Return If(created, LoadSettingsResultEnum.SuccessCreatedNew, LoadSettingsResultEnum.Success)
@@ -102,12 +107,13 @@ Partial Public Class SharedSettings
     Return WriteJsonFile(FilePath, Me, $"Saving shared settings of profile {ProfileName}")
   End Function
 
-  ''' <summary>The file locations must be full paths.</summary>
+  ''' <summary>The file locations must be full paths; with the dialog flag the user is told which one isn't.</summary>
   Public Function ValidateSettings(reporting As LoadProfileReportingLevelFlags, silentMode As Boolean) As ValidateSettingsResults
     Dim data = SqlConnectionSettings.GetDataFolder(FileLocations.SqlConnectionSettings?.ConnectionString)
-    For Each folder In {data, FileLocations.News, FileLocations.Users}
-      If CheckDirectoryIsValid(folder, True) = CheckDirectoryResultsEnum.InvalidPath Then
-        Append($"Invalid file location '{folder}'", DebugMode.Error, DebugIndent.None)
+    For Each folder In {(Name:="databases", Path:=data), (Name:="news", Path:=FileLocations.News), (Name:="users", Path:=FileLocations.Users)}
+      If CheckDirectoryIsValid(folder.Path, True) = CheckDirectoryResultsEnum.InvalidPath Then
+        Append($"Invalid file location '{folder.Path}'", DebugMode.Error, DebugIndent.None)
+        If reporting.HasFlag(LoadProfileReportingLevelFlags.Dialog) AndAlso Not silentMode Then System.Windows.MessageBox.Show($"The {folder.Name} folder '{folder.Path}' is not a valid location: enter a full path.", "Shared settings", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Warning)
         Return ValidateSettingsResults.InvalidFileLocations
       End If
     Next
