@@ -57,7 +57,7 @@ Namespace ImporterGroups
     End Sub
 
     Private Sub AddField(label As String, field As FrameworkElement, dp As DependencyProperty, path As String)
-      field.SetBinding(dp, New Binding(path) With {.Mode = BindingMode.TwoWay})
+      field.SetBinding(dp, New Binding(path) With {.Mode = BindingMode.TwoWay, .UpdateSourceTrigger = UpdateSourceTrigger.PropertyChanged})
       Dim row As New DockPanel With {.Margin = New Thickness(0, 2, 0, 2)}
       row.Children.Add(New TextBlock With {.Text = label, .Width = 160})
       row.Children.Add(field)
