@@ -1,22 +1,7 @@
 ' Stand-in for GaldeLio.MyriadRemote6.Core's RESSettings (the remote edit engine's library can't be had):
 ' the Remote Edit Server's settings of a profile, kept as JSON in the profile's folder.
-Imports System.ComponentModel
 Imports System.Security.Cryptography
 Imports Newtonsoft.Json
-
-''' <summary>Settings that raise PropertyChanged when a value changes.</summary>
-Public MustInherit Class NotifyingSettings
-  Implements INotifyPropertyChanged
-
-  Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
-
-  Protected Sub SetField(Of T)(ByRef field As T, value As T, name As String)
-    If Equals(field, value) Then Return
-    field = value
-    RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(name))
-  End Sub
-
-End Class
 
 Public Class RESSettings
   Inherits NotifyingSettings

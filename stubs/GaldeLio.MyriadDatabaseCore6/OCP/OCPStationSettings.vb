@@ -1,21 +1,10 @@
 ' Stand-in for GaldeLio.MyriadDatabaseCore6's OCP station settings (Myriad database, can't be had):
 ' what OCP does for one station; OcpStorage keeps them as a file.
-Imports System.ComponentModel
-Imports System.Runtime.CompilerServices
 
 Namespace OCP
 
   Public Class OCPStationSettings
-    Implements INotifyPropertyChanged
-
-    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
-
-    Private Sub SetField(Of T)(ByRef field As T, value As T, <CallerMemberName> Optional name As String = Nothing)
-      If Not Equals(field, value) Then
-        field = value
-        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(name))
-      End If
-    End Sub
+    Inherits Common6.NotifyingSettings
 
     Private _StationReference As String = ""
     Public Property StationReference As String

@@ -2,8 +2,6 @@
 ' files written from templates and optionally published to an FTP server; a file's settings raise
 ' PropertyChanged.
 Imports System.Collections.ObjectModel
-Imports System.ComponentModel
-Imports System.Runtime.CompilerServices
 
 Namespace OCP.Outputs
 
@@ -51,16 +49,7 @@ Namespace OCP.Outputs
   End Class
 
   Public Class FileFtpFileSettings
-    Implements INotifyPropertyChanged
-
-    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
-
-    Private Sub SetField(Of T)(ByRef field As T, value As T, <CallerMemberName> Optional name As String = Nothing)
-      If Not Equals(field, value) Then
-        field = value
-        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(name))
-      End If
-    End Sub
+    Inherits Common6.NotifyingSettings
 
     Private _SourceFile As String = ""
     Public Property SourceFile As String

@@ -1,21 +1,10 @@
 ' Stand-in for GaldeLio.MyriadDatabaseCore6's OCP output settings (Myriad database, can't be had):
 ' what every output keeps: name, format string, alternate strings, limits and credentials; the settings
 ' the output windows bind raise PropertyChanged.
-Imports System.ComponentModel
-Imports System.Runtime.CompilerServices
 Namespace OCP.Outputs
 
   Public MustInherit Class OcpOutputSettingsBase
-    Implements INotifyPropertyChanged
-
-    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
-
-    Private Sub SetField(Of T)(ByRef field As T, value As T, <CallerMemberName> Optional name As String = Nothing)
-      If Not Equals(field, value) Then
-        field = value
-        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(name))
-      End If
-    End Sub
+    Inherits Common6.NotifyingSettings
 
     Protected Sub New(outputType As OutputTypeEnum)
       Me.OutputType = outputType
