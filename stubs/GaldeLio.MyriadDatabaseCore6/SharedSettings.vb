@@ -112,8 +112,7 @@ Partial Public Class SharedSettings
     Dim data = SqlConnectionSettings.GetDataFolder(FileLocations.SqlConnectionSettings?.ConnectionString)
     For Each folder In {(Name:="databases", Path:=data), (Name:="news", Path:=FileLocations.News), (Name:="users", Path:=FileLocations.Users)}
       If CheckDirectoryIsValid(folder.Path, True) = CheckDirectoryResultsEnum.InvalidPath Then
-        Append($"Invalid file location '{folder.Path}'", DebugMode.Error, DebugIndent.None)
-        If reporting.HasFlag(LoadProfileReportingLevelFlags.Dialog) AndAlso Not silentMode Then System.Windows.MessageBox.Show($"The {folder.Name} folder '{folder.Path}' is not a valid location: enter a full path.", "Shared settings", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Warning)
+        ReportError("checking the shared settings", $"the {folder.Name} folder '{folder.Path}' is not a valid location: enter a full path.", silentMode OrElse Not reporting.HasFlag(LoadProfileReportingLevelFlags.Dialog))
         Return ValidateSettingsResults.InvalidFileLocations
       End If
     Next
