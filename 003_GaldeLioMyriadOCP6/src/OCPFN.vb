@@ -18,14 +18,15 @@ Partial Public Module OCPFN
         Dim enablerCode = Await database.ReadStationEnablerCodeAsync(stationId, silentMode, False, True)
         Dim station As New OCPStation(stationId, settings, Not forceStandardMode AndAlso enablerCode IsNot Nothing AndAlso enablerCode.OcpPro)
         For Each outputInfo In (Await database.OcpStorage.ReadOutputInfosAsync(stationId)).Result
+            Dim output As OcpOutputBase = Nothing
             Try
-                Dim output = Await ReadOutputAsync(outputInfo.Reference, database)
+                output = Await ReadOutputAsync(outputInfo.Reference, database)
                 If output Is Nothing Then Continue For
-                ' An output the station's licence refuses (as adding one would be) is logged below and not started.
+                ' An output the station's licence refuses (as adding one would be) is only logged below and not started.
                 station.AssertCanAddOutput(output)
                 station.AddOutput(output)
             Catch ex As Exception
-                ___BRDebug.ReportError($"Reading output {outputInfo.Reference} of station {stationId}", ex, silentMode)
+                ___BRDebug.ReportError($"Reading output {outputInfo.Reference} of station {stationId}", ex, silentMode, output IsNot Nothing)
             End Try
         Next
         Return station

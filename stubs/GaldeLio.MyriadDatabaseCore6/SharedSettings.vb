@@ -88,7 +88,8 @@ Partial Public Class SharedSettings
     End Get
   End Property
 
-  ''' <summary>Reads the profile's settings; a profile without them gets defaults, saved at once.</summary>
+  ''' <summary>Reads the profile's settings; a profile without them gets defaults, saved at once; an unreadable
+  ''' file gives the default folders and Invalid (Failed).</summary>
   Public Function LoadProfile(profileName As String, readOnlyMode As Boolean, reporting As LoadProfileReportingLevelFlags) As LoadSettingsResultEnum
     Me.ProfileName = profileName
     Dim created = Not IO.File.Exists(FilePath)

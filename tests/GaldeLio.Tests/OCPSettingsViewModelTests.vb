@@ -22,6 +22,13 @@ Public Class OCPSettingsViewModelTests
     Dim dabify As New DABifyOutput
     station.AddOutput(dabify)
     Assert.False(New DABifyOutputSettingsViewModel(dabify).IsFullyEditable)
+
+    Dim arqiva As New ArqivaDABOutput
+    station.AddOutput(arqiva)
+    Assert.False(New ArqivaDABOutputSettingsViewModel(arqiva).IsFullyEditable)
+    Dim proArqiva As New ArqivaDABOutput
+    Call New OCPStation(2, New OCPStationSettings, True).AddOutput(proArqiva)
+    Assert.True(New ArqivaDABOutputSettingsViewModel(proArqiva).IsFullyEditable)
   End Sub
 
   <Fact>

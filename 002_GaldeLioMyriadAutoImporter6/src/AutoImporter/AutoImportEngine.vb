@@ -243,6 +243,7 @@ Namespace AutoImporter
           Dim localFile = f.FullName
           If download IsNot Nothing Then
             localFile = Path.Combine(Path.GetTempPath(), "MyriadAutoImporter6", group.Guid.ToString("N"), f.Name)
+            Directory.CreateDirectory(Path.GetDirectoryName(localFile))
             Await download(localFile, f.FullName)
           End If
           Dim rangeStart = If(s.DestinationMediaRangeType = GroupSettings.MediaRangeTypeEnum.WithinRange, s.DestinationRangeStart, 0)

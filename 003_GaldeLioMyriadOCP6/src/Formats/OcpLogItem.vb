@@ -49,10 +49,10 @@ Namespace Formats
             End Get
         End Property
 
-        ''' <summary>The media item's artist (the one the now-playing editor edits), or the artists' names joined with " / " when it has none.</summary>
+        ''' <summary>The media item's artist (the one the now-playing editor edits, also when cleared), or the artists' names joined with " / " without a media item event.</summary>
         Public ReadOnly Property ArtistNames As String
             Get
-                If Not String.IsNullOrWhiteSpace(MediaItem?.Event?.Artist) Then Return MediaItem.Event.Artist
+                If MediaItem?.Event IsNot Nothing Then Return If(MediaItem.Event.Artist, "")
                 Return String.Join(" / ", Artists.Select(Function(a) a.ArtistName).Where(Function(n) Not String.IsNullOrWhiteSpace(n)))
             End Get
         End Property

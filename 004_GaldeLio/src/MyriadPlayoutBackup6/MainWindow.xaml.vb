@@ -54,8 +54,7 @@ Public Property BackupEngine() As BackupEngine
         ' The first assignment always notifies. After that, only a different engine does.
         If _BackupEngine Is Nothing OrElse _BackupEngine.Equals(value) = False Then
             _BackupEngine = value
-            NotifyPropertyChanged("AppLog")
-        NotifyPropertyChanged("BackupEngine")
+            NotifyPropertyChanged("BackupEngine")
         End If
     End Set
 End Property
@@ -154,6 +153,7 @@ Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me
         ' Items is cast so that additions to the history grid can be watched.
         AddHandler DirectCast(HistoryListView.Items, System.Collections.Specialized.INotifyCollectionChanged).CollectionChanged, AddressOf HistoryListView_CollectionChanged
 
+        NotifyPropertyChanged("AppLog")
         NotifyPropertyChanged("BackupEngine")
 
     End With
