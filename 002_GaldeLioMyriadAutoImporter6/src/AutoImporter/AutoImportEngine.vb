@@ -271,9 +271,9 @@ Namespace AutoImporter
       ' read (edited or deleted elsewhere; the settings check re-reads or drops the group). The
       ' state is stored at a later check.
       If Not _Watching OrElse Not Groups.Contains(group) Then Return
-      Dim infos = Await _Database.ImporterGroupStorage.ReadImporterGroupInfosAsync(Nothing)
+      Dim stored = Await _Database.ImporterGroupStorage.ReadImporterGroupAsync(group.Reference, False, True)
       Dim known As Date
-      If Not IsSuccess(infos) OrElse Not _StoredVersions.TryGetValue(group.Reference, known) OrElse Not infos.Result.Any(Function(i) i.Reference = group.Reference AndAlso i.LastModifiedUtc = known) Then Return
+      If stored Is Nothing OrElse Not _StoredVersions.TryGetValue(group.Reference, known) OrElse stored.LastModifiedUtc <> known Then Return
       Dim writeResult = Await _Database.ImporterGroupStorage.WriteImporterGroupAsync(group, New WriteImporterGroupParams With {.PreserveLastModifiedDate = True})
       If Not IsSuccess(writeResult) Then LogEvent(group, writeResult.FailOrExceptionMessage())
     End Function
