@@ -31,24 +31,26 @@ Partial Public Class Application
 
   Public Sub ClearTempFiles(maxAge As TimeSpan)
     EnterMethod2(DebugMode.Verbose, "")
-    For filesIndex = TempConversionFiles.Count - 1 To 0 Step -1
-      Dim fileName = TempConversionFiles(filesIndex)
-      If My.Computer.FileSystem.FileExists(fileName) Then
-        Try
-          If maxAge > TimeSpan.Zero Then
-            Dim fi As New IO.FileInfo(fileName)
-            If fi.LastWriteTime + maxAge >= Now Then Continue For
-          End If
-          Append($"Deleting temporary conversion file {fileName}", DebugMode.Verbose, DebugIndent.None)
-          GeneralEx.DFSDelete(fileName)
-          TempConversionFiles.RemoveAt(filesIndex)
-        Catch ex As Exception
+    SyncLock TempConversionFiles
+      For filesIndex = TempConversionFiles.Count - 1 To 0 Step -1
+        Dim fileName = TempConversionFiles(filesIndex)
+        If My.Computer.FileSystem.FileExists(fileName) Then
+          Try
+            If maxAge > TimeSpan.Zero Then
+              Dim fi As New IO.FileInfo(fileName)
+              If fi.LastWriteTime + maxAge >= Now Then Continue For
+            End If
+            Append($"Deleting temporary conversion file {fileName}", DebugMode.Verbose, DebugIndent.None)
+            GeneralEx.DFSDelete(fileName)
+            TempConversionFiles.RemoveAt(filesIndex)
+          Catch ex As Exception
 
-        End Try
-      Else
-        TempConversionFiles.RemoveAt(filesIndex)
-      End If
-    Next
+          End Try
+        Else
+          TempConversionFiles.RemoveAt(filesIndex)
+        End If
+      Next
+    End SyncLock
     ExitMethod2(DebugMode.Verbose, "")
   End Sub
 
@@ -87,7 +89,7 @@ Partial Public Class Application
   Public Const MYRIADRES_DIRECTORY_APPNAME As String = "Myriad Remote Edit Server v6"
   Public Const MYRIADRES_PRODUCT_ID As Integer = 10109
 
-  Public CmdLineSilent As Boolean = False
+  Public CmdLineSilent As Boolean = Environment.CommandLine.IndexOf("/silent", StringComparison.InvariantCultureIgnoreCase) >= 0
   Public AppMetrics As Common6.Metrics = New Common6.Metrics(Me, False)
 
   Public Property SharedSettings As MyriadDatabaseCore6.SharedSettings
@@ -368,8 +370,6 @@ Partial Public Class Application
   End Function
 
   Private Async Function StartApplicationAsync() As Task(Of ExitCodesEnum)
-    CmdLineSilent = Environment.CommandLine.IndexOf("/silent", StringComparison.InvariantCultureIgnoreCase) >= 0
-
     If My.Settings.UpgradeRequired Then
       Try
         My.Settings.Upgrade()
@@ -421,8 +421,8 @@ Partial Public Class Application
     RemoteEditServerSettings.LoggingLevel = CType(My.Settings.LoggingLevel, RemoteLogging.LoggingLevelEnum)
     ToolsSharedSettings.Current.LoadProfile(profileName, CmdLineSilent)
 
-    If res = MyriadDatabaseCore6.SharedSettings.LoadSettingsResultEnum.Success OrElse
-       res = MyriadDatabaseCore6.SharedSettings.LoadSettingsResultEnum.SuccessCreatedNew Then
+    If res <> MyriadDatabaseCore6.SharedSettings.LoadSettingsResultEnum.Success AndAlso
+       res <> MyriadDatabaseCore6.SharedSettings.LoadSettingsResultEnum.SuccessCreatedNew Then
       Dim tempSS As New MyriadDatabaseCore6.SharedSettings
       tempSS.LoadProfile(My.Application.SharedSettings.ProfileName, False, MyriadDatabaseCore6.SharedSettings.LoadProfileReportingLevelFlags.All)
 
@@ -546,7 +546,7 @@ Partial Public Class Application
 
       Const productId As String = "00000000-0000-0000-0000-000000000000"
       Dim sparkleAppUrl = updatesSettings.Settings.GetAppCastUrl(productId)
-      SparkleHandler = New SparkleUpdater(sparkleAppUrl, New DSAChecker(SecurityMode.UseIfPossible, Nothing, "NetSparkle_DSA.pub")) With {
+      SparkleHandler = New SparkleUpdater(sparkleAppUrl, New DSAChecker(SecurityMode.Strict, Nothing, "NetSparkle_DSA.pub")) With {
                 .Configuration = New SparkleCalriDexConfiguration(Nothing)}
 
       Using appIcon As Drawing.Icon = Drawing.Icon.ExtractAssociatedIcon(Reflection.Assembly.GetEntryAssembly().ManifestModule.FullyQualifiedName)

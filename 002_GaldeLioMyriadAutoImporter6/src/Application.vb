@@ -577,7 +577,7 @@ Public Class Application : Inherits System.Windows.Application
       If .Settings.IsEnabled Then
         Try
           Dim appCastUrl As String = .Settings.GetAppCastUrl("00000000-0000-0000-0000-000000000000")
-          SparkleHandler = New SparkleUpdater(appCastUrl, New DSAChecker(SecurityMode.UseIfPossible, Nothing, "NetSparkle_DSA.pub")) With {.Configuration = New SparkleCalriDexConfiguration(Nothing)}
+          SparkleHandler = New SparkleUpdater(appCastUrl, New DSAChecker(SecurityMode.Strict, Nothing, "NetSparkle_DSA.pub")) With {.Configuration = New SparkleCalriDexConfiguration(Nothing)}
 
           Using appIcon = System.Drawing.Icon.ExtractAssociatedIcon(Reflection.Assembly.GetEntryAssembly().ManifestModule.FullyQualifiedName)
             Dim sparkleUi As New UIFactory(IconUtilities.ToImageSource(appIcon))
