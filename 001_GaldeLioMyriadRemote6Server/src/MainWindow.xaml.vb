@@ -1207,6 +1207,7 @@ Friend Class MainWindow
 
         ' The directory can have no current user even when the window still holds one.
         If My.Application.DirectoryDatabase.CurrentUser Is Nothing Then
+            CurrentUser = Nothing
             Call ___BRDebug.ExitMethod2(, "No user logged in")
             Return
         End If
@@ -1238,8 +1239,7 @@ Friend Class MainWindow
                     existingWindow.WindowState = Windows.WindowState.Normal
                 End If
 
-                existingWindow.BringIntoView()
-                existingWindow.Focus()
+                existingWindow.Activate()
             Catch ex As Exception
             End Try
 

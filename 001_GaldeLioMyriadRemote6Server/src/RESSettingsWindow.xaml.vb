@@ -105,7 +105,7 @@ Partial Public Class RESSettingsWindow
                 ' A cancelled or missing file leaves sts empty, so no --sts part is added.
                 If dlg.ShowDialog Then
                     If Not File.Exists(dlg.FileName) Then
-                        MessageBox.Show(GeneralResources.FileNotFoundText, GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Exclamation)
+                        MessageBox.Show(GeneralResources.FileNotFoundText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
                     Else
                         sts = dlg.FileName
                     End If

@@ -79,6 +79,8 @@ Public Class TestConnectionWindow
   End Sub
 
   Public Async Sub StartTestingAsync()
+    ' The flag is set before the database picker, whose closing reactivates this window.
+    Me._Started = True
     ' A configured single database name skips the database picker.
     Dim mrd As String = My.Application.RemoteEditServerSettings.SingleDatabaseName
     If String.IsNullOrWhiteSpace(mrd) Then
@@ -88,9 +90,6 @@ Public Class TestConnectionWindow
     If String.IsNullOrWhiteSpace(mrd) Then
       Me.Close()
     Else
-      ' The flag is set only once a database name is known. A blank setting plus a cancelled
-      ' picker closes the window instead.
-      Me._Started = True
       Me.AddToStatus(GeneralResources.SelectedDatabaseColonText & mrd)
 
       Dim db As New MyriadDatabase(Nothing, My.Application.SharedSettings.FileLocations, My.Application.DirectoryDatabase)
@@ -126,6 +125,7 @@ Public Class TestConnectionWindow
           Dim cndResult = Await Me._PlayoutConnection.ConnectAsync(loc.GetSuggestedNetworkConnectionAddress, False)
           Me.AddToStatus(String.Format(RemoteResources.ConnectionResultValueText, cndResult.ToString))
         Catch ex As Exception
+          Me.AddToStatus(String.Format(RemoteResources.ConnectionResultValueText, ex.Message))
         Finally
           ' This runs on every path out of the Try, including the early Returns, so the database
           ' is always closed once it was opened.
