@@ -323,6 +323,7 @@ Partial Friend Class MainWindow
         ' told a restart may be needed.
         My.Application.OcpSettings.InitialDatabase = ""
         My.Application.OcpSettings.Stations.Clear()
+        My.Application.OcpSettings.StationIds.Clear()
         My.Application.OcpSettings.SaveProfile()
 
         HelperWpf.TopMostMessageBox.Show(MyriadDatabaseCore6.My.Resources.OCPResources.MayNeedToRestartMyriadOCPToChooseNewDatabaseText, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
@@ -383,6 +384,7 @@ Partial Friend Class MainWindow
                         Dim ___ToRemoveStation = OcpEngine.OCPStations.Where(Function(s) s.StationId = ___SelectedStation.Model.StationId).FirstOrDefault()
                         Dim ___RemoveOcpStation = My.Application.OcpSettings.Stations.Where(Function(s) s.StationId = ___SelectedStation.Model.StationId).FirstOrDefault()
                         My.Application.OcpSettings.Stations.Remove(___RemoveOcpStation)
+                        My.Application.OcpSettings.StationIds.Remove(___SelectedStation.Model.StationId)
                         ' The engine drops the station only when the profile save reports success.
                         If My.Application.OcpSettings.SaveProfile Then
                             OcpEngine.RemoveStation(___ToRemoveStation)

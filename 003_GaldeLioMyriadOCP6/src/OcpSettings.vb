@@ -77,10 +77,10 @@ Public Class OcpSettings
         Dim stationsXElement As XElement = XmlFn.GetOrCreateElement(rootXElement, "stations")
         stationsXElement.RemoveAll()
 
-        ' Only the entries in _Stations are written, not StationIds, so an id that
-        ' ReadStationsAsync skipped as disabled or unreadable is left out of the saved file.
-        For Each s In _Stations
-            stationsXElement.Add(<station><stationId><%= s.StationId %></stationId></station>)
+        ' The loaded StationIds are written with any added entries of _Stations, so an id that
+        ' ReadStationsAsync skipped as disabled or unreadable stays in the saved file.
+        For Each id In StationIds.Union(_Stations.Select(Function(s) s.StationId))
+            stationsXElement.Add(<station><stationId><%= id %></stationId></station>)
         Next
 
         Try
@@ -184,9 +184,8 @@ Public Class OcpSettings
         End If
 
         Dim stationIdsElem As XElement = myDoc.Root.Elements(XName.Get("stations")).FirstOrDefault
+        StationIds.Clear()
         If stationIdsElem IsNot Nothing Then
-            ' StationIds is not cleared first, so loading again adds to the ids already held,
-            ' and duplicates are kept.
             For Each child In stationIdsElem.Elements("station")
                 ' A missing or negative stationId reads as -1 or less and is skipped.
                 Dim value = XmlFn.ReadSettingFromXml(child, "stationId", -1)
@@ -206,10 +205,10 @@ Public Class OcpSettings
     Public Async Function ReadStationsAsync(silentMode As Boolean) As Task
         ' With no database open, Stations stays as it was and the load still returns True.
         If My.Application.MyriadDatabase IsNot Nothing Then
+            _Stations.Clear()
             For Each id In StationIds
                 Dim stationInfo As StationInfo = Await My.Application.MyriadDatabase.ReadStationInfoAsync(id, silentMode)
-                ' Stations that are not found or not enabled are left out of Stations;
-                ' ReadStationsAsync also adds to the list without clearing it.
+                ' Stations that are not found or not enabled are left out of Stations.
                 If stationInfo IsNot Nothing AndAlso stationInfo.IsEnabled Then _Stations.Add(stationInfo)
             Next
         End If
