@@ -242,6 +242,7 @@ Public Class FormatCreatorWindow
                     Dim index = ScriptTextbox.Text.IndexOf(">", selection + 1)
                     If index >= 0 Then
                         ScriptTextbox.Text = ScriptTextbox.Text.Remove(selection, index - selection + 1)
+                        ScriptTextbox.SelectionStart = selection
                         e.Handled = True
                     End If
                 End If

@@ -189,7 +189,7 @@ Partial Class MainWindow
                             Case Is > remoteOutputInfo.LastModifiedUtc
                                 newReplicableItem = New SelectableReplicableItem(localOutputInfo, True, ReplicationModeEnum.NewerAtOtherStation)
                             Case Is < remoteOutputInfo.LastModifiedUtc
-                                newReplicableItem = New SelectableReplicableItem(localOutputInfo, False, ReplicationModeEnum.NewSelectedForReplication)
+                                newReplicableItem = New SelectableReplicableItem(localOutputInfo, False, ReplicationModeEnum.OlderAtOtherStation)
                             Case Else
                                 newReplicableItem = New SelectableReplicableItem(localOutputInfo, False, ReplicationModeEnum.NoDifference)
                         End Select

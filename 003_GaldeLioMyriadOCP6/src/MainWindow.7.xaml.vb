@@ -77,8 +77,8 @@ Partial Class MainWindow
       My.Application.OcpSettings.Stations.Add(sii.Model)
       If Not My.Application.OcpSettings.SaveProfile() Then Exit Sub
 
-      ' Any exception while setting up the playout link is caught here, so the station is still
-      ' added to the engine below.
+      ' Any exception while setting up the playout link is caught and reported here, so the
+      ' station is still added to the engine below.
       Try
         My.Application.MyriadDatabase.RefreshStationSettings(ocpStation.StationId, True)
         Dim stationSettings = My.Application.MyriadDatabase.GetStationSettings(ocpStation.StationId, True)
@@ -123,6 +123,7 @@ Partial Class MainWindow
           End With
         End If
       Catch ex As Exception
+        ___BRDebug.ReportError("Setting up the station's OCP connection in Myriad Playout", ex, False)
       End Try
 
       ' This runs whether the link was added, updated, declined or failed. The station is already

@@ -131,6 +131,8 @@ Partial Public Class NowPlayingView
               ' The JSON round trip gives the Show tab its own ShowInformation instance, so edits
               ' there leave the station's object alone until Send Update passes it back.
               Me.ShowInfo = JsonConvert.DeserializeObject(Of ShowInformation)(JsonConvert.SerializeObject(_ActiveStation?.ShowInfo))
+            Else
+              Me.ShowInfo = New ShowInformation
             End If
             NowPlayingItem = New ManualUpdate.NowPlayingEditorItem(TAB_NOW, New OcpLogItem(.CurrentItem))
             ' Index 0 is the same next-item slot that SendUpdateButton_Click writes with

@@ -129,5 +129,6 @@ Public Class OcpSettingsWindow
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
         ' The background hook is applied only under the dark theme.
         If Common6.UI.TelerikMethods.Current.IsDarkTheme Then GaldeLio.Common6.UI.BackgroundColourManager.HookWindowForBackground(Me)
+        MyBase.OnSourceInitialized(e)
     End Sub
 End Class

@@ -50,7 +50,7 @@ Public Class SocialAuthWindow
     End Property
 
     Private Sub NavigateToFacebookLogin()
-        ' When offline, the info text, the no-internet text and the countdown message are shown instead of navigating.
+        ' When offline, the info text, the no-internet text and the countdown message are shown, and the countdown goes on, instead of navigating.
         If My.Computer.Network.IsAvailable Then
             InfoTextBlock.Visibility = Visibility.Hidden
             NoInternetTextblock.Visibility = Visibility.Hidden
@@ -68,6 +68,7 @@ Public Class SocialAuthWindow
             NoInternetTextblock.Visibility = Visibility.Visible
             LoginButton.Visibility = Visibility.Hidden
             CloseTextblock.Visibility = Visibility.Visible
+            _CloseTimer.Start()
         End If
     End Sub
     Private Sub WebViewElement_NavigationStarting(sender As Object, e As Microsoft.Web.WebView2.Core.CoreWebView2NavigationStartingEventArgs) Handles _webView2.NavigationStarting
@@ -163,6 +164,7 @@ Public Class SocialAuthWindow
         If Common6.UI.TelerikMethods.Current.IsDarkTheme Then
             Common6.UI.BackgroundColourManager.HookWindowForBackground(Me)
         End If
+        MyBase.OnSourceInitialized(e)
 
     End Sub
     Private Sub _closeTimer_Tick(sender As Object, e As EventArgs) Handles _CloseTimer.Tick
