@@ -34,9 +34,9 @@ Public Class ColorToSolidColorBrushWithAlphaConverter
     Dim sourceColor As Color = CType(value, Color)
     Dim alpha As Double = 0.0
 
-    ' Alpha is applied only for a parameter from 0 to 1, parsed with the current culture. 0.5
+    ' Alpha is applied only for a parameter from 0 to 1, parsed as markup writes it (invariant). 0.5
     ' gives A = CByte(127.5) = 128. 1.5 or "abc" keep the color's own alpha.
-    If parameter IsNot Nothing AndAlso Double.TryParse(CStr(parameter), alpha) AndAlso alpha >= 0.0 AndAlso alpha <= 1.0 Then
+    If parameter IsNot Nothing AndAlso Double.TryParse(System.Convert.ToString(parameter, CultureInfo.InvariantCulture), NumberStyles.Float, CultureInfo.InvariantCulture, alpha) AndAlso alpha >= 0.0 AndAlso alpha <= 1.0 Then
       sourceColor.A = CByte(255 * alpha)
     End If
 

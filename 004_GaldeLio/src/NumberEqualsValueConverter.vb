@@ -24,8 +24,8 @@ Public Class NumberEqualsValueConverter
 
   Public Function ConvertBack(ByVal value As Object, ByVal targetType As Type, ByVal parameter As Object, ByVal culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
 
-    ' Any value other than True writes 0 back, so unchecking a button sets the source to 0.
-    If Not value.Equals(True) Then Return 0
+    ' Any value other than True writes nothing back, so unchecking a button keeps the new choice.
+    If Not value.Equals(True) Then Return Binding.DoNothing
 
     Return parameter 'Send back the parameter value (the target value)
 
