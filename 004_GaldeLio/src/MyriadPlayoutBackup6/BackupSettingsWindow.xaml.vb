@@ -137,6 +137,8 @@ Public Class BackupSettingsWindow
         Return (BackupDestinationsGridView?.SelectedItem Is Nothing = False)
     End Function
     Private Async Sub EditFileSystem()
+        ' The destination to replace is the one selected now, not after the awaits below.
+        Dim selectedFileSystem As Object = BackupDestinationsGridView.SelectedItem
         'Allowed file systems
         Dim allowedFileSystems As New List(Of FileSystem.FileSystemTypeEnum)
         allowedFileSystems.Add(FileSystem.FileSystemTypeEnum.FTP)
@@ -149,7 +151,7 @@ Public Class BackupSettingsWindow
         ' TypeNameHandling.All writes the concrete type into the JSON, so the copy comes back as
         ' its real subclass. The OneDrive cast below depends on this. The dialog edits the copy,
         ' so Cancel leaves the listed destination untouched.
-        Dim copyOfSelectedFileSystem = JsonConvert.SerializeObject(BackupDestinationsGridView.SelectedItem, jsonSettings)
+        Dim copyOfSelectedFileSystem = JsonConvert.SerializeObject(selectedFileSystem, jsonSettings)
         Dim fileSystemToEdit As FileSystem = JsonConvert.DeserializeObject(copyOfSelectedFileSystem, jsonSettings)
 
         'Open OneDrive so that its token is refreshed before editing
@@ -175,10 +177,6 @@ Public Class BackupSettingsWindow
         'Allow editing of this instance
         Dim editWindow As New FileSystemWindow(fileSystemToEdit, allowedFileSystems, Settings, False) With {.Owner = Me}
         If editWindow.ShowDialog() Then
-            ' The selection is read again after the modal dialog closes and is used as the item to
-            ' replace.
-            Dim selectedFileSystem As Object = BackupDestinationsGridView.SelectedItem
-
             'Close the file system if it is not enabled
             If editWindow.FileSystem.Settings.IsEnabled = False Then
                 ' Only a destination switched off is closed; an enabled one is left as the dialog
@@ -187,7 +185,7 @@ Public Class BackupSettingsWindow
             End If
 
             'Replace the file system in settings with the one edited
-            If selectedFileSystem IsNot Nothing Then
+            If Settings.FileSystems.Contains(CType(selectedFileSystem, FileSystem)) Then
                 ' IndexOf is taken before the insert, so the edited copy lands at the old
                 ' position. The old item, now one further along, is then removed by reference.
                 ' Unlike Add, the list is not re-sorted.
@@ -361,6 +359,7 @@ Public Class BackupSettingsWindow
 
     'Hook the window background when the dark theme is in use
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         If TelerikMethods.Current.IsDarkTheme Then BackgroundColourManager.HookWindowForBackground(Me)
     End Sub
 
@@ -417,7 +416,7 @@ Public Class BackupSettingsWindow
                             Exit Sub
                         Case Is >= 1
                             'This is an email address, so it needs a dot after the @ sign
-                            If IsInRange(s.IndexOf(".", 2, StringComparison.InvariantCultureIgnoreCase), 1, s.Length - 2) = False Then
+                            If IsInRange(s.IndexOf(".", s.IndexOf("@"c) + 1, StringComparison.InvariantCultureIgnoreCase), 1, s.Length - 2) = False Then
                                 MessageBox.Show(String.Format(InternetResources.NotificationsInvalidEmailAddressesForValueText, EnumDescription(sub1.NotificationType)), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
                                 Exit Sub
                             End If
