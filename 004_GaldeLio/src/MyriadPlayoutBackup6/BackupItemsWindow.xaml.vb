@@ -208,6 +208,7 @@ Public Class BackupItemsWindow
 	End Sub
 
 	Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+		MyBase.OnSourceInitialized(e)
 		If (TelerikMethods.Current.IsDarkTheme) Then
 			BackgroundColourManager.HookWindowForBackground(Me)
 		End If

@@ -73,7 +73,7 @@ Public ReadOnly Property WindowIcon As ImageSource
     Get
         ' TryFindResource returns Nothing when the resource is missing, so the window then has no
         ' icon.
-        Return TryFindResource("MyriadPlayoutBackupWhiteIcon")
+        Return TryFindResource("MyriadPlayoutBackupIcon")
     End Get
 End Property
 
@@ -310,6 +310,7 @@ End Sub
 ''' The background hook is applied only under the dark theme.
 ''' </summary>
 Protected Overrides Sub OnSourceInitialized(e As System.EventArgs)
+    MyBase.OnSourceInitialized(e)
     If TelerikMethods.Current.IsDarkTheme Then BackgroundColourManager.HookWindowForBackground(Me)
 End Sub
 

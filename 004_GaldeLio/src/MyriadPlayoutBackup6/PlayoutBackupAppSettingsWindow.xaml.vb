@@ -304,6 +304,7 @@ Public Class PlayoutBackupAppSettingsWindow
     End Sub
 
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         ' The background hook is only applied in the dark theme.
         If TelerikMethods.Current.IsDarkTheme Then
             BackgroundColourManager.HookWindowForBackground(Me)
@@ -360,7 +361,7 @@ Public Class PlayoutBackupAppSettingsWindow
                         Return False
                     Case >= 1
                         ' this is a minimum and maximum but we also need to ensure there is a . (so xxx@gmail.com is good but we don't want a@com)
-                        If ModGeneral.IsInRange(recipient.IndexOf(".", 2, StringComparison.InvariantCultureIgnoreCase), 1, recipient.Length - 2) = False Then
+                        If ModGeneral.IsInRange(recipient.IndexOf(".", index + 1, StringComparison.InvariantCultureIgnoreCase), 1, recipient.Length - 2) = False Then
                             MessageBox.Show(String.Format(Localisation.My.Resources.InternetResources.NotificationsInvalidEmailAddressesForValueText, EnumFunctions.EnumDescription(notificationSubscription.NotificationType)), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
                             Return False
                         End If
