@@ -205,6 +205,9 @@ Partial Class PlayoutBackupSyncProvider
 
                     End If
 
+                    ' A destination that could not be opened keeps its retry wait until the next pass.
+                    If Not fs.IsOpen Then Continue For
+
                     ' Destinations that do not keep a connection are connected each pass and
                     ' disconnected again after the sync. A failure to connect is only recorded.
                     If Not fs.KeepConnected Then

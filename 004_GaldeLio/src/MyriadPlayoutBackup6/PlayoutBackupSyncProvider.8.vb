@@ -136,7 +136,8 @@ Namespace MyriadPlayoutBackup6
                             If cts.IsCancellationRequested Then Exit For
 
                             ' A new countdown is created for each file, with one count per
-                            ' authenticated file system.
+                            ' authenticated file system. The previous file's one is disposed first.
+                            countdown?.Dispose()
                             countdown = New CountdownEvent(authenticatedFileSystems.Count)
                             ' Parallel.ForEach with an Async Sub returns as soon as each lambda
                             ' reaches its first incomplete Await. The countdown is what actually
@@ -158,7 +159,7 @@ Namespace MyriadPlayoutBackup6
                                             If uploadOp.ResultItems.Any Then
                                                 Dim destItem = uploadOp.ResultItems.First
                                                 If destItem IsNot Nothing Then
-                                                    newerBackupFound += 1
+                                                    Interlocked.Increment(newerBackupFound)
                                                     Dim newBackupName = destItem.Name
                                                     If newBackupName.StartsWith("A-") AndAlso newBackupName.Contains("D-") AndAlso newBackupName.EndsWith(".bak") Then
                                                         ' Only names starting "A-", containing "D-" and
@@ -172,13 +173,15 @@ Namespace MyriadPlayoutBackup6
                                                     End If
                                                 End If
                                             End If
+                                        Else
+                                            AddToLog(String.Format(My.Resources.BackupResources.ErrorBackingUpItemToValueText, uploadOp.Source.Name, fs.Name, fs.Settings.InfoText, uploadOp.ErrorInfo.Exception.Message), True)
                                         End If
                                     Catch ex As Exception
-                                        ' Reauthentication is requested only for an
+                                        ' The error is logged and that file system gets no upload
+                                        ' for this file. Reauthentication is requested only for an
                                         ' AggregateException whose first inner exception has the
-                                        ' type name "ServiceException". Every other exception is
-                                        ' swallowed, and that file system simply gets no upload
-                                        ' for this file.
+                                        ' type name "ServiceException".
+                                        AddToLog(String.Format(My.Resources.BackupResources.ErrorBackingUpItemToValueText, IO.Path.GetFileName(fileWithPath), fs.Name, fs.Settings.InfoText, ex.Message), True)
                                         reauthenticate = TypeOf ex Is AggregateException AndAlso TryCast(ex, AggregateException).InnerExceptions.First.GetType.Name.Equals("ServiceException")
                                     Finally
                                         ' The countdown is signalled in Finally so a failed upload

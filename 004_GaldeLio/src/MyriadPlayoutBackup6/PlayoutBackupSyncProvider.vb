@@ -231,7 +231,7 @@ Partial Public Class PlayoutBackupSyncProvider
         If operation IsNot Nothing Then
             Dim log As New StringBuilder($"FileSystemOperation {fileSystem.Name} ({fileSystem.Settings.InfoText}): {operation.OperationType}")
             If operation.Source?.Path IsNot Nothing Then
-                log.Append($"{BackupResources.SourceWithCommaText}{operation.Source.Path}{If(If(operation.Source, Nothing)?.Name, "")}")
+                log.Append($"{BackupResources.SourceWithCommaText}{operation.Source.Path}\{If(If(operation.Source, Nothing)?.Name, "")}")
             End If
             If operation.Destination?.Path IsNot Nothing Then
                 log.Append($"{BackupResources.DestWithCommaText}{operation.Destination.Path}\{If(If(operation.Destination, Nothing)?.Name, "")}")
