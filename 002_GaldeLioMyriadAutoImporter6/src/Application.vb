@@ -527,9 +527,11 @@ Public Class Application : Inherits System.Windows.Application
     Catch ex As Exception
     End Try
 
-    If MainWindow IsNot Nothing Then
-      MainWindow.Close()
-    End If
+    DispatchService.Invoke(Sub()
+                             If MainWindow IsNot Nothing Then
+                               MainWindow.Close()
+                             End If
+                           End Sub)
 
     If MyriadDatabase IsNot Nothing Then
       MyriadDatabase.CloseDatabase()
