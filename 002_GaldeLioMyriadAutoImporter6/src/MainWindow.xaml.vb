@@ -362,7 +362,7 @@ Friend Class MainWindow
 
         Me.ImporterEngine.RemoveGroup(arg)
 
-        Await My.Application.MyriadDatabase.ImporterGroupStorage.DeleteImporterGroupAsync(arg.Reference, False)
+        If Not Await My.Application.MyriadDatabase.ImporterGroupStorage.DeleteImporterGroupAsync(arg.Reference, False) Then Me.ImporterEngine.AddImporterGroup(arg)
 
         Await Me.ImporterEngine.StartWatchingForSettingsChangesAsync()
     End Sub
@@ -820,10 +820,12 @@ Friend Class MainWindow
             'Stop watching for settings changes or cached group won't be updated
             Me.ImporterEngine.StopWatchingForSettingsChanges()
 
-            Dim writeResult = Await My.Application.MyriadDatabase.ImporterGroupStorage.ImportImporterGroupAsync(files.First(), False)
+            Dim writeResult = Await My.Application.MyriadDatabase.ImporterGroupStorage.ImportImporterGroupAsync(files.First(), True)
 
             If writeResult IsNot Nothing AndAlso writeResult.Result IsNot Nothing
                 Me.ImporterEngine.AddImporterGroup(writeResult.Result)
+            ElseIf writeResult?.FailOrExceptionMessage <> "" Then
+                MessageBox.Show(writeResult.FailOrExceptionMessage, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
             End If
 
             Await Me.ImporterEngine.StartWatchingForSettingsChangesAsync()
