@@ -167,6 +167,7 @@ Friend Class MainWindow
     End Property
 
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         ' Hooks the background handler from SourceInitialized, when the window's handle already
         ' exists.
         If TelerikMethods.Current.IsDarkTheme() Then

@@ -136,6 +136,7 @@ Public Class PreSeedAudioWindow
     End Sub
 
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         If TelerikMethods.Current.IsDarkTheme Then
             BackgroundColourManager.HookWindowForBackground(Me)
         End If

@@ -60,6 +60,7 @@ Partial Public Class RESSettingsWindow
     ''' This runs once the window handle exists. A light theme leaves the background alone.
     ''' </summary>
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         If TelerikMethods.Current.IsDarkTheme Then
             Common6.UI.BackgroundColourManager.HookWindowForBackground(Me)
         Else

@@ -40,6 +40,7 @@ Public Class TestConnectionWindow
   End Sub
 
   Protected Overrides Sub OnSourceInitialized(e As System.EventArgs)
+    MyBase.OnSourceInitialized(e)
     If TelerikMethods.Current.IsDarkTheme Then
       BackgroundColourManager.HookWindowForBackground(Me)
     End If

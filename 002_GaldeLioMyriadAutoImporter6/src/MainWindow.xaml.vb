@@ -93,6 +93,7 @@ Friend Class MainWindow
     ''' hook is applied only for the dark theme.
     ''' </summary>
     Protected Overrides Sub OnSourceInitialized(ByVal e As System.EventArgs)
+        MyBase.OnSourceInitialized(e)
         If Common6.UI.TelerikMethods.Current.IsDarkTheme Then
             Common6.UI.BackgroundColourManager.HookWindowForBackground(Me)
         End If

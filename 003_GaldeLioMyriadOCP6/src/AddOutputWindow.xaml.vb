@@ -260,6 +260,7 @@ Public Class AddOutputWindow
 #End Region
 
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         ' The background hook is only needed in the dark theme.
         If TelerikMethods.Current.IsDarkTheme Then
             BackgroundColourManager.HookWindowForBackground(Me)

@@ -85,7 +85,7 @@ Partial Public Class Application
             Await OcpEngine.StartAsync(MyriadDatabase, OcpSettings.Stations, ForceStandardMode, CmdLineSilent)
 
             MyriadPlayout6.Tools.ToolsSharedSettings.Current.LoadProfile(SharedSettings.ProfileName, CmdLineSilent)
-            SparkleHandler = New SparkleUpdater(MyriadPlayout6.Tools.ToolsSharedSettings.Current.Updates.Settings.GetAppCastUrl("MyriadOCP6"), Nothing)
+            SparkleHandler = New SparkleUpdater(MyriadPlayout6.Tools.ToolsSharedSettings.Current.Updates.Settings.GetAppCastUrl("MyriadOCP6"), New SignatureVerifiers.DSAChecker(Enums.SecurityMode.Strict, Nothing, "NetSparkle_DSA.pub"))
         Catch ex As Exception
             ___BRDebug.ReportError("Starting Myriad OCP", ex, CmdLineSilent)
             Shutdown(ExitCodesEnum.StartupFailed)

@@ -206,6 +206,7 @@ Public Class ArqivaDABOutputSettingsWindow : Implements INotifyPropertyChanged
     End Sub
 
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         If TelerikMethods.Current.IsDarkTheme Then
             ' This fixes the background being black by default.
             BackgroundColourManager.HookWindowForBackground(Me)

@@ -151,6 +151,7 @@ Public Class DABOutputSettingsWindow
     End Sub
 
     Protected Overrides Sub OnSourceInitialized(e As System.EventArgs)
+        MyBase.OnSourceInitialized(e)
         If Common6.UI.TelerikMethods.Current.IsDarkTheme Then
             Common6.UI.BackgroundColourManager.HookWindowForBackground(Me)
         End If

@@ -108,6 +108,7 @@ Public Class DABifyOutputSettingsWindow
     ''' Runs once the native window exists, before it is first shown.
     ''' </summary>
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         'This needs to be done now
         If TelerikMethods.Current.IsDarkTheme Then
             BackgroundColourManager.HookWindowForBackground(Me)

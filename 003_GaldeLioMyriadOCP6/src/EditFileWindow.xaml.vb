@@ -154,6 +154,7 @@ Public Class EditFileWindow
     ''' theme.
     ''' </summary>
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         If TelerikMethods.Current.IsDarkTheme Then BackgroundColourManager.HookWindowForBackground(Me)
     End Sub
 End Class

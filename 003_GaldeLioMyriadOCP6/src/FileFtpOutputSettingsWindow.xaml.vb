@@ -262,6 +262,7 @@ Public Class FileFtpOutputSettingsWindow
     ''' The window handle exists from this point, which the background hook needs.
     ''' </summary>
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         ' we are going to be changing the appearance of this window to work with dark colours, so hook it in to handle this
         If TelerikMethods.Current.IsDarkTheme Then BackgroundColourManager.HookWindowForBackground(Me)
     End Sub

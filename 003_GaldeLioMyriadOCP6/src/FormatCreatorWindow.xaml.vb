@@ -66,6 +66,7 @@ Public Class FormatCreatorWindow
     End Sub
 
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         ' Runs here because the native window handle exists from this point.
         If Common6.UI.TelerikMethods.Current.IsDarkTheme = True Then Common6.UI.BackgroundColourManager.HookWindowForBackground(Me)
     End Sub

@@ -84,6 +84,7 @@ Public Class GaldeLioOutputSettingsWindow
 
 
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         If GaldeLio.Common6.UI.TelerikMethods.Current.IsDarkTheme Then
             GaldeLio.Common6.UI.BackgroundColourManager.HookWindowForBackground(Me)
         End If

@@ -33,6 +33,7 @@ Public Class HistoryWindow
     End Sub
 
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         ' we are going to be changing the appearance of this window to work with dark colours, so hook it in to handle this
         If TelerikMethods.Current.IsDarkTheme Then BackgroundColourManager.HookWindowForBackground(Me)
     End Sub

@@ -170,6 +170,7 @@ Public Class HttpOutputSettingsWindow
     End Sub
 
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         If Common6.UI.TelerikMethods.Current.IsDarkTheme Then Common6.UI.BackgroundColourManager.HookWindowForBackground(Me)
     End Sub
 

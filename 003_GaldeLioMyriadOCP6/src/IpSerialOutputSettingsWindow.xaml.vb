@@ -139,6 +139,7 @@ Public Class IpSerialOutputSettingsWindow
         DialogResult = False
     End Sub
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         If TelerikMethods.Current.IsDarkTheme Then
             BackgroundColourManager.HookWindowForBackground(Me)
         End If

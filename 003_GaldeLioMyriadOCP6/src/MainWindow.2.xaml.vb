@@ -482,6 +482,7 @@ Partial Friend Class MainWindow
     ''' HookWindowForBackground needs. The hook is only applied under a dark theme.
     ''' </summary>
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+        MyBase.OnSourceInitialized(e)
         If TelerikMethods.Current.IsDarkTheme Then
             BackgroundColourManager.HookWindowForBackground(Me)
         End If

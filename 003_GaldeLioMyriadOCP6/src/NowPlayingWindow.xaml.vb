@@ -37,6 +37,7 @@ Public Class NowPlayingWindow
 	''' dark theme.
 	''' </summary>
 	Protected Overrides Sub OnSourceInitialized(e As EventArgs)
+		MyBase.OnSourceInitialized(e)
 		If Common6.UI.TelerikMethods.Current.IsDarkTheme Then
 			Common6.UI.BackgroundColourManager.HookWindowForBackground(Me)
 		End If

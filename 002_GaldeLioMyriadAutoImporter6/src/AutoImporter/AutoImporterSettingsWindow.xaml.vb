@@ -41,6 +41,7 @@ Namespace AutoImporter
         End Sub
 
         Protected Overrides Sub OnSourceInitialized(ByVal e As EventArgs)
+            MyBase.OnSourceInitialized(e)
             ' The dark-theme hook runs here because WPF creates the window handle only when the
             ' source is initialized.
             If TelerikMethods.Current.IsDarkTheme Then
