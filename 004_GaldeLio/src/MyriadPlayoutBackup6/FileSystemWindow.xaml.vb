@@ -417,12 +417,13 @@ Public Class FileSystemWindow
 
             If Me.FileSystemType = FileSystem.FileSystemTypeEnum.FTP Then
                 Dim ftpSettings As FTPFileSystemSettings = Me.FileSystem.Settings
-                ' The host is checked before the Uri is built, as an empty host can't make one.
-                If String.IsNullOrWhiteSpace(ftpSettings.Host) Then
+                ' The host is checked before the Uri is built, as an empty host can't make one, and a
+                ' host the Uri can't take gets the same warning.
+                Dim ftpUri As Uri = Nothing
+                If String.IsNullOrWhiteSpace(ftpSettings.Host) OrElse Not Uri.TryCreate($"{EnumFunctions.EnumDescription(ftpSettings.FtpProtocol)}{ftpSettings.Host}", UriKind.Absolute, ftpUri) Then
                     MessageBox.Show(My.Resources.BackupResources.MustSpecifyTheFTPServerToBackupToText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)
                     Exit Sub
                 End If
-                Dim ftpUri As New Uri($"{EnumFunctions.EnumDescription(ftpSettings.FtpProtocol)}{ftpSettings.Host}")
                 ' The host must not carry a port. Any colon is rejected.
                 If ftpSettings.Host.Contains(":") Then
                     MessageBox.Show(My.Resources.GeneralResources.FTPServerPathCannotContainPortNumberText, GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Warning)

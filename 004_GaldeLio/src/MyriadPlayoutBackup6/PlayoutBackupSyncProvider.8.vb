@@ -202,7 +202,7 @@ Namespace MyriadPlayoutBackup6
                         Next
                         _CancellationSources.Remove(cts)
                     End Using
-                    countdown.Dispose()
+                    countdown?.Dispose()
 
                     ' Nothing is logged here unless no upload, on any file system, returned an
                     ' item.
