@@ -186,7 +186,7 @@ Partial Public Class Application
   Private Sub AppDomainUnhandledException(sender As Object, e As UnhandledExceptionEventArgs)
     Dim ex As Exception = TryCast(e.ExceptionObject, Exception)
     If ex IsNot Nothing Then
-      AppendException(___BRDebug.DebugMode, ex)
+      AppendException(DebugCode.DebugMode, ex)
     End If
   End Sub
 

@@ -185,7 +185,7 @@ Friend Class MainWindow
         ' This handler only logs. It does not stop the process from terminating.
         AddHandler AppDomain.CurrentDomain.UnhandledException, AddressOf AppDomainUnhandledException
 
-        Call ___BRDebug.EnterMethod()
+        Call DebugCode.EnterMethod()
 
         Me.Language = System.Windows.Markup.XmlLanguage.GetLanguage(System.Threading.Thread.CurrentThread.CurrentCulture.Name)
 
@@ -211,7 +211,7 @@ Friend Class MainWindow
 
         My.Application.AppMetrics.ApplicationStartupFinished()
 
-        Call ___BRDebug.ExitMethod()
+        Call DebugCode.ExitMethod()
 
     End Sub
 
@@ -227,7 +227,7 @@ Friend Class MainWindow
 
         If e.ExceptionObject IsNot Nothing Then
             ex = e.ExceptionObject
-            Call ___BRDebug.AppendException(___BRDebug.DebugMode, ex)
+            Call DebugCode.AppendException(DebugCode.DebugMode, ex)
         End If
     End Sub
 
@@ -668,7 +668,7 @@ Friend Class MainWindow
     End Property
 
     Private Async Sub InstallStartAnywhereTunnelMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles InstallStartAnywhereTunnelMenuItem.Click
-        Call ___BRDebug.EnterMethod2()
+        Call DebugCode.EnterMethod2()
 
         Dim apiKeyFound As Boolean
 
@@ -753,9 +753,9 @@ Friend Class MainWindow
                 End Using
             Catch ex As Exception
                 cursor.DisableCursorOverride = True
-                Call ___BRDebug.ReportError(My.Resources.GeneralResources.RunningTunnelAppServiceToolToInstallServiceText,
+                Call DebugCode.ReportError(My.Resources.GeneralResources.RunningTunnelAppServiceToolToInstallServiceText,
                                             ex, False, False)
-                Call ___BRDebug.ExitMethod2(, "failed")
+                Call DebugCode.ExitMethod2(, "failed")
 
                 Return
 
@@ -774,9 +774,9 @@ Friend Class MainWindow
                 End Using
             Catch ex As Exception
                 cursor.DisableCursorOverride = True
-                Call ___BRDebug.ReportError(My.Resources.RemoteResources.RunningTunnelAppServiceToolToStartServiceErrorText,
+                Call DebugCode.ReportError(My.Resources.RemoteResources.RunningTunnelAppServiceToolToStartServiceErrorText,
                                             ex, False)
-                Call ___BRDebug.ExitMethod2(, "failed")
+                Call DebugCode.ExitMethod2(, "failed")
 
                 Return
 
@@ -800,11 +800,11 @@ Friend Class MainWindow
 
         End Using
 
-        Call ___BRDebug.ExitMethod2()
+        Call DebugCode.ExitMethod2()
     End Sub
 
     Private Sub SoftRestartAnywhereTunnelMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles SoftRestartAnywhereTunnelMenuItem.Click
-        Call ___BRDebug.EnterMethod2()
+        Call DebugCode.EnterMethod2()
 
         Dim restartRes As MessageBoxResult = MessageBox.Show(My.Resources.RemoteResources.RestartTunnelAppServicelTemporarilyCloseConnectionsPromptText,
                 GetApplicationTitle(),
@@ -813,7 +813,7 @@ Friend Class MainWindow
                 MessageBoxResult.No)
 
         If restartRes = MessageBoxResult.No Then
-            Call ___BRDebug.ExitMethod2(, "User cancelled")
+            Call DebugCode.ExitMethod2(, "User cancelled")
             Return
         End If
 
@@ -856,9 +856,9 @@ Friend Class MainWindow
 
             Catch ex As Exception
                 cursor.DisableCursorOverride = True
-                Call ___BRDebug.ReportError(My.Resources.RemoteResources.RunningTheTunnelAppServiceToolToRestartTheServiceErrorText,
+                Call DebugCode.ReportError(My.Resources.RemoteResources.RunningTheTunnelAppServiceToolToRestartTheServiceErrorText,
                                             ex, False, False)
-                Call ___BRDebug.ExitMethod2(, "failed")
+                Call DebugCode.ExitMethod2(, "failed")
 
                 Return
 
@@ -870,11 +870,11 @@ Friend Class MainWindow
 
         _WindowWatcher.TrackEvent("AnywhereServiceSoftRestarted")
 
-        Call ___BRDebug.ExitMethod2()
+        Call DebugCode.ExitMethod2()
     End Sub
 
     Private Sub RestartAnywhereTunnelMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles RestartAnywhereTunnelMenuItem.Click
-        Call ___BRDebug.EnterMethod2()
+        Call DebugCode.EnterMethod2()
 
         Dim restartRes As MessageBoxResult = MessageBox.Show(My.Resources.RemoteResources.ForceRestartTunnelAppServiceCloseConnectionsPromptText,
                 GetApplicationTitle(),
@@ -883,7 +883,7 @@ Friend Class MainWindow
                 MessageBoxResult.No)
 
         If restartRes = MessageBoxResult.No Then
-            Call ___BRDebug.ExitMethod2(, "User cancelled")
+            Call DebugCode.ExitMethod2(, "User cancelled")
             Return
         End If
 
@@ -901,9 +901,9 @@ Friend Class MainWindow
                 End Using
             Catch ex As Exception
                 cursor.DisableCursorOverride = True
-                Call ___BRDebug.ReportError(My.Resources.RemoteResources.RunningTheTunnelAppServiceToolToForceTheServiceToRestartErrorText,
+                Call DebugCode.ReportError(My.Resources.RemoteResources.RunningTheTunnelAppServiceToolToForceTheServiceToRestartErrorText,
                                             ex, False, False)
-                Call ___BRDebug.ExitMethod2(, "failed")
+                Call DebugCode.ExitMethod2(, "failed")
 
                 Return
 
@@ -920,11 +920,11 @@ Friend Class MainWindow
 
         _WindowWatcher.TrackEvent("AnywhereServiceRestarted")
 
-        Call ___BRDebug.ExitMethod2()
+        Call DebugCode.ExitMethod2()
     End Sub
 
     Private Sub UninstallAnywhereTunnelMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles UninstallAnywhereTunnelMenuItem.Click
-        Call ___BRDebug.EnterMethod2()
+        Call DebugCode.EnterMethod2()
 
         Dim uninstallRes As MessageBoxResult = MessageBox.Show(My.Resources.RemoteResources.UninstallTunnelAppServiceWillStopRemoteConnectionsPromptText,
                 GetApplicationTitle(),
@@ -933,7 +933,7 @@ Friend Class MainWindow
                 MessageBoxResult.No)
 
         If uninstallRes = MessageBoxResult.No Then
-            Call ___BRDebug.ExitMethod2(, "User cancelled")
+            Call DebugCode.ExitMethod2(, "User cancelled")
             Return
         End If
 
@@ -951,9 +951,9 @@ Friend Class MainWindow
                 End Using
             Catch ex As Exception
                 cursor.DisableCursorOverride = True
-                Call ___BRDebug.ReportError(My.Resources.RemoteResources.RunningTheTunnelAppServiceToolToStopTheServiceText,
+                Call DebugCode.ReportError(My.Resources.RemoteResources.RunningTheTunnelAppServiceToolToStopTheServiceText,
                                             ex, False, False)
-                Call ___BRDebug.ExitMethod2(, "failed")
+                Call DebugCode.ExitMethod2(, "failed")
 
                 Return
 
@@ -975,9 +975,9 @@ Friend Class MainWindow
                 End Using
             Catch ex As Exception
                 cursor.DisableCursorOverride = True
-                Call ___BRDebug.ReportError(My.Resources.RemoteResources.RunningTheTunnelAppServiceToolToUninstallTheServiceText,
+                Call DebugCode.ReportError(My.Resources.RemoteResources.RunningTheTunnelAppServiceToolToUninstallTheServiceText,
                                             ex, False, False)
-                Call ___BRDebug.ExitMethod2(, "failed")
+                Call DebugCode.ExitMethod2(, "failed")
 
                 Return
 
@@ -994,7 +994,7 @@ Friend Class MainWindow
 
         _WindowWatcher.TrackEvent("AnywhereServiceUnInstalled")
 
-        Call ___BRDebug.ExitMethod2()
+        Call DebugCode.ExitMethod2()
     End Sub
 
     Private Sub OpenTunnelStatusMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles OpenTunnelStatusMenuItem.Click
@@ -1047,7 +1047,7 @@ Friend Class MainWindow
     End Sub
 
     Private Async Sub StationInformationReportMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles StationInformationReportMenuItem.Click
-        Call ___BRDebug.EnterMethod2()
+        Call DebugCode.EnterMethod2()
 
         ' Opens its own database instance with the configured single database name, not the
         ' engine's internal database.
@@ -1056,18 +1056,18 @@ Friend Class MainWindow
         If Not Await database.OpenDatabaseAsync(My.Application.RemoteEditServerSettings.SingleDatabaseName,
                                                 SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString,
                                                 New OpenDatabaseParams(True, False)) Then
-            Call ___BRDebug.ExitMethod2(, "Database failed to open")
+            Call DebugCode.ExitMethod2(, "Database failed to open")
             Return
         End If
 
         Try
             Call GaldeLio.MyriadDatabaseCore6.UI.Reports.Station.RunStationInformationReport(Me, database, False)
 
-            Call ___BRDebug.ExitMethod2(, "Success")
+            Call DebugCode.ExitMethod2(, "Success")
 
         Catch ex As Exception
-            Call ___BRDebug.ReportError(My.Resources.PlayoutStringResources.DisplayingDatabaseStationInformationReportErrorText, ex, False, False)
-            Call ___BRDebug.ExitMethod2(, "Failed")
+            Call DebugCode.ReportError(My.Resources.PlayoutStringResources.DisplayingDatabaseStationInformationReportErrorText, ex, False, False)
+            Call DebugCode.ExitMethod2(, "Failed")
         End Try
     End Sub
 
@@ -1085,7 +1085,7 @@ Friend Class MainWindow
     End Property
 
     Private Async Sub LoginMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles LoginMenuItem.Click
-        Call ___BRDebug.EnterMethod2()
+        Call DebugCode.EnterMethod2()
 
         My.Application.AppMetrics.TrackEvent("Login")
 
@@ -1128,7 +1128,7 @@ Friend Class MainWindow
             End If
 
         Catch ex As Exception
-            Call ___BRDebug.ExitMethod2(, "Failed")
+            Call DebugCode.ExitMethod2(, "Failed")
             Return
         End Try
 
@@ -1153,7 +1153,7 @@ Friend Class MainWindow
             ' Aborting here leaves the window's CurrentUser unchanged, even though the directory's
             ' current user has already been replaced.
             If userPreferences Is Nothing Then
-                Call ___BRDebug.ExitMethod2(, "failed to PreferenceStrings.LoadUserPreferences")
+                Call DebugCode.ExitMethod2(, "failed to PreferenceStrings.LoadUserPreferences")
                 Return
             End If
 
@@ -1189,7 +1189,7 @@ Friend Class MainWindow
         ' filled.
         CurrentUser = newUser
 
-        Call ___BRDebug.ExitMethod2(, "Completed")
+        Call DebugCode.ExitMethod2(, "Completed")
     End Sub
 
     Private Async Sub LogoutMenu_Click(sender As Object, e As RoutedEventArgs) Handles LogoutMenu.Click
@@ -1202,14 +1202,14 @@ Friend Class MainWindow
                             MessageBoxImage.Question,
                             MessageBoxResult.No) = MessageBoxResult.No Then Return
 
-        Call ___BRDebug.EnterMethod2()
+        Call DebugCode.EnterMethod2()
 
         My.Application.AppMetrics.TrackEvent("Logout")
 
         ' The directory can have no current user even when the window still holds one.
         If My.Application.DirectoryDatabase.CurrentUser Is Nothing Then
             CurrentUser = Nothing
-            Call ___BRDebug.ExitMethod2(, "No user logged in")
+            Call DebugCode.ExitMethod2(, "No user logged in")
             Return
         End If
 
@@ -1224,7 +1224,7 @@ Friend Class MainWindow
 
         CurrentUser = Nothing
 
-        Call ___BRDebug.ExitMethod2()
+        Call DebugCode.ExitMethod2()
     End Sub
 
     Private Async Sub UserManagementMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles UserManagementMenuItem.Click
@@ -1256,16 +1256,16 @@ Friend Class MainWindow
     End Sub
 
     Private Sub UserSummaryMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles UserSummaryMenuItem.Click
-        Call ___BRDebug.EnterMethod2()
+        Call DebugCode.EnterMethod2()
 
         Try
             Call GaldeLio.MyriadDatabaseCore6.UI.Reports.Users.RunUsersSummaryReport(Me, My.Application.DirectoryDatabase, False)
 
-            Call ___BRDebug.ExitMethod2(, "Success")
+            Call DebugCode.ExitMethod2(, "Success")
 
         Catch ex As Exception
-            Call ___BRDebug.ReportError(My.Resources.DatabaseResources.DisplayingTheUserSummaryReportText, ex, False, False)
-            Call ___BRDebug.ExitMethod2(, "Failed")
+            Call DebugCode.ReportError(My.Resources.DatabaseResources.DisplayingTheUserSummaryReportText, ex, False, False)
+            Call DebugCode.ExitMethod2(, "Failed")
 
             Return
         End Try
