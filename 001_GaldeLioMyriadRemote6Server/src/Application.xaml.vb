@@ -524,7 +524,7 @@ Partial Public Class Application
   End Function
 
   Private Async Sub Application_Exit(sender As Object, e As ExitEventArgs) Handles Me.Exit
-    If e.ApplicationExitCode = 99 Then Exit Sub
+    If e.ApplicationExitCode = ExitCodesEnum.AlreadyRunning Then Exit Sub
     If ExitInProgress Then Exit Sub
     Await ShutdownApplicationAsync(ExitCodesEnum.Ok, False)
   End Sub

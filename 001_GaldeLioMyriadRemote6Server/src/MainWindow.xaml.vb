@@ -329,7 +329,7 @@ Friend Class MainWindow
         ' live settings untouched.
         Dim tempDatabaseSettings As New SharedSettings
         tempDatabaseSettings.LoadProfile(My.Application.SharedSettings.ProfileName, False,
-                                         CType(65535, SharedSettings.LoadProfileReportingLevelFlags))
+                                         SharedSettings.LoadProfileReportingLevelFlags.All)
 
 
         Dim tempRESSettings As New RESSettings
