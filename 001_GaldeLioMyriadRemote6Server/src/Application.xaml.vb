@@ -132,8 +132,7 @@ Partial Public Class Application
         Append("No certificate found, user declined to create one.", DebugMode.Verbose, DebugIndent.None)
         Return False
       End If
-      Dim res = RunRESConfigTool()
-      If res Then Return True
+      If RunRESConfigTool() Then Return True
       Return False
     Catch ex As Exception
       AppendException2(ex)

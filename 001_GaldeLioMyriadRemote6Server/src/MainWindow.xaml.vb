@@ -111,21 +111,21 @@ Friend Class MainWindow
 
     Public ReadOnly Property DisconnectUserCommand() As DelegateCommand(Of RemoteConnection) = New DelegateCommand(Of RemoteConnection)(AddressOf DisconnectUserAsync)
 
-    Private Async Sub DisconnectUserAsync(obj As RemoteConnection)
-        If obj Is Nothing Then Return
+    Private Async Sub DisconnectUserAsync(connection As RemoteConnection)
+        If connection Is Nothing Then Return
 
         ' A connection without a service instance is removed from the engine without a prompt.
         ' Otherwise the user must confirm, and the default answer is No.
-        If obj.ServiceInstance Is Nothing Then
-            Await _RemoteEditEngine.RemoveConnectionAsync(obj)
+        If connection.ServiceInstance Is Nothing Then
+            Await _RemoteEditEngine.RemoveConnectionAsync(connection)
 
         Else
-            If MessageBox.Show(String.Format(My.Resources.RESStringResources.AreYouSureDisconnectUserPromptText, obj?.MyriadUser?.LoginName),
+            If MessageBox.Show(String.Format(My.Resources.RESStringResources.AreYouSureDisconnectUserPromptText, connection?.MyriadUser?.LoginName),
                                GetApplicationTitle(),
                                MessageBoxButton.YesNo,
                                MessageBoxImage.Question,
                                MessageBoxResult.No) = MessageBoxResult.Yes Then
-                obj.ServiceInstance?.Disconnect()
+                connection.ServiceInstance?.Disconnect()
             End If
         End If
     End Sub
@@ -603,11 +603,10 @@ Friend Class MainWindow
                     Task.Run(
                         Async Function()
                             Try
-                                Dim client As String = Await WebUtilitiesShared.SharedHttpClient.GetStringAsync("http://127.0.0.1:8880/_ping")
+                                Dim pingResponse As String = Await WebUtilitiesShared.SharedHttpClient.GetStringAsync("http://127.0.0.1:8880/_ping")
 
-                                If client IsNot Nothing Then
-                                    Dim jsonStr As String = client
-                                    Dim jsonObj As Newtonsoft.Json.Linq.JObject = Newtonsoft.Json.Linq.JObject.Parse(jsonStr)
+                                If pingResponse IsNot Nothing Then
+                                    Dim jsonObj As Newtonsoft.Json.Linq.JObject = Newtonsoft.Json.Linq.JObject.Parse(pingResponse)
                                     Dim buildVersion As Version = Version.Parse(jsonObj("BUILD").ToString())
 
                                     RemoteEditEngine.Current.AnywhereServiceVersion = buildVersion
@@ -820,10 +819,9 @@ Friend Class MainWindow
         Using cursor = New WaitCursor
 
             Try
-                Dim obj = New Newtonsoft.Json.Linq.JObject
                 ' The body is an empty JSON object, "{}". This restart needs no elevation, unlike
                 ' the forced restart, which runs the tool with "runas".
-                Dim postData = obj.ToString
+                Dim postData = New Newtonsoft.Json.Linq.JObject().ToString
 
                 ' An HTTP error status makes GetResponse throw a WebException. That ends in the
                 ' catch below, not in the warning branch.
