@@ -83,18 +83,18 @@ Public Class TestConnectionWindow
     ' The flag is set before the database picker, whose closing reactivates this window.
     Me._Started = True
     ' A configured single database name skips the database picker.
-    Dim mrd As String = My.Application.RemoteEditServerSettings.SingleDatabaseName
-    If String.IsNullOrWhiteSpace(mrd) Then
-      mrd = SelectDatabaseWindow.Show(Me, My.Application.SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString, DatabaseTypeEnum.MyriadRemote6DirectoryDatabase, "Select database", Nothing)
+    Dim databaseName As String = My.Application.RemoteEditServerSettings.SingleDatabaseName
+    If String.IsNullOrWhiteSpace(databaseName) Then
+      databaseName = SelectDatabaseWindow.Show(Me, My.Application.SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString, DatabaseTypeEnum.MyriadRemote6DirectoryDatabase, "Select database", Nothing)
     End If
 
-    If String.IsNullOrWhiteSpace(mrd) Then
+    If String.IsNullOrWhiteSpace(databaseName) Then
       Me.Close()
     Else
-      Me.AddToStatus(GeneralResources.SelectedDatabaseColonText & mrd)
+      Me.AddToStatus(GeneralResources.SelectedDatabaseColonText & databaseName)
 
       Dim db As New MyriadDatabase(Nothing, My.Application.SharedSettings.FileLocations, My.Application.DirectoryDatabase)
-      If Await db.OpenDatabaseAsync(mrd, db.FileLocations.SqlConnectionSettings.ConnectionString, New OpenDatabaseParams(False, False)) = True Then
+      If Await db.OpenDatabaseAsync(databaseName, db.FileLocations.SqlConnectionSettings.ConnectionString, New OpenDatabaseParams(False, False)) = True Then
         Try
           ' Only locations enabled for remote access and running Myriad Playout or Myriad Media
           ' Engine are offered.
@@ -106,13 +106,13 @@ Public Class TestConnectionWindow
           End If
           ' The picker returns a location id, not a list index. A negative value means nothing was
           ' chosen.
-          Dim iloc As Integer = SelectLocationWindow.Show(Me, locs, New SelectLocationWindow.SelectLocationParams())
-          If iloc < 0 Then
+          Dim locationId As Integer = SelectLocationWindow.Show(Me, locs, New SelectLocationWindow.SelectLocationParams())
+          If locationId < 0 Then
             Me.Close()
             Return
           End If
           ' The lookup matches on LocationId, so an id missing from the list gives Nothing.
-          Dim loc As LocationInfo = (From p In locs Where p.LocationId = iloc Select p).FirstOrDefault
+          Dim loc As LocationInfo = (From p In locs Where p.LocationId = locationId Select p).FirstOrDefault
 
           If loc Is Nothing Then
             MessageBox.Show(MyriadRemote6.Core.My.Resources.RESStringResources.SelectedLocationsCouldNotBeFoundText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Exclamation)
@@ -123,8 +123,8 @@ Public Class TestConnectionWindow
           Me.LocationTextBlock.Text = loc?.LocationName & ""
           Me.AddToStatus(String.Format(RemoteResources.SelectedLocationValueText, loc.LocationName))
           Me._PlayoutConnection = New PlayoutManagerClient(MyriadCore6.Connections.ClientApplicationTypeEnum.MyriadRES6, loc.SoftwareType)
-          Dim cndResult = Await Me._PlayoutConnection.ConnectAsync(loc.GetSuggestedNetworkConnectionAddress, False)
-          Me.AddToStatus(String.Format(RemoteResources.ConnectionResultValueText, cndResult.ToString))
+          Dim connectResult = Await Me._PlayoutConnection.ConnectAsync(loc.GetSuggestedNetworkConnectionAddress, False)
+          Me.AddToStatus(String.Format(RemoteResources.ConnectionResultValueText, connectResult.ToString))
         Catch ex As Exception
           Me.AddToStatus(String.Format(RemoteResources.ConnectionResultValueText, ex.Message))
         Finally
