@@ -75,8 +75,8 @@ Partial Public Class RESSettingsWindow
 
     Public ReadOnly Property SelectProcessingPresetCommand As New DelegateCommand(Of ProcessingPreset)(AddressOf SelectProcessingPreset)
 
-    Private Sub SelectProcessingPreset(arg As ProcessingPreset)
-        If arg Is Nothing Then Return
+    Private Sub SelectProcessingPreset(preset As ProcessingPreset)
+        If preset Is Nothing Then Return
 
         ' Empty arguments are replaced without asking. Otherwise only an explicit No keeps them.
         If String.IsNullOrWhiteSpace(Me.Settings.VoiceLinkProcessingArgs) OrElse MessageBox.Show(RESStringResources.RESVTReplaceArgumentsPromptText, GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) <> MessageBoxResult.No Then
@@ -85,7 +85,7 @@ Partial Public Class RESSettingsWindow
             Exit Sub
         End If
 
-        Select Case arg.Type
+        Select Case preset.Type
             Case ProcessingPresetEnum.StereoTool
                 Dim key As String = ""
                 Dim sts As String = ""
@@ -143,10 +143,10 @@ Partial Public Class RESSettingsWindow
     Public ReadOnly Property BrowseStagingDirectoryCommand As New DelegateCommand(AddressOf BrowseStagingDirectory)
 
     Private Sub BrowseStagingDirectory()
-        Dim r As String
-        r = BrowseForFolder.ShowDialog(Me.Parent, RemoteResources.SelectStagingDirectoryText, Me.Settings.StagingDirectory)
+        Dim folder As String
+        folder = BrowseForFolder.ShowDialog(Me.Parent, RemoteResources.SelectStagingDirectoryText, Me.Settings.StagingDirectory)
         ' A cancelled browse returns empty and keeps the current folder.
-        If r > "" Then Me.Settings.StagingDirectory = r
+        If folder > "" Then Me.Settings.StagingDirectory = folder
     End Sub
 
     Private Sub OkButton_Click(sender As Object, e As RoutedEventArgs) Handles OkButton.Click
@@ -159,8 +159,7 @@ Partial Public Class RESSettingsWindow
                 Dim newWebControlPort As Integer = CInt(Me.WebControlNumeric.Value.GetValueOrDefault)
                 ' This repeats the 1 to 65535 limits set on the numeric control.
                 If newWebControlPort < 1 OrElse newWebControlPort > UShort.MaxValue Then
-                    Dim s As String = String.Format(RemoteResources.MyriadAnywherePortNotWithinValidRangeText, ToInvariantString(UShort.MaxValue))
-                    MessageBox.Show(s,
+                    MessageBox.Show(String.Format(RemoteResources.MyriadAnywherePortNotWithinValidRangeText, ToInvariantString(UShort.MaxValue)),
                         GetApplicationTitle(),
                         MessageBoxButton.OK,
                         MessageBoxImage.Exclamation)
@@ -168,15 +167,14 @@ Partial Public Class RESSettingsWindow
                 End If
                 ' -999 marks the port as unchanged. The probe skips values of zero or less, so the
                 ' current port is never tested against itself.
-                Dim newWebControlPort2 As Integer = -999
+                Dim portToProbe As Integer = -999
                 If newWebControlPort <> _OriginalWebControlPort Then
-                    newWebControlPort2 = newWebControlPort
+                    portToProbe = newWebControlPort
                 End If
-                CheckPortsWithListener(newWebControlPort2)
+                CheckPortsWithListener(portToProbe)
                 ' The probe rewrites the value to -1 when it cannot listen on the port.
-                If newWebControlPort2 = -1 Then
-                    Dim s As String = String.Format(RemoteResources.MyriadAnywherePortValueAlreadyInUseText, newWebControlPort)
-                    MessageBox.Show(s,
+                If portToProbe = -1 Then
+                    MessageBox.Show(String.Format(RemoteResources.MyriadAnywherePortValueAlreadyInUseText, newWebControlPort),
                         GetApplicationTitle(),
                         MessageBoxButton.OK,
                         MessageBoxImage.Exclamation)
@@ -246,9 +244,7 @@ Partial Public Class RESSettingsWindow
                 Else
                     ' With an unchanged path there is nothing to move. A missing folder is created
                     ' and a bad path is reported, and neither stops the save.
-                    Dim r As CheckDirectoryResultsEnum
-                    r = CheckDirectoryIsValid(Settings.StagingDirectory, True)
-                    Select Case r
+                    Select Case CheckDirectoryIsValid(Settings.StagingDirectory, True)
                         Case CheckDirectoryResultsEnum.ValidButMissing
                             ' nothing found, there are'n files to move
                             Try
@@ -332,15 +328,13 @@ Partial Public Class RESSettingsWindow
 
     Private Sub BrowseProcessingFile()
         Dim dlg As New OpenFileDialog
-        Dim s As String
-        s = ""
+        Dim initialDirectory As String
+        initialDirectory = ""
         dlg.Filter = "Executable files (*.exe,*.bat)|*.exe;*.bat"
         dlg.FilterIndex = 0
-        If s > "" Then
-            Dim r As CheckDirectoryResultsEnum
-            r = CheckDirectoryIsValid(s, True)
-            If r = CheckDirectoryResultsEnum.Valid Then
-                dlg.InitialDirectory = s
+        If initialDirectory > "" Then
+            If CheckDirectoryIsValid(initialDirectory, True) = CheckDirectoryResultsEnum.Valid Then
+                dlg.InitialDirectory = initialDirectory
             End If
         End If
         dlg.Title = RemoteResources.SelectTheFileToRunText
@@ -357,15 +351,15 @@ Partial Public Class RESSettingsWindow
     ''' -1. Zero or less is left as passed.
     ''' </summary>
     Private Sub CheckPortsWithListener(ByRef newWebControlPort As Integer)
-        Dim review As TcpListener = Nothing
+        Dim listener As TcpListener = Nothing
         If newWebControlPort > 0 Then
             Try
-                review = New TcpListener(Net.IPAddress.Any, newWebControlPort)
-                review.Start()
+                listener = New TcpListener(Net.IPAddress.Any, newWebControlPort)
+                listener.Start()
             Catch ex As Exception
                 newWebControlPort = -1
             Finally
-                review.Stop()
+                listener.Stop()
             End Try
         End If
     End Sub
@@ -417,19 +411,19 @@ Partial Public Class RESSettingsWindow
     Private Sub ExecuteSelectSingleDatabase()
         ' The chosen name is kept only if the picker returns a non-empty one. Empty means
         ' cancelled.
-        Dim p As New SelectDatabaseParams With {.SelectedDatabase = Settings.SingleDatabaseName, .AllowEditing = True}
-        Dim r As String
-        r = Common6.UI.SelectDatabaseWindow.Show(Me, _SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString,
-            DatabaseDescription.DatabaseTypeEnum.UnknownMyriad27_MediaEngine, "Select database", p)
-        If r = "" Then Exit Sub
-        Settings.SingleDatabaseName = r
+        Dim selectParams As New SelectDatabaseParams With {.SelectedDatabase = Settings.SingleDatabaseName, .AllowEditing = True}
+        Dim databaseName As String
+        databaseName = Common6.UI.SelectDatabaseWindow.Show(Me, _SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString,
+            DatabaseDescription.DatabaseTypeEnum.UnknownMyriad27_MediaEngine, "Select database", selectParams)
+        If databaseName = "" Then Exit Sub
+        Settings.SingleDatabaseName = databaseName
     End Sub
 
     Public ReadOnly Property SelectNewsDatabaseCommand As New DelegateCommand(AddressOf ExecuteSelectNewsDatabase)
 
     Private Sub ExecuteSelectNewsDatabase()
 
-        Dim p As New SelectDatabaseParams With {.SelectedDatabase = Settings.NewsDatabaseName, .AllowEditing = False}
+        Dim selectParams As New SelectDatabaseParams With {.SelectedDatabase = Settings.NewsDatabaseName, .AllowEditing = False}
         Dim dbType As DatabaseDescription.DatabaseTypeEnum
         ' Legacy News SE databases are picked from their own type and cannot be edited in the
         ' picker.
@@ -437,12 +431,12 @@ Partial Public Class RESSettingsWindow
             dbType = DatabaseDescription.DatabaseTypeEnum.NewsSE
         Else
             dbType = DatabaseDescription.DatabaseTypeEnum.MyriadNews
-            p.AllowEditing = True
+            selectParams.AllowEditing = True
         End If
-        Dim r As String
-        r = Common6.UI.SelectDatabaseWindow.Show(Me, _SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString, dbType, "Select database", p)
-        If r = "" Then Exit Sub
-        Settings.NewsDatabaseName = r
+        Dim databaseName As String
+        databaseName = Common6.UI.SelectDatabaseWindow.Show(Me, _SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString, dbType, "Select database", selectParams)
+        If databaseName = "" Then Exit Sub
+        Settings.NewsDatabaseName = databaseName
     End Sub
 
     Private Sub GenerateReadApiKeyButton_Click(sender As Object, e As RoutedEventArgs) Handles GenerateReadApiKeyButton.Click
