@@ -1,6 +1,5 @@
-' Stand-in for GaldeLio.Directory6's DirectoryDatabase (the directory / sign-in server can't be had): a
-' local directory held in memory that signs in the current OS user; MFA is off, there are no OTP keys,
-' and events (application loaded, sign-in, sign-out) are kept in its history.
+' Stand-in for GaldeLio.Directory6's DirectorySettingsClass: the directory's MFA settings (off, as the
+' stand-in directory has no MFA).
 Imports GaldeLio.Common6
 
 Partial Public Class DirectorySettingsClass

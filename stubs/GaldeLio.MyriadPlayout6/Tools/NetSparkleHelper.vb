@@ -1,4 +1,4 @@
-' Stand-in for the playout tools's NetSparkleHelper: the members the programs call.
+' Stand-in for the playout tools' NetSparkleHelper: the members the programs call.
 Imports System.IO
 Imports GaldeLio.Common6
 Imports GaldeLio.Common6.Updates
