@@ -149,12 +149,12 @@ Public Class Application : Inherits System.Windows.Application
 
     ' Debug cleanup runs at most once per UTC day and only after minute 8 of the hour. The date is
     ' recorded before the cleanup starts, so a failing cleanup is not retried until the next day.
-    If ___BRDebug.DebugEnabled And
+    If DebugCode.DebugEnabled And
        (_LastDebugCleanupDateUtc = Date.MinValue Or
         Date.Compare(Date.UtcNow.Date, _LastDebugCleanupDateUtc) > 0) Then
       If Date.UtcNow.Minute > 8 Then
         _LastDebugCleanupDateUtc = Date.UtcNow.Date
-        ___BRDebug.CleanupAsync()
+        DebugCode.CleanupAsync()
       End If
     End If
     _AppTimer.Start()
@@ -292,7 +292,7 @@ Public Class Application : Inherits System.Windows.Application
         MainSplash.TopMost = False
         profileName = SelectProfileWindow.Show(MainSplash.Dialog, ProfileDescription.LocationTypeFlags.Local Or ProfileDescription.LocationTypeFlags.Azure, Nothing, profileParams)
         If profileName = "" Then
-          ___BRDebug.ExitMethod("No profile selected")
+          DebugCode.ExitMethod("No profile selected")
           Return ExitCodesEnum.NoProfileSelected
         End If
         profileName = profileParams.SelectedProfileName
@@ -306,7 +306,7 @@ Public Class Application : Inherits System.Windows.Application
     End Try
 
     If Not SharedMethods.CreateDirectory(MediaEngCoreShared.GetMyriadLocalFilesDirectory(profileName, MediaEngCoreShared.MyriadVersionEnum.Myriad6), CmdLineSilent) Then
-      ___BRDebug.ExitMethod("No profile selected")
+      DebugCode.ExitMethod("No profile selected")
       Return ExitCodesEnum.NoProfileSelected
     End If
 
@@ -344,7 +344,7 @@ Public Class Application : Inherits System.Windows.Application
           Dim editSettings As New Settings
           editSettings.LoadProfile(My.Application.SharedSettings.ProfileName, False)
           If Not New AutoImporterSettingsWindow(SharedSettings, editSettings, toolsSettings).ShowDialog() Then
-            ___BRDebug.ExitMethod("failed to SharedSettings.LoadProfile")
+            DebugCode.ExitMethod("failed to SharedSettings.LoadProfile")
             Return ExitCodesEnum.SharedSettingsLoadFailed
           End If
           loadResult = SharedSettings.LoadProfile(profileName, False, If(CmdLineSilent, SharedSettings.LoadProfileReportingLevelFlags.None, SharedSettings.LoadProfileReportingLevelFlags.All))
@@ -370,12 +370,12 @@ Public Class Application : Inherits System.Windows.Application
 
       Try
         If Not Await directoryDb.OpenDefaultDatabaseAsync(True, CmdLineSilent) Then
-          ___BRDebug.ExitMethod2(DebugMode.Detailed, "failed to open Directory Database")
+          DebugCode.ExitMethod2(DebugMode.Detailed, "failed to open Directory Database")
           Return ExitCodesEnum.DirectoryOpenFailed
         End If
       Catch ex As Exception
-        ___BRDebug.ReportError(DatabaseResources.OpeningTheDirectoryDatabaseErrorText, ex, CmdLineSilent)
-        ___BRDebug.ExitMethod2(DebugMode.Detailed, "failed to open Directory Database")
+        DebugCode.ReportError(DatabaseResources.OpeningTheDirectoryDatabaseErrorText, ex, CmdLineSilent)
+        DebugCode.ExitMethod2(DebugMode.Detailed, "failed to open Directory Database")
         Return ExitCodesEnum.DirectoryOpenFailed
       End Try
     End With
@@ -413,7 +413,7 @@ Public Class Application : Inherits System.Windows.Application
         Dim databaseParams As New SelectDatabaseParams With {.SelectedDatabase = My.Settings.LastDatabase, .AllowEditing = True}
         databaseName = SelectDatabaseWindow.Show(MainSplash.Dialog, SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString, DatabaseDescription.DatabaseTypeEnum.MyriadPlayout, "Select database", databaseParams)
         If databaseName = "" Then
-          ___BRDebug.ExitMethod("User didn't select a database")
+          DebugCode.ExitMethod("User didn't select a database")
           Return ExitCodesEnum.NoDatabaseSelected
         End If
         MainSplash.TopMost = SplashIsTopMost
@@ -427,12 +427,12 @@ Public Class Application : Inherits System.Windows.Application
       End If
       My.Settings.LastDatabase = databaseName
 
-      ___BRDebug.Append("Creating Myriad Database object", DebugMode.Detailed, DebugIndent.None)
+      DebugCode.Append("Creating Myriad Database object", DebugMode.Detailed, DebugIndent.None)
       Dim newDatabase As New MyriadDatabase(Nothing, SharedSettings.FileLocations, DirectoryDatabase)
       With newDatabase
         SetMainSplashAction(String.Format(DatabaseResources.OpeningDatabaseValueEllipsisText, databaseName))
         If Not Await .OpenDatabaseAsync(databaseName, SharedSettings.FileLocations.SqlConnectionSettings.ConnectionString, New OpenDatabaseParams(True, CmdLineSilent)) Then
-          ___BRDebug.ExitMethod("Failed to Open the Myriad Database")
+          DebugCode.ExitMethod("Failed to Open the Myriad Database")
           Return ExitCodesEnum.DatabaseOpenFailed
         End If
         .StartHousekeepingTimer(False)
@@ -475,11 +475,11 @@ Public Class Application : Inherits System.Windows.Application
     End With
 
     SetMainSplashAction(GeneralResources.GettingRegisteringLocationIdEllipsisText)
-    Dim locationResult As IntegerResult = Await MyriadDatabase.RegisterLocationAsync(New RegisterLocationParams(Environment.MachineName, LocationInfo.SoftwareTypeEnum.AutoImporter, ___BRGeneral.GetApplicationInformationalVersion(True), Nothing, profileName))
+    Dim locationResult As IntegerResult = Await MyriadDatabase.RegisterLocationAsync(New RegisterLocationParams(Environment.MachineName, LocationInfo.SoftwareTypeEnum.AutoImporter, GeneralCode.GetApplicationInformationalVersion(True), Nothing, profileName))
     ' A location id of 0 means registration failed. A valid id is stored on both SharedSettings
     ' and MyriadDatabase.
     If locationResult.Result = 0 Then
-      ___BRDebug.ExitMethod("Failed to Open the Myriad Database")
+      DebugCode.ExitMethod("Failed to Open the Myriad Database")
       Return ExitCodesEnum.LocationFailed
     End If
     SharedSettings.LocationId = locationResult.Result
@@ -501,7 +501,7 @@ Public Class Application : Inherits System.Windows.Application
   ''' closed database. Logs are flushed before Shutdown so the final tidy-up entry is written.
   ''' </summary>
   Friend Async Function ShutdownApplicationAsync(exitCode As ExitCodesEnum, remoteShutdownRequest As Boolean) As Task
-    ___BRDebug.EnterMethod2(DebugMode.Detailed, "")
+    DebugCode.EnterMethod2(DebugMode.Detailed, "")
     Try
       ' A remote shutdown request is logged before the _IsShutdown check, so a repeat request is
       ' still recorded even though it does nothing else.
@@ -512,7 +512,7 @@ Public Class Application : Inherits System.Windows.Application
     End Try
 
     If _IsShutdown Then
-      ___BRDebug.ExitMethod2(DebugMode.Detailed, "Already shutdown")
+      DebugCode.ExitMethod2(DebugMode.Detailed, "Already shutdown")
       Return
     End If
     _IsShutdown = True
@@ -547,8 +547,8 @@ Public Class Application : Inherits System.Windows.Application
     End If
 
     MediaEngCoreShared.AppLog.Add(AppLogItemStruct.SourceTypeEnum.General, "", GeneralResources.ClosedFinalTidyupCompleteText)
-    ___BRDebug.ExitMethod2(DebugMode.Detailed, "")
-    ___BRDebug.FlushAsyncLogs()
+    DebugCode.ExitMethod2(DebugMode.Detailed, "")
+    DebugCode.FlushAsyncLogs()
 
     Try
       My.Application.Shutdown(exitCode)
@@ -557,7 +557,7 @@ Public Class Application : Inherits System.Windows.Application
   End Function
 
   Private Async Sub Application_Exit(sender As Object, e As System.Windows.ExitEventArgs) Handles Me.Exit
-    ___BRDebug.EnterMethod2(DebugMode.Detailed, String.Format("Exit Code: {0}", e.ApplicationExitCode))
+    DebugCode.EnterMethod2(DebugMode.Detailed, String.Format("Exit Code: {0}", e.ApplicationExitCode))
     ' Skipping teardown for exit code 99 relies on it matching ExitCodesEnum.AlreadyRunning: a
     ' second instance stops before opening anything, so there is nothing to close. ExitInProgress
     ' is set by the update handler, which runs its own shutdown, so this check keeps a second one
@@ -638,7 +638,7 @@ Public Class Application : Inherits System.Windows.Application
               SparkleHandler.StartLoop(True, True, .Settings.GetCheckFrequencyInterval())
           End Select
         Catch ex As Exception
-          ___BRDebug.ReportError(String.Format(GeneralResources.CheckingTheUpdatesServerForAnyUpdatesForValueText, My.Application.Info.ProductName), ex, False)
+          DebugCode.ReportError(String.Format(GeneralResources.CheckingTheUpdatesServerForAnyUpdatesForValueText, My.Application.Info.ProductName), ex, False)
         End Try
       End If
     End With
@@ -674,17 +674,17 @@ Public Class Application : Inherits System.Windows.Application
     ' /silent is matched anywhere in the command line, ignoring case.
     CmdLineSilent = Environment.CommandLine.IndexOf("/silent", StringComparison.InvariantCultureIgnoreCase) >= 0
     Xceed.Wpf.Toolkit.Licenser.LicenseKey = "YOUR-XCEED-LICENSE-KEY"
-    ___BRDebug.InitDebug(Environment.GetCommandLineArgs().ToList())
-    ___BRDebug.EnterMethod()
+    DebugCode.InitDebug(Environment.GetCommandLineArgs().ToList())
+    DebugCode.EnterMethod()
 
-    ___BRDebug.Append("Setting library debug modes", DebugMode.Detailed, DebugIndent.None)
-    CommonShared.SetDebugMode(___BRDebug.SharedConfig)
-    CommonUIShared.SetDebugMode(___BRDebug.SharedConfig)
-    DirectoryShared.SetDebugMode(___BRDebug.SharedConfig)
-    MediaEngCoreUIShared.SetDebugMode(___BRDebug.SharedConfig)
-    DbCoreUIShared.SetDebugMode(___BRDebug.SharedConfig)
+    DebugCode.Append("Setting library debug modes", DebugMode.Detailed, DebugIndent.None)
+    CommonShared.SetDebugMode(DebugCode.SharedConfig)
+    CommonUIShared.SetDebugMode(DebugCode.SharedConfig)
+    DirectoryShared.SetDebugMode(DebugCode.SharedConfig)
+    MediaEngCoreUIShared.SetDebugMode(DebugCode.SharedConfig)
+    DbCoreUIShared.SetDebugMode(DebugCode.SharedConfig)
 
-    If ___BRGeneral.IsApplicationAlreadyRunning(False) Then
+    If GeneralCode.IsApplicationAlreadyRunning(False) Then
       Shutdown(ExitCodesEnum.AlreadyRunning)
       Exit Sub
     End If
@@ -744,7 +744,7 @@ Public Class Application : Inherits System.Windows.Application
     ' Not awaited: update checks run alongside normal operation.
     SetupUpdateHandler()
 
-    ___BRDebug.ExitMethod()
+    DebugCode.ExitMethod()
   End Sub
 
   ''' <summary>
