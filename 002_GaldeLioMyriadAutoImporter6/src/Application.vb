@@ -558,11 +558,11 @@ Public Class Application : Inherits System.Windows.Application
 
   Private Async Sub Application_Exit(sender As Object, e As System.Windows.ExitEventArgs) Handles Me.Exit
     DebugCode.EnterMethod2(DebugMode.Detailed, String.Format("Exit Code: {0}", e.ApplicationExitCode))
-    ' Skipping teardown for exit code 99 relies on it matching ExitCodesEnum.AlreadyRunning: a
+    ' Teardown is skipped for an AlreadyRunning exit code: a
     ' second instance stops before opening anything, so there is nothing to close. ExitInProgress
     ' is set by the update handler, which runs its own shutdown, so this check keeps a second one
     ' from starting.
-    If Not _IsShutdown AndAlso e.ApplicationExitCode <> 99 AndAlso Not ExitInProgress Then
+    If Not _IsShutdown AndAlso e.ApplicationExitCode <> ExitCodesEnum.AlreadyRunning AndAlso Not ExitInProgress Then
       Await ShutdownApplicationAsync(ExitCodesEnum.Ok, False)
     End If
   End Sub
@@ -762,10 +762,6 @@ Public Class Application : Inherits System.Windows.Application
     LocationFailed = 81
     LoginFailed = 91
     NotEnoughDiskSpace = 95
-    ''' <summary>
-    ''' Application_Exit tests the literal 99, so renumbering this member changes which exits skip
-    ''' the shutdown sequence.
-    ''' </summary>
     AlreadyRunning = 99
   End Enum
 
