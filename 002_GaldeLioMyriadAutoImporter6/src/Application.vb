@@ -198,10 +198,10 @@ Public Class Application : Inherits System.Windows.Application
         eventMetrics.Add($"DestMediaTypeCount.{c.mediaType.ToString}", c.typeCount)
       Next
 
-      Dim rCounts = (From g In groups
-                       Group g By sType = g.Settings.DestinationMediaRangeType Into Group
-                       Select destMediaRangeType = sType, destinationCount = Group.Count)
-      For Each c In rCounts
+      Dim rangeCounts = (From g In groups
+                         Group g By rType = g.Settings.DestinationMediaRangeType Into Group
+                         Select destMediaRangeType = rType, destinationCount = Group.Count)
+      For Each c In rangeCounts
         eventMetrics.Add($"DestMediaRangeTypeCount.{c.destMediaRangeType.ToString}", c.destinationCount)
       Next
 
