@@ -69,9 +69,9 @@ Friend Class MainWindow
             ' Stays Nothing until the engine has a SharedLogging, so each read retries until then
             ' and after that keeps the same view model.
             If Me._SharedLoggingViewModel Is Nothing Then
-                Dim al As AppLog = My.Application.ImporterEngine?.SharedLogging
-                If al IsNot Nothing Then
-                    Me._SharedLoggingViewModel = New MyriadMediaEngineCore6.AppLogViewModel(al)
+                Dim sharedLog As AppLog = My.Application.ImporterEngine?.SharedLogging
+                If sharedLog IsNot Nothing Then
+                    Me._SharedLoggingViewModel = New MyriadMediaEngineCore6.AppLogViewModel(sharedLog)
                 End If
             End If
             Return Me._SharedLoggingViewModel
@@ -413,13 +413,13 @@ Friend Class MainWindow
             End If
         End With
 
-        Dim dlg1 As New SaveFileDialog
+        Dim saveDialog As New SaveFileDialog
 
         ' The suggested file name comes from the group name, passed through SanitiseFilename, with
         ' the .aic extension.
         Dim filename As String = SanitiseFilename(item.GroupName, "") & ".aic"
 
-        With dlg1
+        With saveDialog
             .Filter = "Auto Importer configuration files|*.aic"
             .FilterIndex = 0
             .FileName = filename
@@ -573,16 +573,16 @@ Friend Class MainWindow
     ''' running application's settings untouched.
     ''' </summary>
     Private Sub ExecuteAutoImporterSettings()
-        Dim ss As New SharedSettings
-        ss.LoadProfile(My.Application.SharedSettings.ProfileName, False, SharedSettings.LoadProfileReportingLevelFlags.All)
+        Dim editSharedSettings As New SharedSettings
+        editSharedSettings.LoadProfile(My.Application.SharedSettings.ProfileName, False, SharedSettings.LoadProfileReportingLevelFlags.All)
 
-        Dim s As New AutoImporter.Settings
-        s.LoadProfile(My.Application.SharedSettings.ProfileName, False)
+        Dim editSettings As New AutoImporter.Settings
+        editSettings.LoadProfile(My.Application.SharedSettings.ProfileName, False)
 
-        Dim ts As New MyriadPlayout6.Tools.ToolsSharedSettings
-        ts.LoadProfile(My.Application.SharedSettings.ProfileName, False)
+        Dim editToolsSettings As New MyriadPlayout6.Tools.ToolsSharedSettings
+        editToolsSettings.LoadProfile(My.Application.SharedSettings.ProfileName, False)
 
-        Dim dlg As New AutoImporter.AutoImporterSettingsWindow(ss, s, ts) With {
+        Dim dlg As New AutoImporter.AutoImporterSettingsWindow(editSharedSettings, editSettings, editToolsSettings) With {
             .Owner = Me
         }
 
@@ -593,7 +593,7 @@ Friend Class MainWindow
             MessageBox.Show(MyriadDatabaseCore6.My.Resources.ImporterGroupResources.MayNeedToRestartTheAutoImporterText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
 
             'Copy settings across to current application (though probably not necessary unless future need is found to view the current settings)
-            My.Application.AutoImporterSettings = s
+            My.Application.AutoImporterSettings = editSettings
 
             'Make sure Tools settings are re-read
             MyriadPlayout6.Tools.ToolsSharedSettings.Current.LoadProfile(My.Application.SharedSettings.ProfileName, False)
