@@ -49,7 +49,7 @@ Namespace AutoImporter
             End If
         End Sub
 
-        Private Sub MainWindow_Loaded(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles Me.Loaded
+        Private Sub AutoImporterSettingsWindow_Loaded(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles Me.Loaded
 
             'Set the current thread UI culture in order to make the controls bind correctly
             HelperWpf.SetFrameworkElementCulture(Me)
