@@ -1,5 +1,5 @@
-' Stand-in for GaldeLio.MyriadDatabaseCore6's MyriadDatabase (the SQL database can't be had): a
-' database is a folder under the data folder; its settings and stations (locations) are JSON files in it.
+' Stand-in for GaldeLio.MyriadDatabaseCore6's database settings (the SQL database can't be had):
+' MyriadDatabase keeps them as DatabaseSettings.json in the database's folder.
 Imports GaldeLio.Common6
 Imports GaldeLio.MyriadCore6.CoreClasses
 Imports Newtonsoft.Json

@@ -1,5 +1,5 @@
-' Stand-in for GaldeLio.MyriadDatabaseCore6's MyriadUser: a directory contact with its preferences and
-' permissions. The stand-in directory has no security groups, so a user's permissions grant nothing.
+' Stand-in for GaldeLio.MyriadDatabaseCore6's MyriadPermissionsClass: a user's permissions. The
+' stand-in directory has no security groups, so a user's permissions grant nothing.
 
 Partial Public Class MyriadPermissionsClass
   Partial Public Class MediaItemsPermissions

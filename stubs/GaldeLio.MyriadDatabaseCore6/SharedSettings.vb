@@ -13,7 +13,7 @@ Partial Public Class SharedSettings
     All = &HFFFF
   End Enum
 
-  ''' <summary>The parts name the results differently: Loaded is Success, NotFound is SuccessCreatedNew
+  ''' <summary>The programs name the results differently: Loaded is Success, NotFound is SuccessCreatedNew
   ''' (defaults were written), Invalid is Failed.</summary>
   Public Enum LoadSettingsResultEnum
     Failed

@@ -1,5 +1,5 @@
-' Stand-in for GaldeLio.MyriadDatabaseCore6.Tools.UI's button helpers (attached properties): Enter
-' presses the default button, a cancel button closes its dialog, and named widths size buttons alike.
+' Stand-in for GaldeLio.MyriadDatabaseCore6.Tools.UI's RelativeSizing (attached property): named
+' widths size buttons alike.
 Imports System.Windows.Controls
 
 Namespace Global.GaldeLio.MyriadDatabaseCore6.Tools.UI
