@@ -1,7 +1,7 @@
-Imports System.Windows
-Imports System.Windows.Controls
 ' Stand-in for GaldeLio.MyriadDatabaseCore6.UI's shared media browser: a window listing the media
 ' store's items, with the given one selected (the real media wall can't be had).
+Imports System.Windows
+Imports System.Windows.Controls
 Partial Public Class DbCoreUIShared
   Public Shared Sub ShowSharedMediaBrowser(database As MyriadDatabase, stationId As Integer, filter As Object, owner As Window, mediaId As Integer, contentType As MyriadCore6.MediaContentTypesEnum)
     If database?.DatabaseFolder Is Nothing Then Return

@@ -1,7 +1,7 @@
-Imports System.Windows
-Imports System.Windows.Controls
 ' Stand-in for GaldeLio.MyriadDatabaseCore6.UI's station chooser: ticks stations of the database's
 ' station list; none ticked means any station.
+Imports System.Windows
+Imports System.Windows.Controls
 Partial Public Class MultiSelectStationWindow
   Public Class MultiSelectStationParams
     Public Property AnyStation As Boolean

@@ -1,5 +1,5 @@
-Imports GaldeLio.MyriadCore6
 ' Stand-in for GaldeLio.MyriadDatabaseCore6's media item record, kept as JSON by MyriadMedia.
+Imports GaldeLio.MyriadCore6
 Partial Public Class MediaItem
   Public Property MediaId As Integer
   Public Property Title As String = ""

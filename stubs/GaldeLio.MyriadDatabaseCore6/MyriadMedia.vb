@@ -1,10 +1,10 @@
-Imports System.IO
-Imports System.IO.Compression
-Imports Newtonsoft.Json
 ' Stand-in for GaldeLio.MyriadDatabaseCore6's media store: each item is <id>.json plus its content
 ' file (<id>.<ext>) in the database's Media folder. An imported file becomes the item with the next
 ' free id. A deleted item keeps its record, marked deleted. Transport files are zips holding
 ' "item.json" and the content file under "content/".
+Imports System.IO
+Imports System.IO.Compression
+Imports Newtonsoft.Json
 Partial Public Class MyriadMedia
   Private ReadOnly _database As MyriadDatabase
   Private Shared ReadOnly _lock As New Object

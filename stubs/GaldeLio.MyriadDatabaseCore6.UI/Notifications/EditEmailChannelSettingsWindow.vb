@@ -1,7 +1,7 @@
-Imports System.Windows
-Imports System.Windows.Controls
 ' Stand-in for GaldeLio.MyriadDatabaseCore6.UI's e-mail channel editor: the sender's address and
 ' name (the mail server settings stay as they are).
+Imports System.Windows
+Imports System.Windows.Controls
 Namespace Notifications
   Partial Public Class EditEmailChannelSettingsWindow
     Inherits Window

@@ -1,6 +1,6 @@
-Imports System.Windows
 ' Stand-in for GaldeLio.MyriadDatabaseCore6.UI's notification channel settings control: it lists
 ' the notification manager's channels (the real editor can't be had).
+Imports System.Windows
 Namespace Settings
   Partial Public Class NotificationManagerSettingsControl
     Inherits Controls.ListBox

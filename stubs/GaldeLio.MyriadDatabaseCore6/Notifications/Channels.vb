@@ -1,6 +1,6 @@
-Imports System.ComponentModel
 ' Stand-in for GaldeLio.MyriadDatabaseCore6's notification channels and subscriptions: their
 ' settings are kept (Storage); nothing is sent, as no mail or push service can be reached here.
+Imports System.ComponentModel
 Namespace Notifications
   Partial Public MustInherit Class ChannelBase
     Public Class SendSimpleNotificationResult
