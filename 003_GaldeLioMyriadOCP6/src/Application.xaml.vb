@@ -49,7 +49,7 @@ Partial Public Class Application
     End Function
 
     Private Async Sub Application_Startup(sender As Object, e As StartupEventArgs) Handles Me.Startup
-        ___BRDebug.EnterMethod()
+        DebugCode.EnterMethod()
         Dim args = e.Args
         CmdLineSilent = args.Any(Function(a) a.Equals("/silent", StringComparison.OrdinalIgnoreCase))
         ForceStandardMode = args.Any(Function(a) a.Equals("/ForceStandardMode", StringComparison.OrdinalIgnoreCase))
@@ -87,12 +87,12 @@ Partial Public Class Application
             MyriadPlayout6.Tools.ToolsSharedSettings.Current.LoadProfile(SharedSettings.ProfileName, CmdLineSilent)
             SparkleHandler = New SparkleUpdater(MyriadPlayout6.Tools.ToolsSharedSettings.Current.Updates.Settings.GetAppCastUrl("MyriadOCP6"), New SignatureVerifiers.DSAChecker(Enums.SecurityMode.Strict, Nothing, "NetSparkle_DSA.pub"))
         Catch ex As Exception
-            ___BRDebug.ReportError("Starting Myriad OCP", ex, CmdLineSilent)
+            DebugCode.ReportError("Starting Myriad OCP", ex, CmdLineSilent)
             Shutdown(ExitCodesEnum.StartupFailed)
             Return
         End Try
         ShowMainWindow()
-        ___BRDebug.ExitMethod()
+        DebugCode.ExitMethod()
     End Sub
 
     Public Async Function ShutdownApplicationAsync(exitCode As ExitCodesEnum, silentMode As Boolean) As Task

@@ -197,7 +197,7 @@ Public Class ArqivaDABOutputSettingsWindow : Implements INotifyPropertyChanged
             End If
             Me.DialogResult = True
         Catch ex As Exception
-            ___BRDebug.ReportError(My.Resources.OCPResources.SavingTheOutputSettingsErrorText, ex, False)
+            DebugCode.ReportError(My.Resources.OCPResources.SavingTheOutputSettingsErrorText, ex, False)
         End Try
     End Sub
 

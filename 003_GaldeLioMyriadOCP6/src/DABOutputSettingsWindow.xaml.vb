@@ -188,7 +188,7 @@ Public Class DABOutputSettingsWindow
         Catch ex As Exception
             ' A failed save also leaves the dialog open. Reference is still 0 then, so a retry
             ' still adds the output.
-            ___BRDebug.ReportError(OCPResources.SavingTheOutputSettingsErrorText, ex, False)
+            DebugCode.ReportError(OCPResources.SavingTheOutputSettingsErrorText, ex, False)
         End Try
     End Sub
 End Class

@@ -145,7 +145,7 @@ Public Class DABifyOutputSettingsWindow
             DialogResult = True
 
         Catch exx As Exception
-            ___BRDebug.ReportError(OCPResources.SavingTheOutputSettingsErrorText, exx, False)
+            DebugCode.ReportError(OCPResources.SavingTheOutputSettingsErrorText, exx, False)
         End Try
 
     End Sub

@@ -127,7 +127,7 @@ Public Class EditFileWindow
         Try
             Settings.ValidateSettings(_IsFtpServer)
         Catch ex As Exception
-            ___BRDebug.ReportError(Global.GaldeLio.MyriadOCP6.My.Resources.OCPResources.SavingTheFileSettingsText, ex, False, False)
+            DebugCode.ReportError(Global.GaldeLio.MyriadOCP6.My.Resources.OCPResources.SavingTheFileSettingsText, ex, False, False)
             Exit Sub
         End Try
 

@@ -359,7 +359,7 @@ Public Class FormatCreatorWindow
             ' Opens the file with its associated application.
             Process.Start(filePath)
         Catch ex As Exception
-            ___BRDebug.ReportError(String.Format(MyriadDatabaseCore6.My.Resources.OCPResources.OpeningTempFileToShowTagsErrorText, filePath), ex, False)
+            DebugCode.ReportError(String.Format(MyriadDatabaseCore6.My.Resources.OCPResources.OpeningTempFileToShowTagsErrorText, filePath), ex, False)
         End Try
     End Sub
 

@@ -222,7 +222,7 @@ Public Class HttpOutputSettingsWindow
             DialogResult = True
 
         Catch ex As Exception
-            ___BRDebug.ReportError(MyriadDatabaseCore6.My.Resources.OCPResources.SavingTheOutputSettingsErrorText, ex, False)
+            DebugCode.ReportError(MyriadDatabaseCore6.My.Resources.OCPResources.SavingTheOutputSettingsErrorText, ex, False)
         End Try
 
     End Sub

@@ -386,7 +386,7 @@ Public Class ImportFromOCP4SEWindow
         Dim selectedOutputs = From o In Me.LegacyOutputs Where o.IsChecked
 
         If Not selectedOutputs.Any() Then
-            HelperWpf.TopMostMessageBox.Show(MyriadDatabaseCore6.My.Resources.OCPResources.NotSelectedAnyLegacyOutputsToImportErrorText, ___BRGeneral.GetApplicationTitle(),
+            HelperWpf.TopMostMessageBox.Show(MyriadDatabaseCore6.My.Resources.OCPResources.NotSelectedAnyLegacyOutputsToImportErrorText, GeneralCode.GetApplicationTitle(),
                                              MessageBoxButton.OK, MessageBoxImage.Warning)
             Exit Sub
         End If
@@ -636,7 +636,7 @@ Public Class ImportFromOCP4SEWindow
                     ' stays open.
                     Me.OCPStation.AssertCanAddOutput(outputSettings)
                 Catch ex As Exception
-                    ___BRDebug.ReportError("", ex, False)
+                    DebugCode.ReportError("", ex, False)
                     Exit Sub
                 End Try
 
@@ -648,7 +648,7 @@ Public Class ImportFromOCP4SEWindow
                     Task.Run(Sub() Me.OCPStation.AddOutput(outputSettings))
                 Catch ex As Exception
                     ' A failed save is reported, and the loop goes on with the next ticked output.
-                    ___BRDebug.ReportError(MyriadDatabaseCore6.My.Resources.OCPResources.SavingTheLegacyOutputErrorText, ex, False)
+                    DebugCode.ReportError(MyriadDatabaseCore6.My.Resources.OCPResources.SavingTheLegacyOutputErrorText, ex, False)
                 End Try
             End Using
         Next

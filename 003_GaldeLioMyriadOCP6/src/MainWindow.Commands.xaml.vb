@@ -270,7 +270,7 @@ Partial Friend Class MainWindow
         End If
 
         ' No is the default button, so pressing Enter keeps the application open.
-        Dim _CloseMB = HelperWpf.TopMostMessageBox.Show(String.Format(Localisation.My.Resources.GeneralResources.CloseApplicationPromptText, My.Application.Info.ProductName), ___BRGeneral.GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No)
+        Dim _CloseMB = HelperWpf.TopMostMessageBox.Show(String.Format(Localisation.My.Resources.GeneralResources.CloseApplicationPromptText, My.Application.Info.ProductName), GeneralCode.GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No)
         If _CloseMB = MessageBoxResult.No Then
             e.Cancel = True
         End If
@@ -315,7 +315,7 @@ Partial Friend Class MainWindow
     End Property
 
     Private Sub ChangeDatabaseMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles ChangeDatabaseMenuItem.Click
-        If HelperWpf.TopMostMessageBox.Show(String.Format(MyriadDatabaseCore6.My.Resources.OCPResources.ChangeDatabaseMyriadOCPIsUsingPromptText, Environment.NewLine), ___BRGeneral.GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.No Then
+        If HelperWpf.TopMostMessageBox.Show(String.Format(MyriadDatabaseCore6.My.Resources.OCPResources.ChangeDatabaseMyriadOCPIsUsingPromptText, Environment.NewLine), GeneralCode.GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.No Then
             Exit Sub
         End If
         ' This clears the saved database and every configured station, then persists the change.
@@ -326,7 +326,7 @@ Partial Friend Class MainWindow
         My.Application.OcpSettings.StationIds.Clear()
         My.Application.OcpSettings.SaveProfile()
 
-        HelperWpf.TopMostMessageBox.Show(MyriadDatabaseCore6.My.Resources.OCPResources.MayNeedToRestartMyriadOCPToChooseNewDatabaseText, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
+        HelperWpf.TopMostMessageBox.Show(MyriadDatabaseCore6.My.Resources.OCPResources.MayNeedToRestartMyriadOCPToChooseNewDatabaseText, GeneralCode.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
 
     End Sub
     Public ReadOnly Property ManualUpdateCommand As DelegateCommand(Of OCP.OCPStation)
@@ -380,7 +380,7 @@ Partial Friend Class MainWindow
                 ' Only the first selected station is removed.
                 Dim ___SelectedStation = ___SelectStationWindow.Stations.Where(Function(s) s.Selected).FirstOrDefault
                 If ___SelectedStation IsNot Nothing Then
-                    If HelperWpf.TopMostMessageBox.Show(String.Format(MyriadDatabaseCore6.My.Resources.OCPResources.RemoveStationFromOCPPromptText, ___SelectedStation.Model.StationName), ___BRGeneral.GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
+                    If HelperWpf.TopMostMessageBox.Show(String.Format(MyriadDatabaseCore6.My.Resources.OCPResources.RemoveStationFromOCPPromptText, ___SelectedStation.Model.StationName), GeneralCode.GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
                         Dim ___ToRemoveStation = OcpEngine.OCPStations.Where(Function(s) s.StationId = ___SelectedStation.Model.StationId).FirstOrDefault()
                         Dim ___RemoveOcpStation = My.Application.OcpSettings.Stations.Where(Function(s) s.StationId = ___SelectedStation.Model.StationId).FirstOrDefault()
                         My.Application.OcpSettings.Stations.Remove(___RemoveOcpStation)

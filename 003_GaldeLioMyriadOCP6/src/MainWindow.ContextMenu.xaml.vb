@@ -1,6 +1,4 @@
 Imports GaldeLio.Common6
-Imports ___BRDebug = GaldeLio.Common6.DebugCode
-Imports ___BRGeneral = GaldeLio.Common6.GeneralCode
 Imports GaldeLio.Common6.UI.Common
 Imports GaldeLio.Localisation
 Imports GaldeLio.MyriadCore6
@@ -42,9 +40,9 @@ Partial Class MainWindow
                     For Each e As Exception In ex.InnerExceptions
                         errorline += e.Message & Environment.NewLine & Environment.NewLine
                     Next
-                    ___BRDebug.ReportError(My.Resources.GeneralResources.SendingTheSocialPostErrorText, errorline, False)
+                    DebugCode.ReportError(My.Resources.GeneralResources.SendingTheSocialPostErrorText, errorline, False)
                 Catch ex As Exception
-                    ___BRDebug.ReportError(My.Resources.GeneralResources.SendingTheSocialPostErrorText, ex, False)
+                    DebugCode.ReportError(My.Resources.GeneralResources.SendingTheSocialPostErrorText, ex, False)
                 End Try
             End With
         End Using
@@ -60,11 +58,11 @@ Partial Class MainWindow
         ' A non-empty failure message takes precedence over the count. A null result shows neither
         ' message.
         If r?.FailOrExceptionMessage > "" Then
-            MessageBox.Show(r.FailOrExceptionMessage, ___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
+            MessageBox.Show(r.FailOrExceptionMessage, GeneralCode.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
             Exit Sub
         End If
         ' Only a non-negative result is shown, so zero outputs copied is still reported.
-        If r IsNot Nothing AndAlso r.Result >= 0 Then MessageBox.Show(String.Format(My.Resources.OCPResources.ValueOutputsWereUploadedToRemoteSystemText, r.Result), ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
+        If r IsNot Nothing AndAlso r.Result >= 0 Then MessageBox.Show(String.Format(My.Resources.OCPResources.ValueOutputsWereUploadedToRemoteSystemText, r.Result), GeneralCode.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
     End Sub
 
 #End Region

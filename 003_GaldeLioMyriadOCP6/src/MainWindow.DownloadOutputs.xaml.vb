@@ -67,12 +67,12 @@ Partial Class MainWindow
             ' A non-empty message means failure and outranks any count. A null result compares as
             ' empty here, so nothing is shown.
             If result?.FailOrExceptionMessage() > "" Then
-                MessageBox.Show(result.FailOrExceptionMessage(), ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                MessageBox.Show(result.FailOrExceptionMessage(), GeneralCode.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
             Else
                 If result IsNot Nothing Then
                     ' Negative counts show nothing; zero outputs is still reported.
                     If result.Result >= 0 Then
-                        MessageBox.Show(String.Format(Global.GaldeLio.MyriadOCP6.My.Resources.OCPResources.ValueOutputsDownloadedFromRemoteSystemText, result.Result), ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
+                        MessageBox.Show(String.Format(Global.GaldeLio.MyriadOCP6.My.Resources.OCPResources.ValueOutputsDownloadedFromRemoteSystemText, result.Result), GeneralCode.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
                     End If
                 End If
             End If

@@ -123,7 +123,7 @@ Partial Class MainWindow
           End With
         End If
       Catch ex As Exception
-        ___BRDebug.ReportError("Setting up the station's OCP connection in Myriad Playout", ex, False)
+        DebugCode.ReportError("Setting up the station's OCP connection in Myriad Playout", ex, False)
       End Try
 
       ' This runs whether the link was added, updated, declined or failed. The station is already

@@ -155,7 +155,7 @@ Partial Friend Class MainWindow
 #Region " Loading "
 
     Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        ___BRDebug.EnterMethod()
+        DebugCode.EnterMethod()
 
         ' WPF bindings format with en-US unless Language is set, so this makes dates and
         ' numbers follow the user's culture.
@@ -206,7 +206,7 @@ Partial Friend Class MainWindow
 
         DisplayVersionHistoryInformation(False)
 
-        ___BRDebug.ExitMethod()
+        DebugCode.ExitMethod()
     End Sub
 
 #End Region
@@ -304,7 +304,7 @@ Partial Friend Class MainWindow
                 Catch ex As Exception
                     ' Write failures are reported here and not rethrown, so the command never
                     ' fails to its caller.
-                    ___BRDebug.ReportError(String.Format(My.Resources.OCPResources.SavingOutputSettingsToFileErrorText, sfd.FileName), ex, False)
+                    DebugCode.ReportError(String.Format(My.Resources.OCPResources.SavingOutputSettingsToFileErrorText, sfd.FileName), ex, False)
                 End Try
             End If
         End If

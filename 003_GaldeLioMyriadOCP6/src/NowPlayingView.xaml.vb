@@ -278,10 +278,10 @@ Partial Public Class NowPlayingView
     If (OcpInfo Is Nothing) Then
       ' No Info For Item
       HelperWpf.TopMostMessageBox.Show(My.Resources.OCPResources.NowPlayingInfoNotFoundText,
-                                       ___BRGeneral.GetApplicationTitle(),
+                                       GeneralCode.GetApplicationTitle(),
                                        MessageBoxButton.OK,
                                        MessageBoxImage.Warning)
-      ___BRDebug.ExitMethod2(DebugMode.Verbose, $"Could not get current station Info for {ActiveStation.StationId}")
+      DebugCode.ExitMethod2(DebugMode.Verbose, $"Could not get current station Info for {ActiveStation.StationId}")
       Return
     End If
 
@@ -434,10 +434,10 @@ Partial Public Class NowPlayingView
 
   Private Async Sub SendUpdateButton_Click(sender As Object, e As RoutedEventArgs) Handles SendUpdateButton.Click
 
-    ___BRDebug.EnterMethod2(DebugMode.Verbose, "")
+    DebugCode.EnterMethod2(DebugMode.Verbose, "")
 
     If (Me.ActiveStation Is Nothing) Then
-      ___BRDebug.ExitMethod2(DebugMode.Verbose, "No ActiveStation Info")
+      DebugCode.ExitMethod2(DebugMode.Verbose, "No ActiveStation Info")
       Return
     End If
     Dim wat As New Dictionary(Of String, String)
@@ -472,7 +472,7 @@ Partial Public Class NowPlayingView
     ' raise our event
     RaiseEvent SendUpdate(Me, EventArgs.Empty)
 
-    ___BRDebug.ExitMethod2(DebugMode.Verbose, "")
+    DebugCode.ExitMethod2(DebugMode.Verbose, "")
 
   End Sub
 

@@ -26,7 +26,7 @@ Partial Public Module OCPFN
                 station.AssertCanAddOutput(output)
                 station.AddOutput(output)
             Catch ex As Exception
-                ___BRDebug.ReportError($"Reading output {outputInfo.Reference} of station {stationId}", ex, silentMode, output IsNot Nothing)
+                DebugCode.ReportError($"Reading output {outputInfo.Reference} of station {stationId}", ex, silentMode, output IsNot Nothing)
             End Try
         Next
         Return station

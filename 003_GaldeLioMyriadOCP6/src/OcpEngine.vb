@@ -18,7 +18,7 @@ Public Class OcpEngine
         For Each info In stations
             ' A station runs only when its enabler code allows OCP, as Add Station asks.
             If Not Await OCPFN.StationAllowsOcpAsync(database, info.StationId, silentMode) Then
-                ___BRDebug.Append($"Station {info} not started: it has no OCP station enabler code.")
+                DebugCode.Append($"Station {info} not started: it has no OCP station enabler code.")
                 Continue For
             End If
             Dim station = Await OCPFN.ReadOcpStationAsync(database, info.StationId, forceStandardMode, silentMode)
@@ -36,7 +36,7 @@ Public Class OcpEngine
         Try
             station.Start(port)
         Catch ex As Exception
-            ___BRDebug.ReportError($"Listening for station {station.StationId}'s playout on port {port}", ex, True)
+            DebugCode.ReportError($"Listening for station {station.StationId}'s playout on port {port}", ex, True)
             station.Start(0)
         End Try
         OCPStations.Add(station)

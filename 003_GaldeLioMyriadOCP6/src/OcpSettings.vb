@@ -44,7 +44,7 @@ Public Class OcpSettings
         ' returns False.
         If _SettingsFileName = "" Then Return False
 
-        ___BRDebug.EnterMethod()
+        DebugCode.EnterMethod()
         Dim myDoc As XDocument = Nothing
         If IO.File.Exists(_SettingsFileName) Then
             Try
@@ -87,8 +87,8 @@ Public Class OcpSettings
             Call rootXElement.Save(_SettingsFileName)
             Return True
         Catch ex As Exception
-            ___BRDebug.ReportError(String.Format(GeneralResources.SavingSettingsToFilenameErrorText, _SettingsFileName), ex, My.Application.CmdLineSilent)
-            ___BRDebug.ExitMethod("Failed")
+            DebugCode.ReportError(String.Format(GeneralResources.SavingSettingsToFilenameErrorText, _SettingsFileName), ex, My.Application.CmdLineSilent)
+            DebugCode.ExitMethod("Failed")
             Return False
         End Try
 
@@ -123,7 +123,7 @@ Public Class OcpSettings
     End Property
 
     Public Async Function LoadProfileAsync(profileName As String, silentMode As Boolean) As Task(Of Boolean)
-        ___BRDebug.EnterMethod("ProfileName:" & profileName)
+        DebugCode.EnterMethod("ProfileName:" & profileName)
         ' A blank or whitespace-only name falls back to the default profile.
         If String.IsNullOrWhiteSpace(profileName) Then
             profileName = "Profile1"
@@ -134,12 +134,12 @@ Public Class OcpSettings
 
         Try
             If Not (IO.Directory.Exists(destDir)) Then
-                ___BRDebug.Append("Creating " & destDir)
+                DebugCode.Append("Creating " & destDir)
                 IO.Directory.CreateDirectory(destDir)
             End If
         Catch ex As Exception
-            ___BRDebug.ReportError(String.Format(GeneralResources.CreatingTheFileLocationValueErrorText, destDir), ex, silentMode)
-            ___BRDebug.ExitMethod()
+            DebugCode.ReportError(String.Format(GeneralResources.CreatingTheFileLocationValueErrorText, destDir), ex, silentMode)
+            DebugCode.ExitMethod()
             Return False
         End Try
 
@@ -158,7 +158,7 @@ Public Class OcpSettings
             End If
         End If
         If Not (IO.File.Exists(_SettingsFileName)) Then
-            ___BRDebug.ExitMethod("no settings found")
+            DebugCode.ExitMethod("no settings found")
             Return False
         End If
 
@@ -168,12 +168,12 @@ Public Class OcpSettings
                 myDoc = XDocument.Load(fs)
             End Using
         Catch ex As Exception
-            ___BRDebug.ReportError(String.Format(GeneralResources.ReadingSettingsFromFilenameErrorText, Me._SettingsFileName), ex, silentMode)
-            ___BRDebug.ExitMethod()
+            DebugCode.ReportError(String.Format(GeneralResources.ReadingSettingsFromFilenameErrorText, Me._SettingsFileName), ex, silentMode)
+            DebugCode.ExitMethod()
             Return False
         End Try
         If myDoc Is Nothing Then
-            ___BRDebug.ExitMethod("no settings found")
+            DebugCode.ExitMethod("no settings found")
             Return False
         End If
 
@@ -198,7 +198,7 @@ Public Class OcpSettings
 
         Await ReadStationsAsync(silentMode)
         Dim retVal As Boolean = True
-        ___BRDebug.ExitMethod("result:" & retVal.ToString)
+        DebugCode.ExitMethod("result:" & retVal.ToString)
         Return retVal
     End Function
 

@@ -33,14 +33,14 @@ Public Class OcpSettingsWindow
             If Me.Settings Is Nothing OrElse Me.Settings.SaveProfile() Then
                 'Save these settings only if the OCPSettings passes
                 If Not Me.SharedSettings.SaveProfile() Then
-                    HelperWpf.TopMostMessageBox.Show(My.Resources.DatabaseResources.FileLocationsCouldNotBeSavedText, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                    HelperWpf.TopMostMessageBox.Show(My.Resources.DatabaseResources.FileLocationsCouldNotBeSavedText, GeneralCode.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
                     ' Leaving here keeps the window open so the user can correct the locations
                     ' and press OK again.
                     Exit Sub
                 End If
 
                 If Not Me.ToolsSharedSettings.SaveProfile() Then
-                    System.Windows.MessageBox.Show(My.Resources.DatabaseResources.ToolsSharedSettingsCouldNotBeSavedText, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
+                    System.Windows.MessageBox.Show(My.Resources.DatabaseResources.ToolsSharedSettingsCouldNotBeSavedText, GeneralCode.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Exclamation)
                     Exit Sub
                 End If
 
@@ -60,7 +60,7 @@ Public Class OcpSettingsWindow
 
     Public ReadOnly Property ApplicationTitle As String
         Get
-            Return ___BRGeneral.GetApplicationTitle()
+            Return GeneralCode.GetApplicationTitle()
         End Get
     End Property
 
@@ -118,12 +118,12 @@ Public Class OcpSettingsWindow
     ''' </summary>
     Private Sub CreateFirewallExceptions()
         'Query user to make sure they are OK with this...
-        If MessageBox.Show(My.Resources.OCPResources.AreYouSureCreateFirewallExceptionsForMyriadOCPPromptText, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.No Then Exit Sub
+        If MessageBox.Show(My.Resources.OCPResources.AreYouSureCreateFirewallExceptionsForMyriadOCPPromptText, GeneralCode.GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.No Then Exit Sub
         Dim port As Integer = 9180
         Dim url As String = String.Format("http://+:{0}/", port.ToString)
         Dim ports As List(Of Integer) = New List(Of Integer)({port, 9181})
         ' The restart prompt appears only when setup returns True.
-        If GaldeLio.MyriadMediaEngineCore6.Connections.Firewall.SetupFirewallOptions(url, ports, False) Then System.Windows.MessageBox.Show(My.Resources.OCPResources.RestartMyriadOCPForFirewallChangesPromptText, ___BRGeneral.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
+        If GaldeLio.MyriadMediaEngineCore6.Connections.Firewall.SetupFirewallOptions(url, ports, False) Then System.Windows.MessageBox.Show(My.Resources.OCPResources.RestartMyriadOCPForFirewallChangesPromptText, GeneralCode.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
     End Sub
 
     Protected Overrides Sub OnSourceInitialized(e As EventArgs)

@@ -338,7 +338,7 @@ Namespace OCP
                 media.SetXml(xml)
                 Dim sending = SetCurrentItem(OcpLogItem.FromMediaItem(media), True)
             Catch ex As Exception
-                ___BRDebug.ReportError("Reading an item from the playout", ex, True)
+                DebugCode.ReportError("Reading an item from the playout", ex, True)
             End Try
         End Sub
 

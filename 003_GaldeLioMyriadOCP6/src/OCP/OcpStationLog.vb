@@ -31,7 +31,7 @@ Namespace OCP
 
         Public Sub Write(line As String)
             Dim _Settings = _Station.Settings
-            ___BRDebug.Append($"Station {_StationId}: {line}", Common6.DebugMode.Verbose, Common6.DebugIndent.None)
+            DebugCode.Append($"Station {_StationId}: {line}", Common6.DebugMode.Verbose, Common6.DebugIndent.None)
             If Not _Settings.LoggingEnabled OrElse String.IsNullOrWhiteSpace(_Settings.LoggingPath) Then Return
             Try
                 SyncLock _Lock
@@ -39,7 +39,7 @@ Namespace OCP
                     IO.File.AppendAllText(Path.Combine(_Settings.LoggingPath, $"OCP_{_StationId}_{Date.Now:yyyyMMdd}.log"), $"{Date.Now:HH:mm:ss} {line}{Environment.NewLine}")
                 End SyncLock
             Catch ex As Exception
-                ___BRDebug.ReportError("Writing the station log", ex, True)
+                DebugCode.ReportError("Writing the station log", ex, True)
             End Try
         End Sub
 
