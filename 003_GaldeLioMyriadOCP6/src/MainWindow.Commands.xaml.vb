@@ -360,34 +360,34 @@ Partial Friend Class MainWindow
         _CreatorWindow.ShowDialog()
     End Sub
     Private Sub RemoveStationMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles RemoveStationMenuItem.Click
-        Dim ___RemoveStationInfos = My.Application.MyriadDatabase.ReadStationInfos(Nothing, True, False)
+        Dim stationInfos = My.Application.MyriadDatabase.ReadStationInfos(Nothing, True, False)
 
-        If ___RemoveStationInfos IsNot Nothing Then
+        If stationInfos IsNot Nothing Then
             ' Only Station and Str_Station entries can be offered for removal.
-            ___RemoveStationInfos = ___RemoveStationInfos.Where(Function(s) s.StationType = StationInfo.StationTypeEnum.Station OrElse s.StationType = StationInfo.StationTypeEnum.Str_Station).ToList()
+            stationInfos = stationInfos.Where(Function(s) s.StationType = StationInfo.StationTypeEnum.Station OrElse s.StationType = StationInfo.StationTypeEnum.Str_Station).ToList()
 
-            Dim ___ExistingStations = OcpEngine.OCPStations.Select(Function(s) s.StationId).ToList()
+            Dim runningStationIds = OcpEngine.OCPStations.Select(Function(s) s.StationId).ToList()
 
-            Dim ___Params = New MyriadDatabaseCore6.UI.SelectStationWindow.SelectStationParams With {
+            Dim pickerParams = New MyriadDatabaseCore6.UI.SelectStationWindow.SelectStationParams With {
                     .ShowOnAirInformation = True
                 }
             ' The picker is limited to stations that OcpEngine is currently running.
-            ___Params.OverrideStationsList = ___RemoveStationInfos.Where(Function(si) ___ExistingStations.Contains(si.StationId)).ToList()
-            Dim ___SelectStationWindow = New MyriadDatabaseCore6.UI.SelectStationWindow(My.Application.MyriadDatabase, StationInfo.StationTypeEnum.Station, ___Params) With {
+            pickerParams.OverrideStationsList = stationInfos.Where(Function(si) runningStationIds.Contains(si.StationId)).ToList()
+            Dim pickerWindow = New MyriadDatabaseCore6.UI.SelectStationWindow(My.Application.MyriadDatabase, StationInfo.StationTypeEnum.Station, pickerParams) With {
                     .Owner = Me
                 }
-            If ___SelectStationWindow.ShowDialog Then
+            If pickerWindow.ShowDialog Then
                 ' Only the first selected station is removed.
-                Dim ___SelectedStation = ___SelectStationWindow.Stations.Where(Function(s) s.Selected).FirstOrDefault
-                If ___SelectedStation IsNot Nothing Then
-                    If HelperWpf.TopMostMessageBox.Show(String.Format(MyriadDatabaseCore6.My.Resources.OCPResources.RemoveStationFromOCPPromptText, ___SelectedStation.Model.StationName), GeneralCode.GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
-                        Dim ___ToRemoveStation = OcpEngine.OCPStations.Where(Function(s) s.StationId = ___SelectedStation.Model.StationId).FirstOrDefault()
-                        Dim ___RemoveOcpStation = My.Application.OcpSettings.Stations.Where(Function(s) s.StationId = ___SelectedStation.Model.StationId).FirstOrDefault()
-                        My.Application.OcpSettings.Stations.Remove(___RemoveOcpStation)
-                        My.Application.OcpSettings.StationIds.Remove(___SelectedStation.Model.StationId)
+                Dim chosenStation = pickerWindow.Stations.Where(Function(s) s.Selected).FirstOrDefault
+                If chosenStation IsNot Nothing Then
+                    If HelperWpf.TopMostMessageBox.Show(String.Format(MyriadDatabaseCore6.My.Resources.OCPResources.RemoveStationFromOCPPromptText, chosenStation.Model.StationName), GeneralCode.GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
+                        Dim engineStation = OcpEngine.OCPStations.Where(Function(s) s.StationId = chosenStation.Model.StationId).FirstOrDefault()
+                        Dim profileStation = My.Application.OcpSettings.Stations.Where(Function(s) s.StationId = chosenStation.Model.StationId).FirstOrDefault()
+                        My.Application.OcpSettings.Stations.Remove(profileStation)
+                        My.Application.OcpSettings.StationIds.Remove(chosenStation.Model.StationId)
                         ' The engine drops the station only when the profile save reports success.
                         If My.Application.OcpSettings.SaveProfile Then
-                            OcpEngine.RemoveStation(___ToRemoveStation)
+                            OcpEngine.RemoveStation(engineStation)
                         End If
                     End If
                 End If
