@@ -15,7 +15,6 @@ Imports Telerik.Windows.Controls.Navigation
 
 Partial Class MainWindow
     Inherits System.Windows.Window
-    ' This part includes all the context menu event code
 
 #Region "Context Menu"
     Private Async Sub SocialPostAsync(item As OCPStation)

@@ -49,25 +49,25 @@ Partial Class MainWindow
     End Sub
 
     'control double click on output item from tree control
-    Private Async Sub EditOutputAsync(obj As OcpOutputBase)
+    Private Async Sub EditOutputAsync(output As OcpOutputBase)
 
         Dim destination As OcpOutputBase
         Dim settings As OcpOutputSettingsViewModelBase
         Dim outputSettingsWindow As Window
 
-        If obj Is Nothing Then Exit Sub
+        If output Is Nothing Then Exit Sub
         Try
 
             Using New Common6.WaitCursor
-                ' Edits go to this fresh copy read from the database, not to obj. The settings are
-                ' copied back onto obj only when the dialog is accepted.
-                destination = Await ReadOutputAsync(obj.Reference, My.Application.MyriadDatabase)
+                ' Edits go to this fresh copy read from the database, not to output. The settings are
+                ' copied back onto output only when the dialog is accepted.
+                destination = Await ReadOutputAsync(output.Reference, My.Application.MyriadDatabase)
             End Using
 
             ' always need to restore the station object
-            destination.Station = obj.Station
+            destination.Station = output.Station
 
-            Select Case obj.OutputType
+            Select Case output.OutputType
 
                 Case OutputTypeEnum.Http
                     settings = New HttpOutputSettingsViewModel(CType(destination, HttpOutput))
@@ -120,28 +120,28 @@ Partial Class MainWindow
             ' output.
             If outputSettingsWindow.ShowDialog Then
 
-                Select Case obj.OutputType
+                Select Case output.OutputType
                     Case OutputTypeEnum.Http
-                        CType(obj, HttpOutput).Settings = CType(settings, HttpOutputSettingsViewModel).Model.Settings
+                        CType(output, HttpOutput).Settings = CType(settings, HttpOutputSettingsViewModel).Model.Settings
                     Case OutputTypeEnum.IpSerial
-                        CType(obj, IpSerialOutput).Settings = CType(settings, IpSerialOutputSettingsViewModel).Model.Settings
+                        CType(output, IpSerialOutput).Settings = CType(settings, IpSerialOutputSettingsViewModel).Model.Settings
                     Case OutputTypeEnum.DAB
-                        CType(obj, DABOutput).Settings = CType(settings, DABOutputSettingsViewModel).Model.Settings
+                        CType(output, DABOutput).Settings = CType(settings, DABOutputSettingsViewModel).Model.Settings
                     Case OutputTypeEnum.ArqivaDAB
-                        CType(obj, ArqivaDABOutput).Settings = CType(settings, ArqivaDABOutputSettingsViewModel).Model.Settings
+                        CType(output, ArqivaDABOutput).Settings = CType(settings, ArqivaDABOutputSettingsViewModel).Model.Settings
                     Case OutputTypeEnum.DABify
-                        CType(obj, DABifyOutput).Settings = CType(settings, DABifyOutputSettingsViewModel).Model.Settings
+                        CType(output, DABifyOutput).Settings = CType(settings, DABifyOutputSettingsViewModel).Model.Settings
                     Case OutputTypeEnum.FileFtp
-                        CType(obj, FileFtpOutput).Settings = CType(settings, FileFtpOutputSettingsViewModel).Model.Settings
+                        CType(output, FileFtpOutput).Settings = CType(settings, FileFtpOutputSettingsViewModel).Model.Settings
                     Case OutputTypeEnum.GaldeLio
-                        CType(obj, GaldeLioOutput).Settings = CType(settings, GaldeLioOutputSettingsViewModel).Model.Settings
+                        CType(output, GaldeLioOutput).Settings = CType(settings, GaldeLioOutputSettingsViewModel).Model.Settings
                     Case Else
                         Exit Sub
                 End Select
             End If
 
             ' Output settings may have changed, apply to output
-            obj.StartupOutput()
+            output.StartupOutput()
 
         Catch ex As Exception
             ' This also catches failures from the casts and window constructors, not only from the

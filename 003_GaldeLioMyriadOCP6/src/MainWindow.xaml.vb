@@ -186,11 +186,9 @@ Partial Friend Class MainWindow
         ' suffixes.
         SystemTrayIcon.ToolTipText = My.Application.Info.Title
 
-        Dim HistoryCollection = HistoryListView.Items
-
         ' Items is the grid's view of the history, cast to catch additions; the handler is
         ' added each time Loaded runs.
-        AddHandler (CType(HistoryCollection, INotifyCollectionChanged)).CollectionChanged, AddressOf HistoryListView_CollectionChanged
+        AddHandler (CType(HistoryListView.Items, INotifyCollectionChanged)).CollectionChanged, AddressOf HistoryListView_CollectionChanged
 
         NotifyPropertyChanged("AppLog")
         NotifyPropertyChanged("OcpEngine")
@@ -272,10 +270,10 @@ Partial Friend Class MainWindow
         End Get
     End Property
 
-    Private Sub ExportOutputSettings(obj As OcpOutputBase)
+    Private Sub ExportOutputSettings(output As OcpOutputBase)
 
         ' A Nothing parameter opens no dialog.
-        If (obj IsNot Nothing) Then
+        If (output IsNot Nothing) Then
 
             Dim sfd As New Microsoft.Win32.SaveFileDialog
 
@@ -295,7 +293,7 @@ Partial Friend Class MainWindow
                 ' The exported file is this fixed root wrapping the one output's element.
                 Dim xml As New XElement("galdeLio.Ocp5")
                 xml.Add("")
-                xml.Add(obj.ToXElement)
+                xml.Add(output.ToXElement)
 
                 fileContents &= xml.ToString
 
@@ -325,10 +323,10 @@ Partial Friend Class MainWindow
         End Get
     End Property
 
-    Private Sub ShowUpdateStatus(obj As OcpOutputBase)
+    Private Sub ShowUpdateStatus(output As OcpOutputBase)
         ' Nothing happens when there is no output or it has no recorded status yet.
-        If (obj?.UpdateStatus IsNot Nothing) Then
-            Dim os = New OutputStatus(obj.UpdateStatus.Code, obj.UpdateStatus.Description, obj.UpdateStatus.Body)
+        If (output?.UpdateStatus IsNot Nothing) Then
+            Dim os = New OutputStatus(output.UpdateStatus.Code, output.UpdateStatus.Description, output.UpdateStatus.Body)
 
             Dim fw As UpdateStatusWindow = New UpdateStatusWindow(os)
             ' Setting Owner keeps the modal status window above this one; ShowDialog blocks
