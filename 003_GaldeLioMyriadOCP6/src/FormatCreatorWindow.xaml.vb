@@ -266,26 +266,26 @@ Public Class FormatCreatorWindow
         If idx = 0 Then
             idx = 1
         End If
-        Dim idx2 = InStr(idx, textbox.Text, ">")
-        If idx2 > 0 Then
-            If Mid(textbox.Text, idx2 + 1, 1) = ">" Then
+        Dim tagEnd = InStr(idx, textbox.Text, ">")
+        If tagEnd > 0 Then
+            If Mid(textbox.Text, tagEnd + 1, 1) = ">" Then
                 Exit Sub
             End If
-            Dim idx3 = InStr(idx, textbox.Text, "<")
+            Dim tagStart = InStr(idx, textbox.Text, "<")
             ' A "<" found before the ">" means the caret sits ahead of a tag rather than inside
             ' one, so nothing is selected. The exception is a "<" just before the caret.
-            If idx3 = 0 Or idx3 > idx2 Or idx3 = textbox.SelectionStart Then
-                idx3 = textbox.SelectionStart
-                While idx3 >= 1
-                    If Mid(textbox.Text, idx3, 1) = ">" Then
+            If tagStart = 0 Or tagStart > tagEnd Or tagStart = textbox.SelectionStart Then
+                tagStart = textbox.SelectionStart
+                While tagStart >= 1
+                    If Mid(textbox.Text, tagStart, 1) = ">" Then
                         Exit Sub
                     End If
-                    If Mid(textbox.Text, idx3, 1) = "<" Then
-                        textbox.SelectionStart = idx3 - 1
-                        textbox.SelectionLength = idx2 - idx3 + 1
+                    If Mid(textbox.Text, tagStart, 1) = "<" Then
+                        textbox.SelectionStart = tagStart - 1
+                        textbox.SelectionLength = tagEnd - tagStart + 1
                         Return
                     End If
-                    idx3 = idx3 - 1
+                    tagStart = tagStart - 1
                 End While
             End If
         End If

@@ -223,8 +223,6 @@ Partial Public Class NowPlayingView
 
     If (item Is Nothing) Then Return
 
-    Dim oActiveStation = ActiveStation
-
     ' _StationAttributesId is fixed at Loaded and is not recomputed when ActiveStation changes
     ' afterwards.
     Dim mediaItem = My.Application.MyriadDatabase.Media.ReadItem(item.LogItem.MediaId, _StationAttributesId)
@@ -262,8 +260,6 @@ Partial Public Class NowPlayingView
   Private Sub FillWithCurrentItem(ByVal item As ManualUpdate.NowPlayingEditorItem)
 
     If (item Is Nothing) Then Return
-
-    Dim oActiveStation = ActiveStation
 
     Dim OcpInfo As OcpLogItem = Nothing
     ' The source slot follows the selected tab, not the item passed in.
@@ -440,12 +436,10 @@ Partial Public Class NowPlayingView
       DebugCode.ExitMethod2(DebugMode.Verbose, "No ActiveStation Info")
       Return
     End If
-    Dim wat As New Dictionary(Of String, String)
+    Dim eventProperties As New Dictionary(Of String, String)
     ' Pre-set so the tracked event always carries the key, even when the selected tab matches no
     ' case.
-    wat.Item("SendUpdateType") = ""
-
-    Dim oActiveStation = Me.ActiveStation
+    eventProperties.Item("SendUpdateType") = ""
 
     Select Case Me.NowPlayingItemTabControl.SelectedIndex
       Case TAB_NOW
@@ -455,19 +449,19 @@ Partial Public Class NowPlayingView
           Me.NowPlayingItem.LogItem.SetBaseEstimatedStartDateTimeUtc(Date.UtcNow)
         End If
         Me.ActiveStation.SetCurrentItem(New OcpLogItem(Me.NowPlayingItem.LogItem), True)
-        wat.Item("SendUpdateType") = "CurrentItem"
+        eventProperties.Item("SendUpdateType") = "CurrentItem"
       Case TAB_NEXT
         Me.ActiveStation.SetNextItem(0, New OcpLogItem(Me.NextToPlayItem.LogItem), True)
-        wat.Item("SendUpdateType") = "NextItem"
+        eventProperties.Item("SendUpdateType") = "NextItem"
       Case TAB_SHOW
         ' Manual send button with new ShowInformation
         Await Me.ActiveStation.SetShowInfoAsync(Me.ShowInfo)
-        wat.Item("SendUpdateType") = "Show"
+        eventProperties.Item("SendUpdateType") = "Show"
     End Select
 
     ' Tracking and the SendUpdate event run after the Select whichever tab is selected, including
     ' when nothing was sent.
-    _MetricsWatcher.TrackEvent("NowPlaying.SendUpdate", wat, Nothing)
+    _MetricsWatcher.TrackEvent("NowPlaying.SendUpdate", eventProperties, Nothing)
 
     ' raise our event
     RaiseEvent SendUpdate(Me, EventArgs.Empty)
