@@ -81,12 +81,12 @@ Public Class DABOutputSettingsWindow
         End Get
     End Property
     Private Sub ShowFormatCreator()
-        Dim vm As New FormatCreatorWindow(Me.ViewModel.Model.Station)
-        vm.Owner = Me
-        vm.FormatText = Me.ViewModel.Model.Settings.SimpleTextFormat
+        Dim fcw As New FormatCreatorWindow(Me.ViewModel.Model.Station)
+        fcw.Owner = Me
+        fcw.FormatText = Me.ViewModel.Model.Settings.SimpleTextFormat
         ' ShowDialog returns a nullable Boolean. Only True writes the format back.
-        If vm.ShowDialog Then
-            Me.ViewModel.Model.Settings.SimpleTextFormat = vm.FormatText
+        If fcw.ShowDialog Then
+            Me.ViewModel.Model.Settings.SimpleTextFormat = fcw.FormatText
         End If
     End Sub
 
@@ -162,7 +162,7 @@ Public Class DABOutputSettingsWindow
         ' A reference of 0 marks an output not yet stored. It is captured before the save, because
         ' the new output is added to the station only after the write succeeds, using the
         ' reference the save assigned.
-        Dim reference_pressed_as_new = ViewModel.Model.Reference = 0
+        Dim isNew = ViewModel.Model.Reference = 0
         ' The password box has no binding, so its value is copied into the view model by hand,
         ' before validation sees the settings.
         Me.ViewModel.Password = Me.PasswordBox.Password
@@ -178,9 +178,9 @@ Public Class DABOutputSettingsWindow
         End Try
 
         Try
-            Await My.Application.MyriadDatabase.OcpStorage.WriteOutputSettingsAsync(ViewModel.Model.Station.StationId, ViewModel.Model.OutputType, CObj(Me.ViewModel.Model.Settings), Nothing)
+            Await My.Application.MyriadDatabase.OcpStorage.WriteOutputSettingsAsync(ViewModel.Model.Station.StationId, ViewModel.Model.OutputType, Me.ViewModel.Model.Settings, Nothing)
 
-            If reference_pressed_as_new Then
+            If isNew Then
                 ViewModel.Model.Reference = Me.ViewModel.Model.Settings.DBReference
                 ViewModel.Model.Station.AddOutput(ViewModel.Model)
             End If

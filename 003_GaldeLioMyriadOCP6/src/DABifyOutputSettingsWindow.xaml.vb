@@ -119,7 +119,7 @@ Public Class DABifyOutputSettingsWindow
     Private Async Sub OkButton_Click(sender As Object, e As RoutedEventArgs) Handles OkButton.Click
         ' Captured before saving: a Reference of 0 marks an output not yet in the database,
         ' and only that case takes the new reference and is added to the station.
-        Dim newMute As Boolean = ViewModel.Model.Reference = 0  'New output
+        Dim isNew As Boolean = ViewModel.Model.Reference = 0
 
         Try
             ' Checks the settings before any write; on failure the message is shown and the
@@ -136,7 +136,7 @@ Public Class DABifyOutputSettingsWindow
 
             ' Runs only after the write succeeds, so a failed save never adds the output to
             ' the station.
-            If newMute Then
+            If isNew Then
                 ViewModel.Model.Reference = ViewModel.Model.Settings.DBReference
                 ViewModel.Model.Station.AddOutput(ViewModel.Model)
             End If

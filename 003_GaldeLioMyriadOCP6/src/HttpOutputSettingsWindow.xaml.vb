@@ -66,7 +66,7 @@ Public Class HttpOutputSettingsWindow
 
         ViewModel = vm
 
-        PasswordTextBox.Password = DirectCast(ViewModel.Model.Settings, MyriadDatabaseCore6.OCP.Outputs.OcpOutputSettingsBase).Password
+        PasswordTextBox.Password = ViewModel.Model.Settings.Password
 
     End Sub
 
@@ -89,13 +89,13 @@ Public Class HttpOutputSettingsWindow
     Private Sub ShowFormatCreator()
 
         Dim fcw = New FormatCreatorWindow(ViewModel.Model.Station) With {.Owner = Me}
-        fcw.FormatText = DirectCast(ViewModel.Model.Settings, MyriadDatabaseCore6.OCP.Outputs.OcpOutputSettingsBase).SimpleTextFormat
+        fcw.FormatText = ViewModel.Model.Settings.SimpleTextFormat
 
         Dim result = fcw.ShowDialog()
         ' ShowDialog returns a nullable Boolean; only True replaces the format, so Cancel keeps
         ' the old text.
         If result IsNot Nothing AndAlso result Then
-            DirectCast(ViewModel.Model.Settings, MyriadDatabaseCore6.OCP.Outputs.OcpOutputSettingsBase).SimpleTextFormat = fcw.FormatText
+            ViewModel.Model.Settings.SimpleTextFormat = fcw.FormatText
         End If
 
     End Sub
@@ -207,13 +207,13 @@ Public Class HttpOutputSettingsWindow
 
         ' The password box is not bound; its text is copied here by hand, and only once validation
         ' has passed.
-        DirectCast(ViewModel.Model.Settings, MyriadDatabaseCore6.OCP.Outputs.OcpOutputSettingsBase).Password = PasswordTextBox.Password
+        ViewModel.Model.Settings.Password = PasswordTextBox.Password
 
         Try
             Await My.Application.MyriadDatabase.OcpStorage.WriteOutputSettingsAsync(ViewModel.Model.Station.StationId, ViewModel.Model.OutputType, ViewModel.Model.Settings, Nothing)
 
             If isnew Then
-                ViewModel.Model.Reference = DirectCast(ViewModel.Model.Settings, MyriadDatabaseCore6.OCP.Outputs.OcpOutputSettingsBase).DBReference
+                ViewModel.Model.Reference = ViewModel.Model.Settings.DBReference
                 ViewModel.Model.Station.AddOutput(ViewModel.Model)
             End If
 

@@ -126,7 +126,7 @@ Public Class IpSerialOutputSettingsWindow
     End Function
 
     Private Sub AlternateStringsListBox_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles AlternateStringsListBox.SelectionChanged
-        CType(RemoveAlternateStringCommand, DelegateCommand).RaiseCanExecuteChanged()
+        RemoveAlternateStringCommand.RaiseCanExecuteChanged()
     End Sub
 
     Private Sub OutputSettingsWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles MyBase.Loaded

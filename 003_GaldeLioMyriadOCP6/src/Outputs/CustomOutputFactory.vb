@@ -17,28 +17,28 @@ Namespace Outputs
                 Return Nothing
             End If
 
-            Dim objIniFile As New cINIFile(filename)
-            Dim st As OutputTypeEnum
+            Dim iniFile As New cINIFile(filename)
+            Dim outputType As OutputTypeEnum
 
             ' TryParse also accepts numeric text, so an undefined number passes here and ends in
             ' Case Else.
-            If [Enum].TryParse(Of OutputTypeEnum)(objIniFile.ReadString("General", "Type", -1), st) = False Then
+            If [Enum].TryParse(Of OutputTypeEnum)(iniFile.ReadString("General", "Type", -1), outputType) = False Then
                 'Invalid output type
                 Return Nothing
             End If
 
-            Select Case st
+            Select Case outputType
                 Case OutputTypeEnum.Event
                     Return Nothing
 
                 Case OutputTypeEnum.Http
                     Dim newOutput As New HttpOutput
-                    newOutput.Settings = OcpShared.CreateSettingsFromFile(st, objIniFile, silentMode)
+                    newOutput.Settings = OcpShared.CreateSettingsFromFile(outputType, iniFile, silentMode)
                     Return newOutput
 
                 Case OutputTypeEnum.IpSerial
                     Dim newOutput As New IpSerialOutput
-                    newOutput.Settings = OcpShared.CreateSettingsFromFile(st, objIniFile, silentMode)
+                    newOutput.Settings = OcpShared.CreateSettingsFromFile(outputType, iniFile, silentMode)
                     Return newOutput
 
                 Case Else
