@@ -7,9 +7,7 @@ Friend Module modIconManager
 	Public Function ToImageSource(ByVal icon As System.Drawing.Icon) As ImageSource
 
 		' Int32Rect.Empty converts the whole icon, and empty size options keep its native size.
-		Dim imageSource = System.Windows.Interop.Imaging.CreateBitmapSourceFromHIcon(icon.Handle, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions())
-
-		Return imageSource
+		Return System.Windows.Interop.Imaging.CreateBitmapSourceFromHIcon(icon.Handle, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions())
 
 	End Function
 

@@ -119,7 +119,7 @@ Public Class OcpSettingsWindow
     Private Sub CreateFirewallExceptions()
         'Query user to make sure they are OK with this...
         If MessageBox.Show(My.Resources.OCPResources.AreYouSureCreateFirewallExceptionsForMyriadOCPPromptText, GeneralCode.GetApplicationTitle(), MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.No Then Exit Sub
-        Dim port As Integer = 9180
+        Dim port As Integer = OcpEngine.FeedBasePort
         Dim url As String = String.Format("http://+:{0}/", port.ToString)
         Dim ports As List(Of Integer) = New List(Of Integer)({port, 9181})
         ' The restart prompt appears only when setup returns True.
