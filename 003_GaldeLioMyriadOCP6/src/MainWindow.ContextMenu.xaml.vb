@@ -48,20 +48,20 @@ Partial Class MainWindow
     End Sub
 
     Private Async Sub UploadOutputsToRemoteStationMenuItem_Click(sender As Object, e As Telerik.Windows.RadRoutedEventArgs)
-        Dim item = DirectCast(sender, RadMenuItem)
+        Dim menuItem = DirectCast(sender, RadMenuItem)
         ' The station comes from the menu item's DataContext, and any other bound type is ignored.
-        If Not (TypeOf (item.DataContext) Is OCPStation) Then Exit Sub
+        If Not (TypeOf (menuItem.DataContext) Is OCPStation) Then Exit Sub
 
-        Dim remoteSystem As OCPStation = item.DataContext
-        Dim r = Await ReplicateOutputsWithRemoteStationAsync(remoteSystem.StationId, Connections.ReplicationDirectionEnum.Upload)
+        Dim station As OCPStation = menuItem.DataContext
+        Dim result = Await ReplicateOutputsWithRemoteStationAsync(station.StationId, Connections.ReplicationDirectionEnum.Upload)
         ' A non-empty failure message takes precedence over the count. A null result shows neither
         ' message.
-        If r?.FailOrExceptionMessage > "" Then
-            MessageBox.Show(r.FailOrExceptionMessage, GeneralCode.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
+        If result?.FailOrExceptionMessage > "" Then
+            MessageBox.Show(result.FailOrExceptionMessage, GeneralCode.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
             Exit Sub
         End If
         ' Only a non-negative result is shown, so zero outputs copied is still reported.
-        If r IsNot Nothing AndAlso r.Result >= 0 Then MessageBox.Show(String.Format(My.Resources.OCPResources.ValueOutputsWereUploadedToRemoteSystemText, r.Result), GeneralCode.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
+        If result IsNot Nothing AndAlso result.Result >= 0 Then MessageBox.Show(String.Format(My.Resources.OCPResources.ValueOutputsWereUploadedToRemoteSystemText, result.Result), GeneralCode.GetApplicationTitle(), MessageBoxButton.OK, MessageBoxImage.Information)
     End Sub
 
 #End Region

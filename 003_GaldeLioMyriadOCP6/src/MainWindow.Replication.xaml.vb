@@ -147,9 +147,9 @@ Partial Class MainWindow
             ' return, it relies on Finally to disconnect.
             If signalRClient.ResApplicationVersion.GetAssemblyVersion < New Version(6, 7, 25001) Then
                 ' Required because the Input Replication message is not handled before RES v6.7.25001.1
-                Dim failureMessage1 As String = String.Format(OCPResources.RESMustBeRunningV671OrHigherToEnableOCPReplicationErrorText, signalRClient.ResApplicationVersion.InformationVersion)
-                Append(failureMessage1, DebugMode.Error, DebugIndent.None)
-                Return New IntegerResult With {.FailMessage = failureMessage1}
+                Dim failureMessage As String = String.Format(OCPResources.RESMustBeRunningV671OrHigherToEnableOCPReplicationErrorText, signalRClient.ResApplicationVersion.InformationVersion)
+                Append(failureMessage, DebugMode.Error, DebugIndent.None)
+                Return New IntegerResult With {.FailMessage = failureMessage}
             End If
 
             progress.CurrentActionProgress = 20
