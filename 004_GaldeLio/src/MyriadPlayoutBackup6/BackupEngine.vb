@@ -113,7 +113,7 @@ Public Class BackupEngine
             ' With no Settings nothing happens and the engine stays stopped, so a later call can
             ' start it.
             If Settings IsNot Nothing Then
-                ___BRDebug.EnterMethod2(DebugMode.Verbose, "", "StartupAsync", "D:\Developer\Repos\MyriadPlayout6\Tools\MyriadPlayoutBackup6\Settings\BackupEngine.vb", 115)
+                DebugCode.EnterMethod2(DebugMode.Verbose, "", "StartupAsync", "D:\Developer\Repos\MyriadPlayout6\Tools\MyriadPlayoutBackup6\Settings\BackupEngine.vb", 115)
 
                 ' The registry is read on every start, so a restart after shutdown picks up
                 ' changed names.
@@ -125,13 +125,13 @@ Public Class BackupEngine
                 ' This is set only after enabling, so if enabling throws, the engine stays marked
                 ' as stopped.
                 _isRunning = True
-                ___BRDebug.ExitMethod2(DebugMode.Verbose, "", "StartupAsync", "D:\Developer\Repos\MyriadPlayout6\Tools\MyriadPlayoutBackup6\Settings\BackupEngine.vb", 125)
+                DebugCode.ExitMethod2(DebugMode.Verbose, "", "StartupAsync", "D:\Developer\Repos\MyriadPlayout6\Tools\MyriadPlayoutBackup6\Settings\BackupEngine.vb", 125)
             End If
         End If
     End Function
     Public Async Function ShutdownAsync() As Task
         If _isRunning Then
-            ___BRDebug.EnterMethod2(DebugMode.Verbose, "", "ShutdownAsync", "D:\Developer\Repos\MyriadPlayout6\Tools\MyriadPlayoutBackup6\Settings\BackupEngine.vb", 135)
+            DebugCode.EnterMethod2(DebugMode.Verbose, "", "ShutdownAsync", "D:\Developer\Repos\MyriadPlayout6\Tools\MyriadPlayoutBackup6\Settings\BackupEngine.vb", 135)
 
             ' This is cleared before disabling, so the engine counts as stopped even if disabling
             ' throws.
@@ -140,7 +140,7 @@ Public Class BackupEngine
             BackupProvider.IsEnabled = False
             Await Task.CompletedTask
 
-            ___BRDebug.ExitMethod2(DebugMode.Verbose, "", "ShutdownAsync", "D:\Developer\Repos\MyriadPlayout6\Tools\MyriadPlayoutBackup6\Settings\BackupEngine.vb", 147)
+            DebugCode.ExitMethod2(DebugMode.Verbose, "", "ShutdownAsync", "D:\Developer\Repos\MyriadPlayout6\Tools\MyriadPlayoutBackup6\Settings\BackupEngine.vb", 147)
         End If
     End Function
 End Class

@@ -117,7 +117,7 @@ Partial Public Class PlayoutBackupSyncProvider
     End Property
 
     Public Sub AddToLog(message As String, Optional addToUi As Boolean = True)
-        ___BRDebug.Append2(DebugMode.Sync, String.Format("{0}.AddToLog '{1}'", ProviderType, message))
+        DebugCode.Append2(DebugMode.Sync, String.Format("{0}.AddToLog '{1}'", ProviderType, message))
         If addToUi Then
 
             Dim t As New AppLogItemStruct(AppLogItemStruct.SourceTypeEnum.Provider, "MediaSync", message)

@@ -141,7 +141,7 @@ Partial Class PlayoutBackupSyncProvider
 
                     If Not fs.IsOpen Then
 
-                        ___BRDebug.Append2(DebugMode.Notice, $"Opening {fs.Settings.InfoText}")
+                        DebugCode.Append2(DebugMode.Notice, $"Opening {fs.Settings.InfoText}")
 
                         Try
                             Await fs.OpenAsync(fs.Settings, BackupAppContext.Current.BackupEngine.Settings)
@@ -165,7 +165,7 @@ Partial Class PlayoutBackupSyncProvider
 
                             Me.AddToLog(String.Format(My.Resources.BackupResources.ErrorConnectingToDestinationText, fs.Name, fs.Settings.InfoText, ex.Message), True)
 
-                            ___BRDebug.AppendException2(ex)
+                            DebugCode.AppendException2(ex)
 
                             Me._waitUntil(fs) = Date.UtcNow.AddSeconds(30)
 
@@ -180,7 +180,7 @@ Partial Class PlayoutBackupSyncProvider
 
                             Me.AddToLog(String.Format(My.Resources.BackupResources.ErrorConnectingToDestinationText, fs.Name, fs.Settings.InfoText, ex.Message), True)
 
-                            ___BRDebug.AppendException2(ex)
+                            DebugCode.AppendException2(ex)
 
                             Me._waitUntil(fs) = Date.UtcNow.AddSeconds(30)
 
@@ -217,7 +217,7 @@ Partial Class PlayoutBackupSyncProvider
                             fs.LastOperationDescription = $"{Now}: {ex.Message}"
                         End Try
                     Else
-                        ___BRDebug.Append2(DebugMode.Notice, $"Verifying access to {fs.Settings.InfoText}")
+                        DebugCode.Append2(DebugMode.Notice, $"Verifying access to {fs.Settings.InfoText}")
                         Try
                             Await fs.VerifyAccessAsync()
                             Me._waitUntil(fs) = Nothing
@@ -241,7 +241,7 @@ Partial Class PlayoutBackupSyncProvider
                             fs.LastOperationDescription = $"{Now}: {ex.Message}"
                             Me.AddToLog(String.Format(My.Resources.BackupResources.ErrorConnectingToDestinationText, fs.Name, fs.Settings.InfoText, ex.Message), True)
 
-                            ___BRDebug.AppendException2(ex)
+                            DebugCode.AppendException2(ex)
 
                             Me._waitUntil(fs) = Date.UtcNow.AddSeconds(10)
 
@@ -258,7 +258,7 @@ Partial Class PlayoutBackupSyncProvider
                             fs.LastOperationDescription = $"{Now}: {ex.Message}"
                             Me.AddToLog(String.Format(My.Resources.BackupResources.ErrorConnectingToDestinationText, fs.Name, fs.Settings.InfoText, ex.Message), True)
 
-                            ___BRDebug.AppendException2(ex)
+                            DebugCode.AppendException2(ex)
 
                             Me._waitUntil(fs) = Date.UtcNow.AddSeconds(10)
 

@@ -67,7 +67,7 @@ Partial Public Class PlayoutBackupSyncProvider
                 Else
                     Dim msg = String.Format(MyriadDatabaseCore6.My.Resources.DatabaseResources.FailedToImportIntoMediaCouldNotDeleteExistingItemValueText, tf.TempFile, tf.MediaId)
                     AddToLog(msg, True)
-                    BRDebug.Append(Common6.DebugMode.Important, msg)
+                    DebugCode.Append(Common6.DebugMode.Important, msg)
                     Dim x = tf.ImportFailCount
                     ' The state stays Ready, so the item is retried on a later pass.
                     tf.ImportFailCount += 1
@@ -99,7 +99,7 @@ Partial Public Class PlayoutBackupSyncProvider
                     Dim msg = String.Format(MyriadDatabaseCore6.My.Resources.BackupResources.FailedToImportValueIntoMediaIdText,
                         tf.TempFile, tf.MediaId, res.FailureReason)
                     AddToLog(msg, True)
-                    BRDebug.Append(Common6.DebugMode.Important, msg)
+                    DebugCode.Append(Common6.DebugMode.Important, msg)
                     Dim x = tf.ImportFailCount
                     tf.ImportFailCount += 1
                 End If

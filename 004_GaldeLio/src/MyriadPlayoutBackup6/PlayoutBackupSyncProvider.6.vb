@@ -60,7 +60,7 @@ Partial Public Class PlayoutBackupSyncProvider
                         Catch ex As Exception
                             fileSystem.LastOperationDescription = String.Format(My.Resources.BackupResources.TimeErrorMessageText,
                                                                                 Now, ex.Message)
-                            _BRDebug.AppendException(ex) : _BRDebug.ExitMethod()
+                            DebugCode.AppendException(ex) : DebugCode.ExitMethod()
                             Me.AddToLog(String.Format(My.Resources.BackupResources.ErrorVerifyingAccessToValueText, fileSystem.Name, fileSystem.Settings.InfoText, ex.Message), True)
 
                             ' Only this run's list is changed. The destination is tried again on
@@ -296,7 +296,7 @@ Partial Public Class PlayoutBackupSyncProvider
 #Disable Warning BC42358 ' Because this call is not awaited,
 #Disable Warning BC42016
                                         '' Export a new transport file
-                                        _BRDebug.Append(5, $"Item needs backing up {changedFile.MediaId} - Export TransportFile:{changedFile.ExportTransportFile}")
+                                        DebugCode.Append(5, $"Item needs backing up {changedFile.MediaId} - Export TransportFile:{changedFile.ExportTransportFile}")
 
                                         ' When the export fails, changedFileExportSuccess stays
                                         ' False, so no destination is copied to for this file.
@@ -346,7 +346,7 @@ Partial Public Class PlayoutBackupSyncProvider
                                                     ' entry. The per-file message below is logged every
                                                     ' time.
                                                     If changedFileDestination.LogAuthError Then
-                                                        _BRDebug.AppendException(ex) : _BRDebug.ExitMethod()
+                                                        DebugCode.AppendException(ex) : DebugCode.ExitMethod()
                                                         Me.AddToLog(String.Format(My.Resources.BackupResources.ErrorVerifyingAccessToValueText,
                                                                                   changedFileDestination.Name, changedFileDestination.Settings.InfoText, ex.Message), True)
 
@@ -404,7 +404,7 @@ Partial Public Class PlayoutBackupSyncProvider
 
                                                 changedFileBackupOperations.Add(changedFileDestination.RunOperationAsync(backupFileOperation))
                                             Catch ex As Exception
-                                                _BRDebug.ReportError(String.Format(My.Resources.BackupResources.CreatingATaskToBackupTheFileErrorText,
+                                                DebugCode.ReportError(String.Format(My.Resources.BackupResources.CreatingATaskToBackupTheFileErrorText,
                                                                                    changedFile.TempFile), ex, True, False)
                                             End Try
 
@@ -509,7 +509,7 @@ Partial Public Class PlayoutBackupSyncProvider
                                                                                                                     Now)
 
                                                     If changedFileDestination.LogAuthError Then
-                                                        _BRDebug.AppendException(ex) : _BRDebug.ExitMethod()
+                                                        DebugCode.AppendException(ex) : DebugCode.ExitMethod()
                                                         Me.AddToLog(String.Format(My.Resources.BackupResources.ErrorVerifyingAccessToValueText,
                                                                                   changedFileDestination.Name, changedFileDestination.Settings.InfoText, ex.Message), True)
 

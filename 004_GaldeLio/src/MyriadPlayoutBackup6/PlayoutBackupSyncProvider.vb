@@ -240,11 +240,11 @@ Partial Public Class PlayoutBackupSyncProvider
             ' recorded on failure.
             If operation.ErrorInfo.Exception Is Nothing Then
                 log.Append(BackupResources.StatusOKWithCommaText)
-                BRDebug.Append(DebugMode.Trace, log.ToString)
+                DebugCode.Append(DebugMode.Trace, log.ToString)
             Else
                 log.Append(BackupResources.StatusFailedWithCommaText)
-                BRDebug.Append(DebugMode.Trace, log.ToString)
-                BRDebug.AppendException(operation.ErrorInfo.Exception)
+                DebugCode.Append(DebugMode.Trace, log.ToString)
+                DebugCode.AppendException(operation.ErrorInfo.Exception)
             End If
             AddToLog(log.ToString(), False)
         End If
@@ -333,7 +333,7 @@ Partial Public Class PlayoutBackupSyncProvider
             End If
         End If
         If operation.ErrorInfo.Exception IsNot Nothing Then
-            BRDebug.AppendException(operation.ErrorInfo.Exception)
+            DebugCode.AppendException(operation.ErrorInfo.Exception)
             Dim fileErr As NotificationCache.ErrorInfo
             If operation.OperationType = FileSystemOperation.OperationTypeEnum.Delete Then
                 Dim errText As String = String.Format(BackupResources.ErrorDeletingFromErrorText,
@@ -416,7 +416,7 @@ Partial Public Class PlayoutBackupSyncProvider
         msg.Append($"{NameOf(item.LocalExists)}:{item.LocalExists}, ")
         msg.Append($"LocalDeleted local:{If(item.LocalDeletedUtc.HasValue, item.LocalDeletedUtc.Value.ToLocalTime, "")}, ")
         msg.Append($"LocalModified local:{If(item.LocalModifiedUtc.HasValue, item.LocalModifiedUtc.Value.ToLocalTime, "")}, ")
-        BRDebug.Append(DebugMode.Trace, msg.ToString)
+        DebugCode.Append(DebugMode.Trace, msg.ToString)
         AddToLog(msg.ToString(), addToUI)
     End Sub
 
