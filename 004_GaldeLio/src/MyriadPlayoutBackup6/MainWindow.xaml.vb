@@ -5,10 +5,6 @@ Imports GaldeLio.MyriadDatabaseCore6.UI
 Imports GaldeLio.MyriadSyncCore6
 Imports GaldeLio.MyriadCore6
 Imports GaldeLio.Localisation
-Imports ___BRDebug = GaldeLio.Common6.DebugCode
-Imports ___BRGeneral = GaldeLio.Localisation.General
-Imports ___BRMyriadResources = GaldeLio.My.Resources
-Imports ___BRLocalisationResources = GaldeLio.My.Resources
 Imports System.ComponentModel
 Imports System.Windows
 Imports System.Windows.Media
@@ -85,7 +81,7 @@ End Property
 
 Public ReadOnly Property AppDescription As String
     Get
-        Return ___BRMyriadResources.BackupResources.OpenMyriadPlayoutBackupText
+        Return My.Resources.BackupResources.OpenMyriadPlayoutBackupText
     End Get
 End Property
 
@@ -142,7 +138,7 @@ Public ReadOnly Property SharedSettings As SharedSettings
 End Property
 
 Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-    ___BRDebug.EnterMethod()
+    DebugCode.EnterMethod()
 
     ' Set language for window
     Language = Markup.XmlLanguage.GetLanguage(System.Threading.Thread.CurrentThread.CurrentCulture.Name)
@@ -161,7 +157,7 @@ Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me
     ' This runs the minimise logic once at load, so a window that starts minimised goes straight
     ' to the tray when MinimiseToSystemTray is set.
     MainWindow_StateChanged(Me, EventArgs.Empty)
-    ___BRDebug.ExitMethod()
+    DebugCode.ExitMethod()
 End Sub
 
 
@@ -191,7 +187,7 @@ End Property
 ''' </summary>
 Private Async Sub ShowApplicationSettings()
     If BackupEngine.BackupProvider.IsEnabled Then
-        MessageBox.Show(___BRMyriadResources.BackupResources.CannotEditBackupSettingsWhileRunningTurnOffMediaBackupFirstText, ___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
+        MessageBox.Show(My.Resources.BackupResources.CannotEditBackupSettingsWhileRunningTurnOffMediaBackupFirstText, General.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
     Else
         Dim newSharedSettings As New SharedSettings
         newSharedSettings.LoadProfile(BackupAppContext.Current.ProfileName, False, SharedSettings.LoadProfileReportingLevelFlags.ALL)
@@ -206,7 +202,7 @@ Private Async Sub ShowApplicationSettings()
             newSharedSettings.SaveProfile()
             BackupAppContext.Current.BackupEngine.Settings = settings
             BackupAppContext.Current.SharedSettings = newSharedSettings
-            MessageBox.Show(___BRLocalisationResources.GeneralResources.YouMayNeedToRestartThisApplicationText, ___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
+            MessageBox.Show(My.Resources.GeneralResources.YouMayNeedToRestartThisApplicationText, General.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
         End If
     End If
 End Sub
@@ -228,9 +224,9 @@ Private Async Sub ExecuteEditMediaSync()
     ' The engine's status is read before shutdown, so it is restarted afterwards only if it had
     ' been running.
     If BackupEngine.BackupProvider.IsEnabled Then
-        MessageBox.Show(___BRMyriadResources.BackupResources.CannotEditMediaBackupWhileRunningTurnOffMediaBackupFirstText, ___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
+        MessageBox.Show(My.Resources.BackupResources.CannotEditMediaBackupWhileRunningTurnOffMediaBackupFirstText, General.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
     Else
-        ___BRDebug.EnterMethod()
+        DebugCode.EnterMethod()
         Dim engine As BackupEngine = BackupAppContext.Current.BackupEngine
         Dim wasRunning As Boolean = (engine.BackupProvider.Status = SyncProviderStatusEnum.Started)
         Await engine.ShutdownAsync
@@ -254,7 +250,7 @@ Private Async Sub ExecuteEditMediaSync()
         ' This makes bound controls re-query whether a restore is possible after the destinations
         ' may have changed.
         ReseedFromCloudCommand.RaiseCanExecuteChanged()
-        ___BRDebug.ExitMethod()
+        DebugCode.ExitMethod()
     End If
 End Sub
 
@@ -262,7 +258,7 @@ Private Async Sub StartAllSyncMenuItem_Click(sender As Object, e As RoutedEventA
     Await BackupAppContext.Current.BackupEngine.StartupAsync(True)
 End Sub
 
-Private Async Sub StopAllImportersMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles StopAllSyncMenuItem.Click
+Private Async Sub StopAllSyncMenuItem_Click(sender As Object, e As RoutedEventArgs) Handles StopAllSyncMenuItem.Click
     Await BackupAppContext.Current.BackupEngine.ShutdownAsync()
 End Sub
 
@@ -284,25 +280,25 @@ Private Function CanBackupRestore() As Boolean
 End Function
 
 Private Sub BackupRestore()
-    Dim fBadWindow = Sub(msg As String)
-                         MessageBox.Show(msg, ___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
+    Dim showWarning = Sub(msg As String)
+                         MessageBox.Show(msg, General.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
                      End Sub
 
 
     ' A restore needs at least one configured destination.
     If BackupAppContext.Current.BackupEngine.BackupProvider.Settings.FileSystems.Count = 0 Then
-        fBadWindow(___BRMyriadResources.BackupResources.NoBackupDestinationsConfiguredText)
+        showWarning(My.Resources.BackupResources.NoBackupDestinationsConfiguredText)
         Exit Sub
     End If
     ' Any status other than Stopped blocks the restore, not just Started.
     If BackupAppContext.Current.BackupEngine.BackupProvider.Status <> SyncProviderStatusEnum.Stopped Then
-        MessageBox.Show(___BRMyriadResources.BackupResources.CannotRestoreMediaWhileRunningTurnOffMediaBackupFirstText, ___BRGeneral.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
+        MessageBox.Show(My.Resources.BackupResources.CannotRestoreMediaWhileRunningTurnOffMediaBackupFirstText, General.GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Information)
         Exit Sub
     End If
 
-    Dim rmf As New MyriadPlayoutBackup6.RestoreMediaWindow(BackupAppContext.Current.BackupEngine.MyriadDatabase, BackupAppContext.Current.BackupEngine.BackupProvider)
-    rmf.Owner = Me
-    rmf.ShowDialog()
+    Dim restoreWindow As New MyriadPlayoutBackup6.RestoreMediaWindow(BackupAppContext.Current.BackupEngine.MyriadDatabase, BackupAppContext.Current.BackupEngine.BackupProvider)
+    restoreWindow.Owner = Me
+    restoreWindow.ShowDialog()
 End Sub
 
 
@@ -352,7 +348,7 @@ Private _isWindowClosing As Boolean
 Private Sub MainWindow_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
     _isWindowClosing = True
     ' The prompt text is formatted with the product name and a line feed.
-    If MessageBox.Show(String.Format(___BRMyriadResources.BackupResources.AreYouSureYouWantToCloseBackupNoBackingUpWillOccurPromptText, BackupAppContext.Current.ApplicationInfo.ProductName, vbLf), ___BRGeneral.GetApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.No Then
+    If MessageBox.Show(String.Format(My.Resources.BackupResources.AreYouSureYouWantToCloseBackupNoBackingUpWillOccurPromptText, BackupAppContext.Current.ApplicationInfo.ProductName, vbLf), General.GetApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.No Then
         e.Cancel = True
         _isWindowClosing = False
     End If
@@ -383,9 +379,9 @@ Private Sub MainWindow_StateChanged(sender As Object, e As EventArgs) Handles Me
         Hide()
 
         If BackupAppContext.Current.BackupEngine.BackupProvider Is Nothing OrElse BackupAppContext.Current.BackupEngine.BackupProvider.Status <> SyncProviderStatusEnum.Started Then
-            ShowBalloonTip(String.Format(___BRLocalisationResources.GeneralResources.ValueIsStoppedText, BackupAppContext.Current.ApplicationInfo.ProductName), ___BRMyriadResources.BackupResources.NoMediaWillBeBackedUpText, BalloonIcon.Warning)
+            ShowBalloonTip(String.Format(My.Resources.GeneralResources.ValueIsStoppedText, BackupAppContext.Current.ApplicationInfo.ProductName), My.Resources.BackupResources.NoMediaWillBeBackedUpText, BalloonIcon.Warning)
         Else
-            ShowBalloonTip(My.Application.Info.ProductName, ___BRMyriadResources.BackupResources.MyriadPlayoutBackupIsRunningInTheBackgroundText, BalloonIcon.Info)
+            ShowBalloonTip(My.Application.Info.ProductName, My.Resources.BackupResources.MyriadPlayoutBackupIsRunningInTheBackgroundText, BalloonIcon.Info)
         End If
     End If
 End Sub
