@@ -32,13 +32,13 @@ Partial Public Class PlayoutBackupSyncProvider
             'read the list of all items online and compare against list offline
             Dim onlineMedia As New List(Of MediaItemModifiedInfo)
             For Each g In Settings.MediaSyncItems
-                Dim m = Await g.GetMediaItemsAsync(False)
-                If m IsNot Nothing AndAlso m.Any Then
+                Dim groupMedia = Await g.GetMediaItemsAsync(False)
+                If groupMedia IsNot Nothing AndAlso groupMedia.Any Then
                     ' Except skips items already gathered from an earlier group and also drops
                     ' repeats within this group's own list.
-                    Dim x = m.Except(onlineMedia)
-                    For Each xi In x
-                        If IsMediaIdForBackup(xi.MediaId, Settings.MediaSyncItems) Then onlineMedia.Add(xi)
+                    Dim newMedia = groupMedia.Except(onlineMedia)
+                    For Each item In newMedia
+                        If IsMediaIdForBackup(item.MediaId, Settings.MediaSyncItems) Then onlineMedia.Add(item)
                     Next
                 End If
             Next
@@ -67,8 +67,8 @@ Partial Public Class PlayoutBackupSyncProvider
             StatusText = BackupResources.ReadingLocalDeletedMediaEllipsisText
             ' False with SqlDateTime.MinValue reads every deleted item, not just those since the
             ' last sync.
-            Dim xdeleted = Await ReadLocalDeletedMediaAsync(False, SqlTypes.SqlDateTime.MinValue)
-            For Each local In xdeleted
+            Dim deletedItems = Await ReadLocalDeletedMediaAsync(False, SqlTypes.SqlDateTime.MinValue)
+            For Each local In deletedItems
                 Dim existsFile As MediaTransportFile = Nothing
                 If _Changes.ContainsKey(local.MediaId) Then
                     existsFile = _Changes(local.MediaId)
@@ -119,9 +119,9 @@ Partial Public Class PlayoutBackupSyncProvider
 
         'remove any cancel token sources
         For i = Me._CancellationSources.Count - 1 To 0 Step -1
-            Dim a = Me._CancellationSources(i)
-            If Not a.IsCancellationRequested Then
-                a?.Cancel()
+            Dim source = Me._CancellationSources(i)
+            If Not source.IsCancellationRequested Then
+                source?.Cancel()
             End If
             Me._CancellationSources.RemoveAt(i)
         Next

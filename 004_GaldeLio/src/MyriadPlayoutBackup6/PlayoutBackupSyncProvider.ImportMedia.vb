@@ -68,7 +68,6 @@ Partial Public Class PlayoutBackupSyncProvider
                     Dim msg = String.Format(MyriadDatabaseCore6.My.Resources.DatabaseResources.FailedToImportIntoMediaCouldNotDeleteExistingItemValueText, tf.TempFile, tf.MediaId)
                     AddToLog(msg, True)
                     DebugCode.Append(Common6.DebugMode.Important, msg)
-                    Dim x = tf.ImportFailCount
                     ' The state stays Ready, so the item is retried on a later pass.
                     tf.ImportFailCount += 1
                     Continue For
@@ -90,7 +89,6 @@ Partial Public Class PlayoutBackupSyncProvider
 
                         LastSyncedMediaId = tf.MediaId
                         LastSyncedItemDateUtc = DateTime.UtcNow
-                        Dim x = tf.ImportFailCount
                         tf.ImportFailCount = 0
 
                     End If
@@ -100,7 +98,6 @@ Partial Public Class PlayoutBackupSyncProvider
                         tf.TempFile, tf.MediaId, res.FailureReason)
                     AddToLog(msg, True)
                     DebugCode.Append(Common6.DebugMode.Important, msg)
-                    Dim x = tf.ImportFailCount
                     tf.ImportFailCount += 1
                 End If
 

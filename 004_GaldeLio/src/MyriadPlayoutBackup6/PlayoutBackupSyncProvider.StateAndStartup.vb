@@ -120,11 +120,11 @@ Partial Public Class PlayoutBackupSyncProvider
         DebugCode.Append2(DebugMode.Sync, String.Format("{0}.AddToLog '{1}'", ProviderType, message))
         If addToUi Then
 
-            Dim t As New AppLogItemStruct(AppLogItemStruct.SourceTypeEnum.Provider, "MediaSync", message)
+            Dim logItem As New AppLogItemStruct(AppLogItemStruct.SourceTypeEnum.Provider, "MediaSync", message)
 
             ' Logging is assigned in StartAsync, so calling this with addToUi before start finds
             ' no log.
-            Me.Logging.Add(t)
+            Me.Logging.Add(logItem)
 
         End If
     End Sub
@@ -168,8 +168,8 @@ Partial Public Class PlayoutBackupSyncProvider
             Me.Logging = BackupAppContext.Current.BackupEngine.SharedLogging
 
             'setup logging
-            Dim p As String = BackupAppContext.Current.BackupEngine.MyriadDatabase.FileLocations.GetLogPath(FileLocationsClass.LogPathTypeEnum.GeneralLogging)
-            Me.Logging.SetupLogging(p, AppLog.FileFlags.All)
+            Dim logPath As String = BackupAppContext.Current.BackupEngine.MyriadDatabase.FileLocations.GetLogPath(FileLocationsClass.LogPathTypeEnum.GeneralLogging)
+            Me.Logging.SetupLogging(logPath, AppLog.FileFlags.All)
             Me.Logging.Add(AppLogItemStruct.SourceTypeEnum.Provider, "", String.Format(Localisation.My.Resources.GeneralResources.LoadedProfileValueText, BackupAppContext.Current.ProfileName))
 
 

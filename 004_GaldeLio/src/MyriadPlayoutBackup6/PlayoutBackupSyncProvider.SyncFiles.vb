@@ -193,7 +193,7 @@ Partial Public Class PlayoutBackupSyncProvider
 
                             ' The progress is the share of items reached, as a percentage: the
                             ' third item (counter 2) of 8 gives 37.5.
-                            Me.TotalProgress.CurrentActionProgress = CDbl((changedFilesListCounter + 1) / changedFilesListCount) * 100
+                            Me.TotalProgress.CurrentActionProgress = (changedFilesListCounter + 1) / changedFilesListCount * 100
 
 
                             ' The state is checked again because it may have moved since the
@@ -325,7 +325,7 @@ Partial Public Class PlayoutBackupSyncProvider
 #Enable Warning BC42358 ' Because this call is not awaited,
 
                                     '' Update progress
-                                    Me.TotalProgress.CurrentActionProgress = CDbl((changedFilesListCounter + 1) / changedFilesListCount) * 100
+                                    Me.TotalProgress.CurrentActionProgress = (changedFilesListCounter + 1) / changedFilesListCount * 100
 
                                     If changedFileExportSuccess Then
                                         '' Do the actual backup operations

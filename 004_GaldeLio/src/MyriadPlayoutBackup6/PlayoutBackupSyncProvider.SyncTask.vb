@@ -225,12 +225,12 @@ Partial Class PlayoutBackupSyncProvider
                             fs.LastOperationDescription = String.Format(My.Resources.BackupResources.NowCredentialCheckFailedText, Now)
                             Me._waitUntil(fs) = Date.UtcNow.AddSeconds(30)
 
-                            Dim nerror = New NotificationCache.ErrorInfo
-                            nerror.Exception = ex
-                            nerror.DateTimeUtc = Date.UtcNow
-                            nerror.FileSystem = fs
-                            nerror.IsAuth = True
-                            Me._NotifyCache.AddError(nerror)
+                            Dim notifyError = New NotificationCache.ErrorInfo
+                            notifyError.Exception = ex
+                            notifyError.DateTimeUtc = Date.UtcNow
+                            notifyError.FileSystem = fs
+                            notifyError.IsAuth = True
+                            Me._NotifyCache.AddError(notifyError)
 
                             ' Continue Do skips the rest of this pass for every destination,
                             ' including the sync, the disconnects and the notifications. The next
@@ -245,12 +245,12 @@ Partial Class PlayoutBackupSyncProvider
 
                             Me._waitUntil(fs) = Date.UtcNow.AddSeconds(10)
 
-                            Dim nerror = New NotificationCache.ErrorInfo
-                            nerror.Exception = ex
-                            nerror.DateTimeUtc = Date.UtcNow
-                            nerror.FileSystem = fs
-                            nerror.IsAuth = True
-                            Me._NotifyCache.AddError(nerror)
+                            Dim notifyError = New NotificationCache.ErrorInfo
+                            notifyError.Exception = ex
+                            notifyError.DateTimeUtc = Date.UtcNow
+                            notifyError.FileSystem = fs
+                            notifyError.IsAuth = True
+                            Me._NotifyCache.AddError(notifyError)
 
                             Continue Do
 
@@ -262,11 +262,11 @@ Partial Class PlayoutBackupSyncProvider
 
                             Me._waitUntil(fs) = Date.UtcNow.AddSeconds(10)
 
-                            Dim nerror = New NotificationCache.ErrorInfo
-                            nerror.Exception = ex
-                            nerror.DateTimeUtc = Date.UtcNow
-                            nerror.FileSystem = fs
-                            Me._NotifyCache.AddError(nerror)
+                            Dim notifyError = New NotificationCache.ErrorInfo
+                            notifyError.Exception = ex
+                            notifyError.DateTimeUtc = Date.UtcNow
+                            notifyError.FileSystem = fs
+                            Me._NotifyCache.AddError(notifyError)
 
                             Continue Do
 
