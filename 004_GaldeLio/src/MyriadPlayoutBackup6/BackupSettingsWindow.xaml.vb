@@ -99,14 +99,14 @@ Public Class BackupSettingsWindow
             End If
 
             'Optionally force everything to be re-synced by clearing the changed and deleted media information
-            Dim tsyncEverything As String = MyriadDatabaseCore6.My.Resources.BackupResources.AddFileSystemInfo1Text
-            Dim tsyncEverything1 As String = MyriadDatabaseCore6.My.Resources.BackupResources.AddFileSystemInfo2Text
-            Dim tsyncEverything2 As String = MyriadDatabaseCore6.My.Resources.BackupResources.AddFileSystemInfo3Text
-            Dim esyncEverything As String = MyriadDatabaseCore6.My.Resources.BackupResources.AddFileSystemInfo4Text
+            Dim infoText1 As String = MyriadDatabaseCore6.My.Resources.BackupResources.AddFileSystemInfo1Text
+            Dim infoText2 As String = MyriadDatabaseCore6.My.Resources.BackupResources.AddFileSystemInfo2Text
+            Dim infoText3 As String = MyriadDatabaseCore6.My.Resources.BackupResources.AddFileSystemInfo3Text
+            Dim infoText4 As String = MyriadDatabaseCore6.My.Resources.BackupResources.AddFileSystemInfo4Text
             ' No is the default answer. The clearing runs on the database straight away, not on
             ' OK, so cancelling this settings window afterwards does not undo it. The {0} slots
             ' are vbLf, which puts a blank line between each of the four texts.
-            If MessageBox.Show(String.Format("{1}{0}{0}{2}{0}{0}{3}{0}{0}{4}", vbLf, tsyncEverything, tsyncEverything1, tsyncEverything2, esyncEverything), GetApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.Yes Then BackupAppContext.Current.BackupEngine.MyriadDatabase.Media.RemoveChangedAndDeletedMediaItemInformation()
+            If MessageBox.Show(String.Format("{1}{0}{0}{2}{0}{0}{3}{0}{0}{4}", vbLf, infoText1, infoText2, infoText3, infoText4), GetApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.No) = MessageBoxResult.Yes Then BackupAppContext.Current.BackupEngine.MyriadDatabase.Media.RemoveChangedAndDeletedMediaItemInformation()
 
             'Add the file system
             Dim newFileSystemsList = Settings.FileSystems.ToList
@@ -225,15 +225,15 @@ Public Class BackupSettingsWindow
         End Get
     End Property
     Private Function CanBrowseForTransferDBBackupsPath() As Boolean
-        ' The folder button follows the Transfer database backups check box; the handler at 405
-        ' re-evaluates it when that box changes.
+        ' The folder button follows the Transfer database backups check box;
+        ' _Settings_PropertyChanged re-evaluates it when that box changes.
         Return Settings IsNot Nothing AndAlso Settings.TransferDBBackups
     End Function
     Private Sub BrowseForTransferDBBackupsPath()
-        Dim readyString As String = BrowseForFolder.ShowDialog(Me, MyriadDatabaseCore6.My.Resources.BackupResources.SelectSourceFolderOfDatabaseBackupsText, Settings.TransferDBBackupsSourcePath)
+        Dim folder As String = BrowseForFolder.ShowDialog(Me, MyriadDatabaseCore6.My.Resources.BackupResources.SelectSourceFolderOfDatabaseBackupsText, Settings.TransferDBBackupsSourcePath)
         ' An empty result from the folder dialog leaves the stored path as it was.
-        If readyString > "" Then
-            Settings.TransferDBBackupsSourcePath = readyString
+        If folder > "" Then
+            Settings.TransferDBBackupsSourcePath = folder
         End If
     End Sub
 
@@ -302,9 +302,9 @@ Public Class BackupSettingsWindow
         Dim selectedItem As MediaSyncItemsViewModel = TryCast(MediaItemsListView.SelectedItem, MediaSyncItemsViewModel)
         If selectedItem Is Nothing = False Then
             'Edit existing item
-            Dim editItemsModel As New BackupItemsWindow
-            editItemsModel.Owner = Me
-            editItemsModel.MyriadDatabase = BackupAppContext.Current.BackupEngine.MyriadDatabase
+            Dim editItemsWindow As New BackupItemsWindow
+            editItemsWindow.Owner = Me
+            editItemsWindow.MyriadDatabase = BackupAppContext.Current.BackupEngine.MyriadDatabase
 
             'Reserialize from json so that it is a different instance that we are editing
             Dim reserialized As String = JsonConvert.SerializeObject(selectedItem.Model)
@@ -312,17 +312,17 @@ Public Class BackupSettingsWindow
             Select Case syncItemType
                 Case SyncItemTypesEnum.MediaIdRange
                     Dim model = JsonConvert.DeserializeObject(Of MediaSyncGroupMediaRange)(reserialized)
-                    editItemsModel.ViewModel = New MediaSyncItemsViewModel With {.Model = model}
+                    editItemsWindow.ViewModel = New MediaSyncItemsViewModel With {.Model = model}
                 Case SyncItemTypesEnum.MediaType
                     Dim model = JsonConvert.DeserializeObject(Of MediaSyncGroupMediaType)(reserialized)
-                    editItemsModel.ViewModel = New MediaSyncItemsViewModel With {.Model = model}
+                    editItemsWindow.ViewModel = New MediaSyncItemsViewModel With {.Model = model}
             End Select
 
             'Open the modal window
-            If editItemsModel.ShowDialog Then
+            If editItemsWindow.ShowDialog Then
                 ' Only the model is swapped, so the grid row and the selection stay where they
                 ' were.
-                selectedItem.Model = editItemsModel.ViewModel.Model
+                selectedItem.Model = editItemsWindow.ViewModel.Model
             End If
         End If
     End Sub
@@ -398,32 +398,32 @@ Public Class BackupSettingsWindow
 
         'Validate subscriptions
         If Settings.NotificationSubscriptions Is Nothing Then Settings.NotificationSubscriptions = New List(Of Subscription)
-        For Each sub1 In Settings.NotificationSubscriptions
+        For Each notificationSubscription In Settings.NotificationSubscriptions
             'Remove any whitespace recipients
-            sub1.Recipients.RemoveAll(Function(r) String.IsNullOrWhiteSpace((If(r, "")).Trim))
-            sub1.Recipients = (From r In sub1.Recipients Select r.Trim).ToList
+            notificationSubscription.Recipients.RemoveAll(Function(r) String.IsNullOrWhiteSpace((If(r, "")).Trim))
+            notificationSubscription.Recipients = (From r In notificationSubscription.Recipients Select r.Trim).ToList
 
             ' Count is used as a Boolean, so any non-zero count is true.
-            If sub1.Recipients.Count Then
-                For Each s In sub1.Recipients
+            If notificationSubscription.Recipients.Count Then
+                For Each recipient In notificationSubscription.Recipients
                     Const AtSignIndex = 0
                     ' IndexOf returns 0 for a leading @, 1 or more for an @ later in the text, and
                     ' -1 when there is no @. Each case has its own rule.
-                    Select Case s.IndexOf("@", StringComparison.CurrentCultureIgnoreCase)
+                    Select Case recipient.IndexOf("@", StringComparison.CurrentCultureIgnoreCase)
                         Case AtSignIndex
                             'A @ sign at the start (a Twitter name) is no longer supported
                             MessageBox.Show(InternetResources.NotificationsTwitterRecipientsAreNoLongerSupportedText, GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
                             Exit Sub
                         Case Is >= 1
                             'This is an email address, so it needs a dot after the @ sign
-                            If IsInRange(s.IndexOf(".", s.IndexOf("@"c) + 1, StringComparison.InvariantCultureIgnoreCase), 1, s.Length - 2) = False Then
-                                MessageBox.Show(String.Format(InternetResources.NotificationsInvalidEmailAddressesForValueText, EnumDescription(sub1.NotificationType)), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
+                            If IsInRange(recipient.IndexOf(".", recipient.IndexOf("@"c) + 1, StringComparison.InvariantCultureIgnoreCase), 1, recipient.Length - 2) = False Then
+                                MessageBox.Show(String.Format(InternetResources.NotificationsInvalidEmailAddressesForValueText, EnumDescription(notificationSubscription.NotificationType)), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
                                 Exit Sub
                             End If
                         Case Else
                             'Without an @ sign the recipient must be a Pushover recipient
-                            If s.StartsWith("pushover:", StringComparison.InvariantCultureIgnoreCase) = False Then
-                                MessageBox.Show(String.Format(InternetResources.NotificationsRecipientsMustStartWithText, EnumDescription(sub1.NotificationType)), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
+                            If recipient.StartsWith("pushover:", StringComparison.InvariantCultureIgnoreCase) = False Then
+                                MessageBox.Show(String.Format(InternetResources.NotificationsRecipientsMustStartWithText, EnumDescription(notificationSubscription.NotificationType)), GetApplicationTitle, MessageBoxButton.OK, MessageBoxImage.Warning)
                                 Exit Sub
                             End If
                     End Select
