@@ -401,19 +401,19 @@ Public Class FileSystemWindow
         ' Stays True, letting the save go ahead, unless a new Dropbox or OneDrive destination
         ' would join an existing one of the same type. Disk and FTP destinations may repeat, and
         ' editing an existing destination is never blocked.
-        Dim AddingDuplicatedFileSystemType As Boolean = True
+        Dim isTypeAllowed As Boolean = True
         If _isNew = True Then
             ' The reference test skips this dialog's own instance in case it is already in the
             ' list.
             Dim found As FileSystem = _settings.FileSystems.Where(Function(f) f IsNot Me.FileSystem AndAlso f.FileSystemType = Me.FileSystem.FileSystemType).FirstOrDefault
             If found IsNot Nothing AndAlso
                 (found.FileSystemType = FileSystem.FileSystemTypeEnum.Dropbox OrElse found.FileSystemType = FileSystem.FileSystemTypeEnum.OneDrive) Then
-                AddingDuplicatedFileSystemType = False
+                isTypeAllowed = False
             End If
 
         End If
 
-        If AddingDuplicatedFileSystemType Then
+        If isTypeAllowed Then
 
             If Me.FileSystemType = FileSystem.FileSystemTypeEnum.FTP Then
                 Dim ftpSettings As FTPFileSystemSettings = Me.FileSystem.Settings
