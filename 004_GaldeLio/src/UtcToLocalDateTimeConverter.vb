@@ -30,10 +30,10 @@ Public Class UtcToLocalDateTimeConverter
         Return Nothing
       End If
       Try
-        Dim localDM = DateTime.Parse(value.ToString())
+        Dim localDateTime = DateTime.Parse(value.ToString())
         ' The same rule in reverse: the text is always read as local time.
-        localDM = DateTime.SpecifyKind(localDM, DateTimeKind.Local)
-        Return localDM.ToUniversalTime()
+        localDateTime = DateTime.SpecifyKind(localDateTime, DateTimeKind.Local)
+        Return localDateTime.ToUniversalTime()
       Catch ex As Exception
         Return DependencyProperty.UnsetValue
       End Try

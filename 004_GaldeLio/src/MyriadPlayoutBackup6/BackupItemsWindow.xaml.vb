@@ -110,7 +110,7 @@ Public Class BackupItemsWindow
 	Public ReadOnly Property MaxMediaId As Integer
 		Get
 			If Me.MyriadDatabase IsNot Nothing Then
-				Return CInt(MyriadDatabase.MaxMediaId)
+				Return MyriadDatabase.MaxMediaId
 			Else
 				' Upper bound used when no database is set.
 				Return 99999999
