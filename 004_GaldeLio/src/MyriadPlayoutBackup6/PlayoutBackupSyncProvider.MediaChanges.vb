@@ -36,19 +36,19 @@ Partial Public Class PlayoutBackupSyncProvider
                 Try
                     Dim items = Await item.GetMediaItemsAsync()
                     Append("{0} items modified", items.Count)
-                    For Each mm In items.OrderBy(Function(m) m.MediaId)
-                        Append("Checking/adding Media {0} is in queued changes list", mm.MediaId)
+                    For Each changedItem In items.OrderBy(Function(m) m.MediaId)
+                        Append("Checking/adding Media {0} is in queued changes list", changedItem.MediaId)
                         ' Looks up any queued entry by MediaId so that each media item has only
                         ' one transport entry and repeated changes update it.
-                        Dim mtf As MediaTransportFile = (From kvp In _Changes Where kvp.Value.MediaId = mm.MediaId Select kvp.Value).FirstOrDefault
+                        Dim mtf As MediaTransportFile = (From kvp In _Changes Where kvp.Value.MediaId = changedItem.MediaId Select kvp.Value).FirstOrDefault
                         If mtf Is Nothing Then
-                            Append("Adding new item to transport '{0}'", mm.MediaId)
-                            mtf = New MediaTransportFile(mm.MediaId)
-                            _Changes.TryAdd(mm.MediaId, mtf)
+                            Append("Adding new item to transport '{0}'", changedItem.MediaId)
+                            mtf = New MediaTransportFile(changedItem.MediaId)
+                            _Changes.TryAdd(changedItem.MediaId, mtf)
                         ElseIf mtf.LocalExists = False Then
                             AddToLog(String.Format(My.Resources.BackupResources.DeletionOfMediaCancelledNewMediaToBackupText, ToInvariantString(mtf.MediaId)))
                         End If
-                        mtf.LocalModifiedUtc = mm.LastModifiedUtc
+                        mtf.LocalModifiedUtc = changedItem.LastModifiedUtc
                         mtf.LocalExists = True
                         mtf.ExportTransportFile = True
                         ' Resets the delay first. With a write delay of zero it stays at MinValue,
@@ -69,16 +69,16 @@ Partial Public Class PlayoutBackupSyncProvider
                         If Settings.WriteDelaySeconds > 0 Then
                             ' For example, a change at 10:00:00 with a 30 second delay is due at
                             ' 10:00:30.
-                            Dim dueTime = (mm.LastModifiedUtc + TimeSpan.FromSeconds(Settings.WriteDelaySeconds))
+                            Dim dueTime = (changedItem.LastModifiedUtc + TimeSpan.FromSeconds(Settings.WriteDelaySeconds))
                             ' A due time already in the past is still stored but not logged, so
                             ' the item is sent on the next pass.
                             If dueTime > Date.UtcNow Then
-                                AddToLog(String.Format(My.Resources.BackupResources.MediaItemQueuedForUploadAfterText, ToInvariantString(mm.MediaId), dueTime.ToLocalTime))
+                                AddToLog(String.Format(My.Resources.BackupResources.MediaItemQueuedForUploadAfterText, ToInvariantString(changedItem.MediaId), dueTime.ToLocalTime))
                             End If
                             mtf.DelayUntilUtc = dueTime
                         End If
                         mtf.State = SyncDbRowStateEnum.None
-                        Append("Media {0} modified: {1}, delayUntil: {2}", mm.MediaId, mm.LastModifiedUtc.ToLocalTime, mtf.DelayUntilUtc.Value.ToLocalTime)
+                        Append("Media {0} modified: {1}, delayUntil: {2}", changedItem.MediaId, changedItem.LastModifiedUtc.ToLocalTime, mtf.DelayUntilUtc.Value.ToLocalTime)
                     Next
                 Catch ex As Exception
                     AddToLog(String.Format(My.Resources.BackupResources.ErrorReadingLocalMediaErrorText, ex.Message))

@@ -221,8 +221,8 @@ Partial Public Class PlayoutBackupSyncProvider
             End With
         Next
         For Each item As KeyValuePair(Of Integer, MediaTransportFile) In removeItems
-            Dim r As MediaTransportFile = item.Value
-            rows.TryRemove(item.Key, r)
+            Dim removed As MediaTransportFile = item.Value
+            rows.TryRemove(item.Key, removed)
         Next
         Return transferFiles
     End Function
