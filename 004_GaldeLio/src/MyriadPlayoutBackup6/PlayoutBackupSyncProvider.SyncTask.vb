@@ -141,7 +141,7 @@ Partial Class PlayoutBackupSyncProvider
 
                     If Not fs.IsOpen Then
 
-                        ___BRDebug.Append2(DebugMode.Notice, $"Opening {fs.Settings.InfoText}")
+                        DebugCode.Append2(DebugMode.Notice, $"Opening {fs.Settings.InfoText}")
 
                         Try
                             Await fs.OpenAsync(fs.Settings, BackupAppContext.Current.BackupEngine.Settings)
@@ -165,7 +165,7 @@ Partial Class PlayoutBackupSyncProvider
 
                             Me.AddToLog(String.Format(My.Resources.BackupResources.ErrorConnectingToDestinationText, fs.Name, fs.Settings.InfoText, ex.Message), True)
 
-                            ___BRDebug.AppendException2(ex)
+                            DebugCode.AppendException2(ex)
 
                             Me._waitUntil(fs) = Date.UtcNow.AddSeconds(30)
 
@@ -180,7 +180,7 @@ Partial Class PlayoutBackupSyncProvider
 
                             Me.AddToLog(String.Format(My.Resources.BackupResources.ErrorConnectingToDestinationText, fs.Name, fs.Settings.InfoText, ex.Message), True)
 
-                            ___BRDebug.AppendException2(ex)
+                            DebugCode.AppendException2(ex)
 
                             Me._waitUntil(fs) = Date.UtcNow.AddSeconds(30)
 
@@ -217,7 +217,7 @@ Partial Class PlayoutBackupSyncProvider
                             fs.LastOperationDescription = $"{Now}: {ex.Message}"
                         End Try
                     Else
-                        ___BRDebug.Append2(DebugMode.Notice, $"Verifying access to {fs.Settings.InfoText}")
+                        DebugCode.Append2(DebugMode.Notice, $"Verifying access to {fs.Settings.InfoText}")
                         Try
                             Await fs.VerifyAccessAsync()
                             Me._waitUntil(fs) = Nothing
@@ -225,12 +225,12 @@ Partial Class PlayoutBackupSyncProvider
                             fs.LastOperationDescription = String.Format(My.Resources.BackupResources.NowCredentialCheckFailedText, Now)
                             Me._waitUntil(fs) = Date.UtcNow.AddSeconds(30)
 
-                            Dim nerror = New NotificationCache.ErrorInfo
-                            nerror.Exception = ex
-                            nerror.DateTimeUtc = Date.UtcNow
-                            nerror.FileSystem = fs
-                            nerror.IsAuth = True
-                            Me._NotifyCache.AddError(nerror)
+                            Dim notifyError = New NotificationCache.ErrorInfo
+                            notifyError.Exception = ex
+                            notifyError.DateTimeUtc = Date.UtcNow
+                            notifyError.FileSystem = fs
+                            notifyError.IsAuth = True
+                            Me._NotifyCache.AddError(notifyError)
 
                             ' Continue Do skips the rest of this pass for every destination,
                             ' including the sync, the disconnects and the notifications. The next
@@ -241,16 +241,16 @@ Partial Class PlayoutBackupSyncProvider
                             fs.LastOperationDescription = $"{Now}: {ex.Message}"
                             Me.AddToLog(String.Format(My.Resources.BackupResources.ErrorConnectingToDestinationText, fs.Name, fs.Settings.InfoText, ex.Message), True)
 
-                            ___BRDebug.AppendException2(ex)
+                            DebugCode.AppendException2(ex)
 
                             Me._waitUntil(fs) = Date.UtcNow.AddSeconds(10)
 
-                            Dim nerror = New NotificationCache.ErrorInfo
-                            nerror.Exception = ex
-                            nerror.DateTimeUtc = Date.UtcNow
-                            nerror.FileSystem = fs
-                            nerror.IsAuth = True
-                            Me._NotifyCache.AddError(nerror)
+                            Dim notifyError = New NotificationCache.ErrorInfo
+                            notifyError.Exception = ex
+                            notifyError.DateTimeUtc = Date.UtcNow
+                            notifyError.FileSystem = fs
+                            notifyError.IsAuth = True
+                            Me._NotifyCache.AddError(notifyError)
 
                             Continue Do
 
@@ -258,15 +258,15 @@ Partial Class PlayoutBackupSyncProvider
                             fs.LastOperationDescription = $"{Now}: {ex.Message}"
                             Me.AddToLog(String.Format(My.Resources.BackupResources.ErrorConnectingToDestinationText, fs.Name, fs.Settings.InfoText, ex.Message), True)
 
-                            ___BRDebug.AppendException2(ex)
+                            DebugCode.AppendException2(ex)
 
                             Me._waitUntil(fs) = Date.UtcNow.AddSeconds(10)
 
-                            Dim nerror = New NotificationCache.ErrorInfo
-                            nerror.Exception = ex
-                            nerror.DateTimeUtc = Date.UtcNow
-                            nerror.FileSystem = fs
-                            Me._NotifyCache.AddError(nerror)
+                            Dim notifyError = New NotificationCache.ErrorInfo
+                            notifyError.Exception = ex
+                            notifyError.DateTimeUtc = Date.UtcNow
+                            notifyError.FileSystem = fs
+                            Me._NotifyCache.AddError(notifyError)
 
                             Continue Do
 
