@@ -558,8 +558,8 @@ Public Class Application : Inherits System.Windows.Application
 
   Private Async Sub Application_Exit(sender As Object, e As System.Windows.ExitEventArgs) Handles Me.Exit
     DebugCode.EnterMethod2(DebugMode.Detailed, String.Format("Exit Code: {0}", e.ApplicationExitCode))
-    ' Teardown is skipped for an AlreadyRunning exit code: a
-    ' second instance stops before opening anything, so there is nothing to close. ExitInProgress
+    ' Teardown is skipped for an AlreadyRunning exit code: a second instance stops before
+    ' opening anything, so there is nothing to close. ExitInProgress
     ' is set by the update handler, which runs its own shutdown, so this check keeps a second one
     ' from starting.
     If Not _IsShutdown AndAlso e.ApplicationExitCode <> ExitCodesEnum.AlreadyRunning AndAlso Not ExitInProgress Then
